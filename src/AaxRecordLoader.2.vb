@@ -209,7 +209,7 @@ zExit:
             qRowSCnt = "SELECT COUNT([qIdz]) FROM TblAax"
             Dim oDbCon As New OleDbConnection
             Dim oDbCmd As New OleDbCommand
-            For nGrp = 1 To ActionHelpers.o1Max.nGrpS
+            For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
                 '============================================================================================================
                 Dim qBasDir As String = ActionHelpers.GetDataFolder()
                 Dim qPfx As String = "bas", nGrp_Fil As Integer = nGrp

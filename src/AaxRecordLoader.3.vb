@@ -236,8 +236,8 @@ Partial Module AaxRecordLoader
                         ' Bsql and Vsql are built in lockstep, so each column name pairs with the
                         ' value at the same position. Adding a column to one list without the
                         ' other shifts every later value.
-                        .CommandText = "INSERT INTO TblAax(" & Bsql & ") VALUES (" & Vsql & ");"
-                        s = .ExecuteNonQuery()
+                        cCmd.CommandText = "INSERT INTO TblAax(" & Bsql & ") VALUES (" & Vsql & ");"
+                        s = cCmd.ExecuteNonQuery()
 
                     Next
                 End With

@@ -17,7 +17,7 @@ Partial Module AaxRecordLoader
 
         ' Runs for -1, then 1 to nGrpS; 0 is skipped by the step below. When nGrpS is 0 the files
         ' for -1 and 1 are still both processed.
-        For i_Cnt = -1 To ActionHelpers.o1Max.nGrpS
+        For i_Cnt = -1 To ActionHelpers.o1Max.GroupLimit
 
             ' Moving the loop counter to 1 here makes Next continue from 2, so no file number is
             ' visited twice.

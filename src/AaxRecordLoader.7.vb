@@ -74,7 +74,7 @@ Partial Module AaxRecordLoader
 
         ' Both qSql fragments and the sort string are appended with no separator, so each has to
         ' carry its own leading space and keyword.
-        qSqlStr = "SELECT * FROM TblAax" & ActionHelpers.SearchData.qSql & ActionHelpers.ScheduleData.qSql & qSrtStr & ";"
+        qSqlStr = "SELECT * FROM TblAax" & ActionHelpers.SearchData.Sql & ActionHelpers.ScheduleData.Sql & qSrtStr & ";"
         Try
             Dim cn As New OleDb.OleDbConnection(qConStr)
             Dim ds As New DataSet

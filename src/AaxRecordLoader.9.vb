@@ -517,7 +517,7 @@ Partial Module AaxRecordLoader
         qIdzNew = System.Decimal.Add(nIdxCls, 1).ToString
 
         'Copy to NewBasIdz
-        If bZzf_NewTpl2(qIdzNew, oAaxStr, nRetErr, qRetErr) Then
+        If CreateTemplateRecord(qIdzNew, oAaxStr, nRetErr, qRetErr) Then
             ' There is no Return at the end, so the function's result is whatever bZzf_NewTpl
             ' holds, which stays False unless the copy succeeds.
             bZzf_NewTpl = True

@@ -50,7 +50,7 @@ Partial Module AaxRecordLoader
                         bRtn = TransferRecords(False, nGrpNow, nGrpPrc, nIdzS, qIdzA, nRowA, nErr, qErr)
                     End If
                 Case "del"
-                    bRtn = bZzf_FilDel(nGrpNow, nIdzS, qIdzA, nRowA, nErr, qErr)
+                    bRtn = DeleteRecords(nGrpNow, nIdzS, qIdzA, nRowA, nErr, qErr)
                 Case "mve"
                     If nGrpNow = nGrpPrc Then
                         ' The first argument True marks a move, False a copy.
@@ -117,7 +117,7 @@ Partial Module AaxRecordLoader
         ' The empty body is intended: the check repeats until it succeeds or the user declines a
         ' retry.
         Do
-        Loop While Not bZzf_NotChk(Header.nHedNot, bDup, qKnm, qDat, nErr, qErr) AndAlso My.Forms.MessageForm.b_ErrRetry(nErr, "ファイルエラー", qErr)
+        Loop While Not CheckDuplicateValue(Header.nHedNot, bDup, qKnm, qDat, nErr, qErr) AndAlso My.Forms.MessageForm.b_ErrRetry(nErr, "ファイルエラー", qErr)
         ' If the user declines a retry, bDup keeps whatever the last failed check left in it.
         If bDup Then
             FormUtil.q0Msg = "重複禁止項目に、すでに同一データがあります。" & vbCrLf & vbCrLf & vbCrLf

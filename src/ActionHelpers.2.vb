@@ -136,7 +136,7 @@ Partial Module ActionHelpers
 		
 		qBcd = AppForms.o1FrmAas1.TxtBcd1.Text.TrimEnd
 		
-		nBcdMax = AaxRecordLoader.Header.nHedBcd
+		nBcdMax = AaxRecordLoader.Header.HeaderBarcode
 		Select Case nBcdMax
 				
 			Case = 0
@@ -168,7 +168,7 @@ Partial Module ActionHelpers
 						
 						'バーコード入力済み
 						
-						Select Case AaxRecordLoader.IniData.nCboBcfEdt
+						Select Case AaxRecordLoader.IniData.ComboBarcodeEdit
 								
 							Case = 1
 								
@@ -254,7 +254,7 @@ Partial Module ActionHelpers
 							
 							'該当者あり
 							
-							If AaxRecordLoader.IniData.bChkBcfAab Then
+							If AaxRecordLoader.IniData.CheckBarcodeAab Then
 								
 								'自動で顧客入力に移る設定の場合
 								
@@ -524,7 +524,7 @@ Partial Module ActionHelpers
 			End Select
 			
 			'終了メッセージあり
-			If AaxRecordLoader.IniData.bChkDiaFin Then
+			If AaxRecordLoader.IniData.CheckDialogFinish Then
 				
 				FormUtil.q0Msg = qDtlBas & "しました。"
 				FormUtil.q0Ttl = "■ " & qDtlBas & " ■"
@@ -772,7 +772,7 @@ LblEnd:
 			
 			aZzc_NavDsp()
 			
-			If AaxRecordLoader.IniData.bChkDiaFin Then
+			If AaxRecordLoader.IniData.CheckDialogFinish Then
 				
 				FormUtil.q0Msg = "顧客ファイルを コピーしました。"
 				FormUtil.q0Ttl = "■ 顧客ファイルコピー ■"
@@ -813,7 +813,7 @@ LblEnd:
 			
 		End With
 		
-		If AaxRecordLoader.IniData.bChkCnfDel Then
+		If AaxRecordLoader.IniData.CheckConfirmDelete Then
 			
 			'削除前に確認する場合
 			
@@ -833,7 +833,7 @@ LblEnd:
 		If AaxRecordLoader.ProcessFile("del", FormUtil.o0App.nGrpNow, 0 _
 				, 1, qKeyVal, nKeyRow) Then
 			
-			If AaxRecordLoader.IniData.bChkDiaFin Then
+			If AaxRecordLoader.IniData.CheckDialogFinish Then
 				
 				FormUtil.q0Msg = "顧客ファイルを 削除しました。"
 				FormUtil.q0Ttl = "■ 顧客ファイル削除 ■"
@@ -1061,7 +1061,7 @@ LblEnd:
 			
 			aZzc_NavDsp()
 			
-			If AaxRecordLoader.IniData.bChkDiaFin Then
+			If AaxRecordLoader.IniData.CheckDialogFinish Then
 				
 				FormUtil.q0Msg = "顧客ファイルを 移動しました。"
 				FormUtil.q0Ttl = "■ 顧客ファイル移動 ■"

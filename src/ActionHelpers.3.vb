@@ -131,7 +131,7 @@ Partial Module ActionHelpers '顧客ファイルの汎用機能
                     End Select
                 End If
                 aZzc_NavDsp()
-                If IniData.bChkDiaFin Then
+                If IniData.CheckDialogFinish Then
                     '---MsgBox（表示）---Ｓ
                     q0Msg = "顧客ファイルを" & " コピーしました。"
                     q0Ttl = "■ 顧客ファイルコピー ■"
@@ -166,7 +166,7 @@ ExitSub:
                 LoadIdentifiers(.SelectionCount, .SelectionArray, qIdzCmtA)
                 ' Delete passes the current group as both source and target.
                 If ProcessFile("del", o0App.nGrpNow, o0App.nGrpNow, .SelectionCount, qIdzCmtA, .SelectionArray) Then
-                    If IniData.bChkDiaFin Then
+                    If IniData.CheckDialogFinish Then
                         '---MsgBox（表示）---Ｓ
                         q0Msg = "顧客ファイルを" & " 削除しました。"
                         q0Ttl = "■ 顧客ファイル削除 ■"
@@ -285,7 +285,7 @@ ExitSub:
                         End Select
                     End If
                     aZzc_NavDsp()
-                    If IniData.bChkDiaFin Then
+                    If IniData.CheckDialogFinish Then
                         '---MsgBox（表示）---Ｓ
                         q0Msg = "顧客ファイルを" & " 移動しました。"
                         q0Ttl = "■ 顧客ファイル移動 ■"
@@ -325,7 +325,7 @@ ExitSub:
             End If
         End With
         qDat = Find.FindText1
-        bChkFzy = IniData.bChkFndFzy
+        bChkFzy = IniData.CheckFindFuzzy
         Select Case AaaKind
             Case "aas"
                 '検索文字列との比較対象はアクティブシートのみ
@@ -661,7 +661,7 @@ ExitSub:
                     Case 2, _
                          12
                         ReDim qRetNmeA(37)
-                        a_ClpAryRow(Header.qClpDteNme, ii, qGet)
+                        a_ClpAryRow(Header.ClipboardDateName, ii, qGet)
                         For jj = 1 To ii
                             If jj > 12 Then Exit For
                             qRetNmeA(jj) = qGet(jj)
@@ -687,7 +687,7 @@ ExitSub:
                          12, _
                          1245
                         ReDim qRetNmeA(37)
-                        a_ClpAryRow(Header.qClpNumNme, ii, qGet)
+                        a_ClpAryRow(Header.ClipboardAmountName, ii, qGet)
                         For jj = 1 To ii
                             If jj > 12 Then Exit For
                             qRetNmeA(jj) = qGet(jj)
@@ -700,14 +700,14 @@ ExitSub:
                     Case 45, _
                          1245
                         ReDim nRetKtaA(37)
-                        a_ClpAryRow(Header.qClpNumKta, ii, qGet)
+                        a_ClpAryRow(Header.ClipboardAmountKind, ii, qGet)
                         For jj = 1 To ii
                             If jj > 12 Then Exit For
                             nRetKtaA(jj) = n_Cchg(qGet(jj))
                         Next jj
                         '[見分]
                         ReDim bRetCmaA(13)
-                        a_ClpAryRow(Header.qClpNumCma, ii, qGet)
+                        a_ClpAryRow(Header.ClipboardAmountComma, ii, qGet)
                         For jj = 1 To ii
                             If jj > 12 Then Exit For
                             bRetCmaA(jj) = b_Cchg(qGet(jj))
@@ -731,7 +731,7 @@ ExitSub:
                     Case 2, _
                          12
                         ReDim qRetNmeA(37)
-                        a_ClpAryRow(Header.qClpChkNme, ii, qGet)
+                        a_ClpAryRow(Header.ClipboardFlagName, ii, qGet)
                         For jj = 1 To ii
                             If jj > 12 Then Exit For
                             qRetNmeA(jj) = qGet(jj)

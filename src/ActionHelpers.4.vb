@@ -447,8 +447,8 @@ PRC_ERR:
         i0Cnt = 0
         i0Row = 0
         i0NRow = 0
-        bIns = AaxRecordLoader.IniData.bChkIpfFzy
-        i0Ipf = AaxRecordLoader.LocalData.nIpfHed
+        bIns = AaxRecordLoader.IniData.CheckImportFuzzy
+        i0Ipf = AaxRecordLoader.LocalData.ImportHeader
 
         ' Only trailing spaces are removed, so leading spaces stay part of the search text.
         q0Ipf = AppForms.o1FrmAas1.TxtIpf1.Text.TrimEnd()
@@ -482,7 +482,7 @@ PRC_ERR:
         ' b0Rel is never changed from True, so this branch runs only when a match was found.
         If b0Fnd = b0Rel Then
             ' After a match the aab screen opens only if bChkIpfAab is set.
-            If AaxRecordLoader.IniData.bChkIpfAab = True Then
+            If AaxRecordLoader.IniData.CheckImportAab = True Then
                 AppForms.o1FrmAaa1.aAaa_Aaa("aab")
             End If
         Else
@@ -508,7 +508,7 @@ PRC_ERR:
             With CurrentSelection																			    '選択選択共通構造体
                 .Kind = "ipf"
                 .Display = "一発検索項目"
-                .Selection = AaxRecordLoader.LocalData.nIpfHed
+                .Selection = AaxRecordLoader.LocalData.ImportHeader
                 ' 60 equals 36 + 12 + 12, the column spans the three lists below are given in
                 ' FormatHeaders.
                 .SelectionCount = 60
@@ -519,10 +519,10 @@ PRC_ERR:
             AppForms.aZzb_Aaa("sel1")
             ' A cancelled dialog leaves nIpfHed, the label and the fuzzy setting unchanged.
             If CurrentSelection.IsEntered = False Then GoTo PROC_EXIT
-            AaxRecordLoader.LocalData.nIpfHed = CurrentSelection.Selection
+            AaxRecordLoader.LocalData.ImportHeader = CurrentSelection.Selection
         End If
         ' The return value is discarded; qDsp and bIme are the outputs used.
-        FormUtil.q0Dmy = GetHeadingLabel(AaxRecordLoader.LocalData.nIpfHed, qDsp, bIme, 0, False)
+        FormUtil.q0Dmy = GetHeadingLabel(AaxRecordLoader.LocalData.ImportHeader, qDsp, bIme, 0, False)
         With AppForms.o1FrmAas1
             .LblIpf1.Text = qDsp
             If bIme = True Then
@@ -533,7 +533,7 @@ PRC_ERR:
         End With
         ' The input-mode flag of the chosen heading is stored as the fuzzy setting that QuickFind
         ' passes to n_Instr, so picking a heading also switches fuzzy matching on or off.
-        AaxRecordLoader.IniData.bChkIpfFzy = bIme
+        AaxRecordLoader.IniData.CheckImportFuzzy = bIme
 PROC_EXIT:
     End Sub
 

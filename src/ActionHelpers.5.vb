@@ -12,7 +12,7 @@ Partial Module ActionHelpers
         ' bChkDiaFin is set.
         If (MessageForm.n_MsgBox(2, FormUtil.q0Msg, FormUtil.q0Ttl, 30, True) = 1) Then
             Call FormUtil.a_FolDelMak(FormUtil.o0App.qFolTmp)
-            If (CBool(AaxRecordLoader.IniData.bChkDiaFin)) Then
+            If (CBool(AaxRecordLoader.IniData.CheckDialogFinish)) Then
                 FormUtil.q0Msg = "ローカルPCの暫定データを クリアしました。"
                 FormUtil.q0Ttl = "■ ローカルクリア ■"
                 FormUtil.n0Dmy = MessageForm.n_MsgBox(1, FormUtil.q0Msg, FormUtil.q0Ttl, 10, True)
@@ -693,7 +693,7 @@ Partial Module ActionHelpers
         Select Case nKnd
             Case 1
                 Try
-                    If (AaxRecordLoader.LocalData.bPrnChg) Then
+                    If (AaxRecordLoader.LocalData.PrintChanged) Then
                         bPrnChg = ChangePrinter(1) '設定プリンターに変更
                         ' When switching is on and fails, Exit Select leaves without printing.
                         If (bPrnChg = False) Then Exit Select
@@ -727,7 +727,7 @@ Partial Module ActionHelpers
                     ' The switch back to the standard printer sits inside the Try. It runs only if
                     ' Print returns without an exception, and only if the earlier switch
                     ' succeeded.
-                    If (AaxRecordLoader.LocalData.bPrnChg) Then
+                    If (AaxRecordLoader.LocalData.PrintChanged) Then
                         If (bPrnChg) Then bPrnChg = ChangePrinter(2) '標準プリンターに設定変更
                     End If
                 Catch ex As Exception

@@ -23,7 +23,7 @@ Partial Module ActionHelpers
             ' The color setting stores "monochrome", so it is inverted here. All three print
             ' routines share these margin and color rules.
             .ShowColor = Not LocalData.bPrvMono
-            .UseSmartPrint = LocalData.bPrvSmt
+            .UseSmartPrint = LocalData.PreviewSmooth
             .PrintType = PrintType.All
         End With
 
@@ -48,7 +48,7 @@ Partial Module ActionHelpers
             End With
             .Orientation = PrintOrientation.Landscape
             .ShowColor = Not LocalData.bPrvMono
-            .UseSmartPrint = LocalData.bPrvSmt
+            .UseSmartPrint = LocalData.PreviewSmooth
             .PrintType = PrintType.All
         End With
        
@@ -74,7 +74,7 @@ Partial Module ActionHelpers
             End With
             .Orientation = PrintOrientation.Landscape
             .ShowColor = Not LocalData.bPrvMono
-            .UseSmartPrint = LocalData.bPrvSmt
+            .UseSmartPrint = LocalData.PreviewSmooth
             .PrintType = PrintType.CellRange
             '
             .RowStart = PrintHelpers.o1PrnT.nStt - 1
@@ -257,7 +257,7 @@ Partial Module ActionHelpers
             AppForms.o1FrmAaa1.Close()
         End If
 
-        If AaxRecordLoader.IniData.bChkDiaFin = True Then
+        If AaxRecordLoader.IniData.CheckDialogFinish = True Then
             q0Msg = "電話番号数値化が完了しました。"
             q0Ttl = "■ 電話番号数値化 ■"
             n0Dmy = My.Forms.MessageForm.n_MsgBox(1, q0Msg, q0Ttl, 10, True)
@@ -595,7 +595,7 @@ abt:
         If qCldBakDte = "" Then qCldBakDte = "2001/01/01"
         qCldTdyDte = q_Dte(-1, False, 11)
 
-        Select Case LocalData.nCboBak
+        Select Case LocalData.ComboBackup
             Case 1 '毎回
                 nDay = 0
             Case 3 '3日置き

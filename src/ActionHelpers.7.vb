@@ -187,7 +187,7 @@ Bye:
 
         With AppForms.o1FrmAas1
 
-            SpreadReader.aXss_ColWidFil(.XssAas1, 2, 85, AaxRecordLoader.LocalData.qClpAasCW)
+            SpreadReader.aXss_ColWidFil(.XssAas1, 2, 85, AaxRecordLoader.LocalData.ClipboardAasWidth)
 
             ' An empty list first drops an active filter and reloads. Only an empty list with no
             ' filter makes a new customer file, and the load is then retried.
@@ -218,7 +218,7 @@ Bye:
                 End If
             Loop
 
-            SpreadReader.aXss_ColWidFil(.XssAas1, 1, 85, AaxRecordLoader.LocalData.qClpAasCW)
+            SpreadReader.aXss_ColWidFil(.XssAas1, 1, 85, AaxRecordLoader.LocalData.ClipboardAasWidth)
 
             ' nRowNow is 1-based. -1 selects the last row, -2 the row of the just-created ID, and
             ' 0 the row of the ID currently shown. Any other value is used as given.
@@ -572,7 +572,7 @@ Bye:
             Try
                 ' Some code types may not accept the checksum setting. A failure there is ignored
                 ' and the image is still drawn.
-                .CheckSumEnabled = IniData.bChkBcdCD
+                .CheckSumEnabled = IniData.CheckBarcodeCd
             Catch ex As Exception
             End Try
             .Text = qBcd

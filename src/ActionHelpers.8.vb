@@ -255,7 +255,7 @@ Partial Module ActionHelpers
                         If AaxRecordLoader.SaveFile("mas", Nothing, Nothing, Nothing) = True Then
                             ' The completion message appears only when bChkDiaFin is set. If the
                             ' save fails, this routine shows nothing.
-                            If AaxRecordLoader.IniData.bChkDiaFin = True Then
+                            If AaxRecordLoader.IniData.CheckDialogFinish = True Then
                                 FormUtil.q0Msg = "マスター登録いたしました。"
                                 FormUtil.q0Ttl = "■ マスター登録 ■"
                                 FormUtil.n0Dmy = MessageForm.n_MsgBox(1, FormUtil.q0Msg, FormUtil.q0Ttl, 10, True)
@@ -362,7 +362,7 @@ Partial Module ActionHelpers
             Try
                 ' False overwrites any existing file. Shift-JIS matches the encoding the import
                 ' functions read with.
-                Using sw As New StreamWriter(AaxRecordLoader.LocalData.qFilDio, False, Encoding.GetEncoding("shift_jis"))
+                Using sw As New StreamWriter(AaxRecordLoader.LocalData.FilePath, False, Encoding.GetEncoding("shift_jis"))
                     sw.Write(VBstr.ToString)
                 End Using
                 Exit Do
@@ -405,7 +405,7 @@ Partial Module ActionHelpers
         '-----------------------------------------------------------------------
         Do
             Try
-                Using sr As New StreamReader(AaxRecordLoader.LocalData.qFilDio, System.Text.Encoding.GetEncoding("shift_jis"))
+                Using sr As New StreamReader(AaxRecordLoader.LocalData.FilePath, System.Text.Encoding.GetEncoding("shift_jis"))
                     qDat = sr.ReadToEnd
                 End Using
                 Exit Do
@@ -552,7 +552,7 @@ Partial Module ActionHelpers
         '-----------------------------------------------------------------------
         Do
             Try
-                Using sw As New StreamWriter(AaxRecordLoader.LocalData.qFilDio, False, System.Text.Encoding.GetEncoding("shift_jis"))
+                Using sw As New StreamWriter(AaxRecordLoader.LocalData.FilePath, False, System.Text.Encoding.GetEncoding("shift_jis"))
                     sw.Write(VBstr.ToString)
                 End Using
                 Exit Do
@@ -586,7 +586,7 @@ Partial Module ActionHelpers
 
         Do
             Try
-                Using sr As New StreamReader(AaxRecordLoader.LocalData.qFilDio, System.Text.Encoding.GetEncoding("shift_jis"))
+                Using sr As New StreamReader(AaxRecordLoader.LocalData.FilePath, System.Text.Encoding.GetEncoding("shift_jis"))
                     qBuf = sr.ReadToEnd
                 End Using
                 Exit Do

@@ -169,7 +169,7 @@ Partial Module ActionHelpers
 
         ' Static keeps the dialog's start folder between calls. LocalData.qFolDio is read only
         ' once.
-        Static qFolBas As String = LocalData.qFolDio
+        Static qFolBas As String = LocalData.FolderPath
 
         If b_DiaFilOpn(21, qFolBas, "", qObjNew, False, "") Then
 
@@ -231,7 +231,7 @@ Partial Module ActionHelpers
 
         shtXss1 = Nothing
 
-        qMsg = Header.qAahChk & vbNewLine & "（計：" & nRetChkS.ToString & "）"
+        qMsg = Header.SummaryFlag & vbNewLine & "（計：" & nRetChkS.ToString & "）"
 
         With o1FrmAah1
             Call aXss_SetHedCol(.XssAah1, 1, qMsg)
@@ -313,7 +313,7 @@ Partial Module ActionHelpers
         End With
 
         ' The notice shows only when IniData.bChkCnfDel is set. The copy is made either way.
-        If IniData.bChkCnfDel Then
+        If IniData.CheckConfirmDelete Then
             q0Msg = "現在の履歴行（" & nCelRow.ToString & "行目）を行コピーしました。"
             q0Ttl = "■ 履歴行コピー ■"
             n0Dmy = My.Forms.MessageForm.n_MsgBox(1, q0Msg, q0Ttl, 30, True)
@@ -422,7 +422,7 @@ Partial Module ActionHelpers
             ' Keeps RowCount fixed, so the last row drops off when the sheet is full.
             .XssAah1.ActiveSheet.RowCount -= 1
 
-            Call aXss_FmtNum(.XssAah1, 8, o1Max.nAahRowS, Header.bCmaAahSum, True, True, True, Header.nKtaAahSum, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, 8, o1Max.nAahRowS, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
             Call aXss_CelLok(.XssAah1, 8, nCelRow, Nothing)
 
@@ -514,7 +514,7 @@ Partial Module ActionHelpers
 
             Call aXss_SetClp(.XssAah1, 1, nCelRowNew, 7, nCelRowNew, qClp, False, True)
 
-            Call aXss_FmtNum(.XssAah1, 8, nCelRowNew, Header.bCmaAahSum, True, True, True, Header.nKtaAahSum, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, 8, nCelRowNew, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
             Call aXss_CelLok(.XssAah1, 8, nCelRowNew, Nothing)
 
@@ -571,7 +571,7 @@ Partial Module ActionHelpers
 
             Call aXss_SetClp(.XssAah1, 1, nCelRow, 8, nCelRow, o1Row.ClipText, False, True)
 
-            Call aXss_FmtNum(.XssAah1, 8, nCelRow, Header.bCmaAahSum, True, True, True, Header.nKtaAahSum, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, 8, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
             Call aXss_CelLok(.XssAah1, 8, nCelRow, Nothing)
 

@@ -47,9 +47,9 @@ Module DatabaseConverter
         Dim qStr As String = ""
 
         ' Index 0 is not used; groups occupy indexes 1 through nGrpS.
-        Dim bGrpOld(ActionHelpers.o1Max.nGrpS + 1) As Boolean
-        Dim nGrpOld(ActionHelpers.o1Max.nGrpS + 1) As Integer
-        Dim qGrpOld(ActionHelpers.o1Max.nGrpS + 1) As String
+        Dim bGrpOld(ActionHelpers.o1Max.GroupLimit + 1) As Boolean
+        Dim nGrpOld(ActionHelpers.o1Max.GroupLimit + 1) As Integer
+        Dim qGrpOld(ActionHelpers.o1Max.GroupLimit + 1) As String
 
         Dim nRet As Integer = 0
         Dim qRet As String = ""
@@ -98,7 +98,7 @@ Module DatabaseConverter
         If bResult = True Then
 
             ' グループの件数管理
-            For nCnt1 = 1 To ActionHelpers.o1Max.nGrpS
+            For nCnt1 = 1 To ActionHelpers.o1Max.GroupLimit
                 ' Group names from version 5 replace the current names. The number of records
                 ' copied for each group is added to the existing nFilS rather than replacing it.
                 With AppState.o0GrpA(nCnt1)
@@ -207,7 +207,7 @@ Module DatabaseConverter
                                   qFol, nRetCntV) = True Then nRetCntO += 1 Else nRetCntX += 1
 
         ' データ
-        For nGrp = 1 To ActionHelpers.o1Max.nGrpS
+        For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
             qGrp = AppState.q_StrRit("000" & nGrp.ToString, 3, 0)
             qOldFil = AppState.q_AddYen(qFol) & _
                       "kob5x" & _
@@ -274,7 +274,7 @@ Module DatabaseConverter
                                   qOldFil) = True Then nRetCntO += 1 Else nRetCntX += 1
 
         ' データ
-        For nGrp = 1 To ActionHelpers.o1Max.nGrpS
+        For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
             qGrp = AppState.q_StrRit("000" & nGrp.ToString, 3, 0)
             qOldFil = AppState.q_AddYen(qFol) & _
                       "kob6x" & _
@@ -888,7 +888,7 @@ ErrorHandler:
 ErrorHandler:
 
         ' 既存の台帳グループのリストアップ
-        For nGrp = 1 To ActionHelpers.o1Max.nGrpS
+        For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
             With AppState.o0GrpA(nGrp)
                 qRetGrpA(nGrp) = .qGrp
             End With
@@ -903,7 +903,7 @@ ErrorHandler:
             If nCnt <> -1 Then
                 For nGrp = 1 To nCnt
                     ' Old names beyond nGrpS are dropped.
-                    If nGrp > ActionHelpers.o1Max.nGrpS Then
+                    If nGrp > ActionHelpers.o1Max.GroupLimit Then
                         Exit For
                     Else
                         qRetGrpA(nGrp) = qClpA(nGrp)

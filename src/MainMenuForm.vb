@@ -128,7 +128,7 @@ Public Class MainMenuForm
         Dim qZipPth(2) As String            '圧縮にあたり　保管先パス
         Dim qChkZip() As String             'サイズチェック用のZipパス
 
-        nFilMax = 2 + o1Max.nGrpS           'ファイル数（2＋グループ数）
+        nFilMax = 2 + o1Max.GroupLimit           'ファイル数（2＋グループ数）
 
         qRefPth = "c:\"
 
@@ -175,7 +175,7 @@ Public Class MainMenuForm
 
             If bZzc_FolTmp1(Me, nPosWrk, qTmpFolNme) = False Then GoTo ExitSub
 
-            nEndLop = o1Max.nGrpS
+            nEndLop = o1Max.GroupLimit
             For nLopNow = -2 To nEndLop         '(今回ファイル数多いため、添字を使わない)
 
                 nZipCnt += 1
@@ -713,7 +713,7 @@ ExitSub:
 
             a_FolDelMak(o0App.qFolTmp)          'テンポラリーフォルダーを空にする
 
-            For nLopNow = -2 To o1Max.nGrpS     '(今回ファイル数多いため、添字を使わない)
+            For nLopNow = -2 To o1Max.GroupLimit     '(今回ファイル数多いため、添字を使わない)
 
                 qFilNme = GetFileName("bas", nLopNow, 0)
                 qZipPth(1) = qRefPth & qFilNme & ".zip"   'バックアップ元フル・パス(zip含む)
@@ -885,7 +885,7 @@ Rty:
                     qToFolNme = q_AddYen(qRefPth) & "kob6x"
                 End If
 
-                For nVrs = -2 To o1Max.nGrpS
+                For nVrs = -2 To o1Max.GroupLimit
 
                     If nVrs = -1 Then nVrs = 0
 
@@ -1092,7 +1092,7 @@ DwlGrp:
             '- - - - - - - - - - - - - - - - - - - 
             '　旧データmdbファイル分ループダウンロード
             '- - - - - - - - - - - - - - - - - - - 
-            For nLopNum = 0 To o1Max.nGrpS
+            For nLopNum = 0 To o1Max.GroupLimit
 
                 qDwlMdb = qGrpSky & q_StrRit((1000 + nLopNum).ToString, 3, 0) & ".mdb"
 

@@ -1,0 +1,7 @@
+Public Class HistoryForm
+    Inherits Form
+
+    Friend WithEvents XssAah1 As New FarPoint.Win.Spread.FpSpread
+    Friend WithEvents XssTop1 As New FarPoint.Win.Spread.FpSpread
+
+End Class

@@ -1,0 +1,14 @@
+Public Class InspectionSheetForm
+    Inherits Form
+
+    Friend WithEvents XssAab1 As New FarPoint.Win.Spread.FpSpread
+    Friend WithEvents XssAab2 As New FarPoint.Win.Spread.FpSpread
+    Friend WithEvents TxtObo1 As New TextBox
+    Friend WithEvents TxtObo2 As New TextBox
+    Friend WithEvents XpdRowS As New TextBox
+    Friend WithEvents XpdClpS As New TextBox
+    Friend WithEvents XpdClpD As New TextBox
+    Friend WithEvents XpdClpN As New TextBox
+    Friend WithEvents XpdClpC As New TextBox
+
+End Class
