@@ -301,10 +301,11 @@ Partial Module FormUtil
         Return 0
     End Function
 
-    Public Function n_Dte(qDte As String) As Integer
-        '日付文字を yyyymmdd の数値に（"now" は今日。"" や日付でない文字は 0）
-        If qDte Is Nothing Then Return 0
-        Dim qVal As String = qDte.Trim()
+    Public Function n_Dte(qDte As Object) As Integer
+        '日付（文字またはセルの値）を yyyymmdd の数値に（"now" は今日。Nothing/DBNull/"" や日付でない文字は 0）
+        If qDte Is Nothing OrElse IsDBNull(qDte) Then Return 0
+        If TypeOf qDte Is Date Then Return n_DteNum(CDate(qDte))
+        Dim qVal As String = CStr(qDte).Trim()
         If qVal = "" Then Return 0
         If qVal.ToLower() = "now" Then Return n_DteNum(Now)
         Dim dDte As Date
