@@ -69,6 +69,19 @@ Public Class FileHelperTests
     End Sub
 
     <Test>
+    Public Sub SavedSearchPatternLoadsBackAsSaved()
+        Dim qFil = FormUtil.q_AppPth(True) & FormUtil.q_FilNmePtn(1), qClp = "1" & vbTab & "氏名" & vbCrLf & "2" & vbTab & "＝", qRet = ""
+        Try
+            Assert.That(AaxRecordLoader.ProcessData("shr", 1, FormUtil.n0DmyA, 0, qClp), [Is].True)
+            Assert.That(File.ReadAllText(qFil), [Does].Not.Contain("氏名"))
+            Assert.That(AaxRecordLoader.ProcessData("shc", 1, FormUtil.n0DmyA, 0, qRet), [Is].True)
+            Assert.That(qRet, [Is].EqualTo(qClp))
+        Finally
+            File.Delete(qFil)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub BackupZipsExpandBackAsRestoreExpandsThem()
         ' MainMenuForm.aFst_Bak / aFst_Res start with dialogs; their file steps are replayed here as written.
         ActionHelpers.o1Max.GroupLimit = 1
