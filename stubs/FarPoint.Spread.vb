@@ -705,7 +705,7 @@ Namespace Global.FarPoint.Win.Spread
                     If oSht.FrozenColumnCount > 0 AndAlso oSht.FrozenColumnCount <= .Columns.Count Then
                         .Columns(oSht.FrozenColumnCount - 1).Frozen = True
                     End If
-                    .RowCount = oSht.RowCount
+                    If .ColumnCount > 0 Then .RowCount = oSht.RowCount
                     ' 一つのセルだけボタンのものは ボタンのセルに替える
                     For Each oCel In oSht.Cells.oCelD.Values.ToList
                         If TypeOf oCel.CellType Is CellType.ButtonCellType AndAlso oCel.nRow < .RowCount AndAlso oCel.nCol < .ColumnCount Then
@@ -776,6 +776,16 @@ Namespace Global.FarPoint.Win.Spread
             Dim dRat = Math.Min(e.CellBounds.Width / oImg.Width, e.CellBounds.Height / oImg.Height)
             e.Graphics.DrawImage(oImg, e.CellBounds.X, e.CellBounds.Y, CSng(oImg.Width * dRat), CSng(oImg.Height * dRat))
             e.Handled = True
+        End Sub
+
+        ''' <summary>行見出し: 行見出しのセルの文字、無ければ 行番号</summary>
+        Private Sub oDgv_RowPostPaint(sender As Object, e As DataGridViewRowPostPaintEventArgs) Handles oDgv.RowPostPaint
+            Dim oCel = ActiveSheet.RowHeader.Cells.Find(e.RowIndex, 0)
+            Dim qTxt = If(oCel Is Nothing OrElse oCel.Text = "", (e.RowIndex + 1).ToString, oCel.Text)
+            Dim oRct As New Rectangle(e.RowBounds.Left, e.RowBounds.Top, oDgv.RowHeadersWidth, e.RowBounds.Height)
+            Dim oFor = oDgv.RowHeadersDefaultCellStyle.ForeColor
+            TextRenderer.DrawText(e.Graphics, qTxt, If(oDgv.RowHeadersDefaultCellStyle.Font, oDgv.Font), oRct, If(oFor = Color.Empty, Color.Black, oFor),
+                                  TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)
         End Sub
 
         '---- 表示 → シート ----
