@@ -97,7 +97,7 @@ Partial Friend Module AaxRecordLoader
             '----- [qMlxUsr]
             qFld &= ",[qMlxUsr]" : qVal &= ",'" & q_RplApoDQ(.MailUser) & "'"
             '----- [qMlxPwd]
-            qFld &= ",[qMlxPwd]" : qVal &= ",'" & q_PwdEnc(2, q_RplApoDQ(.MailPassword), False) & "'"
+            qFld &= ",[qMlxPwd]" : qVal &= ",'" & q_RplApoDQ(q_PwdEnc(2, .MailPassword, False)) & "'"
             '----- [bChkMlxBcc]
             qFld &= ",[bChkMlxBcc]" : qVal &= "," & .CheckMailBcc.ToString
             '----- [qMlxBdy]
