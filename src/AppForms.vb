@@ -5,8 +5,47 @@ Module AppForms
     Public o1FrmAah1 As HistoryForm
     Public o1FrmAas1 As CustomerListForm
 
+    '---------------------------------------------------------------------------
+    '　機能：画面・ダイアログをモーダル表示（閉じるまで戻らない）
+    '　　　　結果は各画面が FlowState・CurrentSelection 等の共有構造体に返す
+    '---------------------------------------------------------------------------
     Public Sub aZzb_Aaa(qKnd As String)
-        Throw New NotImplementedException()
+
+        Select Case qKnd
+            Case "aaa1"
+                ' 閉じた後も一覧（o1FrmAas1）を読むため Dispose しない
+                o1FrmAaa1 = New MainWindowForm
+                o1FrmAaa1.ShowDialog()
+            Case Else
+                Using oFrm As Form = oZzb_Frm(qKnd)
+                    oFrm.ShowDialog()
+                End Using
+        End Select
+
     End Sub
+
+    Private Function oZzb_Frm(qKnd As String) As Form
+
+        Select Case qKnd
+            Case "fst0" : Return New StartDialog              '起動
+            Case "fst1" : Return New MainMenuForm             '初期メニュー
+            Case "sch1" : Return New ConditionSearchForm      '条件検索
+            Case "sch2" : Return New ConditionDialog          '条件検索の条件指定
+            Case "selg" : Return New GroupSelectDialog        'グループ選択
+            Case "grp1" : Return New GroupSettingsDialog      'グループ管理
+            Case "ver1" : Return New VersionDialog            'バージョン情報
+            Case "mes1" : Return New SharedMessageDialog      '共有伝言
+            Case "flx1" : Return New RowSelectDialog          '行選択（コピー・削除・移動）
+            Case "fnd1" : Return New FindDialog               '検索
+            Case "sel1" : Return New ItemSelectDialog         '補助選択
+            Case "lnk1" : Return New LinkSelectDialog         '項目紐付け
+            Case "mlx1" : Return New MailDialog               '独自メーラー
+            Case "mas1" : Return New MasterDialog             'マスター
+            Case "dio1" : Return New TransferDialog           'インポート・エクスポート
+            Case Else
+                Throw New ArgumentException("aZzb_Aaa: " & qKnd)
+        End Select
+
+    End Function
 
 End Module
