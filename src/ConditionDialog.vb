@@ -101,7 +101,7 @@ Public Class ConditionDialog
             End Select
             For nIdx = 0 To 4
                 oRadA(nIdx).Visible = nIdx < qRadA.Length
-                If oRadA(nIdx).Visible Then oRadA(nIdx).Text = qRadA(nIdx)
+                If nIdx < qRadA.Length Then oRadA(nIdx).Text = qRadA(nIdx)
             Next
             TxtCon1.Visible = nKnd <= 3
             TxtCon2.Visible = nKnd = 2 Or nKnd = 3

@@ -40,6 +40,7 @@ Public Class MessageForm
         Me.MinimizeBox = False
         Me.ShowInTaskbar = False
         Me.StartPosition = FormStartPosition.CenterScreen
+        Me.BackColor = BackgroundColor
         Me.Name = "MessageForm"
     End Sub
 
@@ -152,7 +153,7 @@ Public Class MessageForm
         For nBtn = 0 To 2
             With oBtnA(nBtn)
                 .Visible = nBtn < qBtnA.Length
-                If .Visible Then
+                If nBtn < qBtnA.Length Then
                     .Text = qBtnA(nBtn)
                     .Location = New Point(nWid - (qBtnA.Length - nBtn) * 110 - 10, Me.ClientSize.Height - 45)
                 End If

@@ -41,6 +41,7 @@ Public Class PasswordDialog
         Me.MinimizeBox = False
         Me.ShowInTaskbar = False
         Me.StartPosition = FormStartPosition.CenterScreen
+        Me.BackColor = BackgroundColor
         Me.Name = "PasswordDialog"
     End Sub
 

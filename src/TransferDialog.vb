@@ -14,6 +14,7 @@ Public Class TransferDialog
     Friend WithEvents ChkUpd1 As New CheckBox
     Friend WithEvents NumStt1 As New NumericUpDown
     Friend WithEvents NumEnd1 As New NumericUpDown
+    Friend WithEvents LblRow1 As New Label
     Friend WithEvents BtnOk1 As New Button
     Friend WithEvents BtnCan1 As New Button
 
@@ -46,7 +47,10 @@ Public Class TransferDialog
         Me.ChkUpd1.AutoSize = True
         Me.NumStt1.Location = New Point(16, 120)
         Me.NumStt1.Size = New Size(100, 24)
-        Me.NumEnd1.Location = New Point(140, 120)
+        Me.LblRow1.Text = "行目　～"
+        Me.LblRow1.Location = New Point(120, 124)
+        Me.LblRow1.AutoSize = True
+        Me.NumEnd1.Location = New Point(180, 120)
         Me.NumEnd1.Size = New Size(100, 24)
         Me.BtnOk1.Text = "実行(&O)"
         Me.BtnOk1.Location = New Point(276, 160)
@@ -55,7 +59,7 @@ Public Class TransferDialog
         Me.BtnCan1.Location = New Point(382, 160)
         Me.BtnCan1.Size = New Size(100, 30)
         Me.BtnCan1.DialogResult = DialogResult.Cancel
-        Me.Controls.AddRange({Me.TxtFil1, Me.BtnRef1, Me.CboFld1, Me.CboDat1, Me.ChkHed1, Me.ChkHst1, Me.ChkUpd1, Me.NumStt1, Me.NumEnd1, Me.BtnOk1, Me.BtnCan1})
+        Me.Controls.AddRange({Me.TxtFil1, Me.BtnRef1, Me.CboFld1, Me.CboDat1, Me.ChkHed1, Me.ChkHst1, Me.ChkUpd1, Me.NumStt1, Me.LblRow1, Me.NumEnd1, Me.BtnOk1, Me.BtnCan1})
         Me.CancelButton = Me.BtnCan1
         Me.ClientSize = New Size(498, 204)
         Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
@@ -98,6 +102,7 @@ Public Class TransferDialog
         ChkUpd1.Visible = CurrentTransfer.Kind = 12
         NumStt1.Visible = bExp
         NumEnd1.Visible = bExp
+        LblRow1.Visible = bExp
         With CurrentTransfer
             NumStt1.Minimum = 1 : NumStt1.Maximum = Math.Max(.nRowEnd, 1)
             NumEnd1.Minimum = 1 : NumEnd1.Maximum = Math.Max(.nRowEnd, 1)
