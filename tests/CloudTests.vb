@@ -1,0 +1,173 @@
+Imports System.Net
+Imports System.Windows.Forms
+
+' The cloud jobs against the stand-in servers that stubs/servers.sh starts (tests/run starts it).
+<TestFixture>
+Public Class CloudTests
+
+    Const Nbx = "cloudtest"
+    Const Dat = AppConfig.FtpEvrDataUrl & Nbx & "/"
+    Private oApp As FormUtil.AppStr
+    Private oSksA As CloudSync.SksStr()
+    Private qTmp As String
+
+    <SetUp>
+    Public Sub SetUp()
+        oApp = FormUtil.o0App : oSksA = CloudSync.o0SksA
+        qTmp = Path.Combine(Path.GetTempPath(), "cloudtest" & Guid.NewGuid.ToString("N")) & "/"
+        Directory.CreateDirectory(qTmp)
+        With FormUtil.o0App
+            .nKndPay = 0 : .nKndEdi = 0 : .nSvrNbr = 0 : .nSvrS = 0 : .qNbx = Nbx : .qUsrMal = "" : .qFolDatF = qTmp
+        End With
+        ' As AppConfig.Main configures the module
+        CloudSync.aSky_SetBas(AppConfig.FtpBaseUrl, AppConfig.FtpEvrAcoUrl, AppConfig.z1Ftpkob7EvrLog, AppConfig.FtpSkyAcoUrl, AppConfig.z1Ftpkob7SkyLog, AppConfig.FtpLogin, AppConfig.FtpPassword,
+                              AppConfig.z1UrlKob7Rot, AppConfig.z1UrlKob7EvrAco, AppConfig.z1UrlKob7SkyAco, AppConfig.HeaderFileName, qTmp)
+        CloudSync.aSky_SetApp(False, AppConfig.HeaderFileName, 30, 1, AppConfig.z1AppNme, AppConfig.z1AppVer, AppConfig.DatabasePassword,
+                              Environment.MachineName, "00-11-22-33-44-55", 1, AppConfig.z1AdrFrom, AppConfig.z1NmeFrom, AppConfig.SmtpServer, AppConfig.SmtpPort, AppConfig.CredentialUser, AppConfig.CredentialPassword)
+        ReDim CloudSync.o0SksA(FormUtil.o0App.nSvrS + 1)
+        Try : Ftp(Dat, , WebRequestMethods.Ftp.MakeDirectory) : Catch ex As WebException : End Try
+        CloudSync.aSky_SetEch(1, AppConfig.FtpEvrDataUrl, AppConfig.FtpEvrBackupUrl, AppConfig.FtpSkyDataUrl, AppConfig.FtpLogin2, AppConfig.FtpPassword2)
+    End Sub
+
+    <TearDown>
+    Public Sub TearDown()
+        CloudSync.bSky_UseCls(Nbx, "", 0, "")
+        FormUtil.o0App = oApp : CloudSync.o0SksA = oSksA
+        Directory.Delete(qTmp, True)
+    End Sub
+
+    ' FTP as the vendor uses it: get (default), put qPut, or another method (delete, make folder)
+    Private Function Ftp(qUrl As String, Optional qPut As String = Nothing, Optional qMth As String = Nothing) As String
+        Dim oCrd As New NetworkCredential(AppConfig.FtpLogin, AppConfig.FtpPassword)
+        If qMth IsNot Nothing Then
+            Dim oReq = CType(WebRequest.Create(qUrl), FtpWebRequest)
+            oReq.Credentials = oCrd : oReq.Method = qMth
+            oReq.GetResponse().Close()
+            Return ""
+        End If
+        Using oWeb As New WebClient With {.Credentials = oCrd}
+            If qPut Is Nothing Then Return oWeb.DownloadString(qUrl)
+            oWeb.UploadData(qUrl, Text.Encoding.GetEncoding("shift_jis").GetBytes(qPut))
+        End Using
+        Return ""
+    End Function
+
+    ' --- the start ---
+
+    <Test>
+    Public Sub MaintenanceCheckHidesTheLabelWhenTheNoticeIsEmpty()
+        Using oLbl As New Label With {.Visible = True}, oTmr As New System.Windows.Forms.Timer
+            ActionHelpers.CheckMaintenance(oLbl, oTmr)
+            Assert.That(oLbl.Visible, [Is].False)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub UpdateCheckFindsNoNewerVersionAndTheStartGoesOn()
+        Assert.That(FormUtil.b_Upx2(AppConfig.UpdaterUrl, AppConfig.UpdaterFileName, Left(AppConfig.z1AppVer, 8), "", FormUtil.o0Upx2, True), [Is].False)
+    End Sub
+
+    <Test>
+    Public Sub AccessLogUploadAppendsALineForThisPc()
+        Assert.That(CloudSync.bSky_AcsUpl2(AppConfig.z1AppId, 0, ""), [Is].True)
+        Dim qLog = Ftp(AppConfig.z1Ftpkob7EvrLog & AppConfig.z1AppId & "_" & Format(Now, "yyyyMM") & ".log")
+        Assert.That(qLog, Does.Contain(Nbx & vbTab & Environment.MachineName))
+    End Sub
+
+    <Test>
+    Public Sub PostalDictionaryUpdateFetchesTheNamedDictionaryOnce()
+        Ftp(AppConfig.FtpBaseUrl.Replace("kob7/", "upy/zip45.mde"), "dictionary")
+        Ftp(AppConfig.FtpBaseUrl.Replace("kob7/", "upy/zip.upy"), "zip45.mde")
+        Try
+            Assert.That(FormUtil.n_ZipAdrUpd(AppConfig.z1UpyUrl, AppConfig.ZipUpdateFileName, qTmp, 0, ""), [Is].EqualTo(21))
+            Assert.That(File.ReadAllText(qTmp & "zip45.mde"), [Is].EqualTo("dictionary"))
+            Assert.That(FormUtil.n_ZipAdrUpd(AppConfig.z1UpyUrl, AppConfig.ZipUpdateFileName, qTmp, 0, ""), [Is].EqualTo(0))
+        Finally
+            Ftp(AppConfig.FtpBaseUrl.Replace("kob7/", "upy/zip.upy"), "")
+            Ftp(AppConfig.FtpBaseUrl.Replace("kob7/", "upy/zip45.mde"), , WebRequestMethods.Ftp.DeleteFile)
+        End Try
+    End Sub
+
+    ' --- the menu ---
+
+    <Test>
+    Public Sub StartOfTheLedgerAcquiresAFreeGroup()
+        Assert.That(ActionHelpers.TryAcquireGroup(1), [Is].True)
+    End Sub
+
+    <Test>
+    Public Sub AGroupHeldByAnotherPcIsReportedWithThatPcsName()
+        Ftp(Dat & "kob7x001.use", "OTHER-PC" & vbTab & "66-77-88-99-AA-BB" & vbTab & "2026/01/01 10:00:00")
+        Dim qUse As String = ""
+        Assert.That(CloudSync.nSky_UseCnf(Nbx, 1, qUse, 0, ""), [Is].EqualTo(-1))
+        Assert.That(qUse, [Is].EqualTo("OTHER-PC"))
+        Dim nErr As Integer, qErr As String = ""
+        Assert.That(CloudSync.bSky_UseSttEnd(1, Nbx, 1, 0, "", nErr, qErr), [Is].False)
+        Assert.That(qErr, Does.Contain("OTHER-PC"))
+    End Sub
+
+    <Test>
+    Public Sub UseStartHoldsGroupsAndUseEndReleasesAllButTheCurrentOne()
+        Dim qUse As String = ""
+        Assert.That(CloudSync.bSky_UseSttEnd(1, Nbx, 1, 2, "", 0, ""), [Is].True)
+        Assert.That(Ftp(Dat & "kob7x002.use"), Does.StartWith(Environment.MachineName & vbTab))
+        Assert.That(CloudSync.bSky_UseSttEnd(2, Nbx, 1, 0, "", 0, ""), [Is].True)
+        Assert.That(CloudSync.nSky_UseCnf(Nbx, 2, qUse, 0, ""), [Is].EqualTo(1))
+        Assert.That(Ftp(Dat & "kob7x001.use"), Does.StartWith(Environment.MachineName & vbTab))
+    End Sub
+
+    <Test>
+    Public Sub ExclusiveClearRemovesEveryLockAndTheNoticeMailIsAccepted()
+        Ftp(Dat & "kob7x003.use", "OTHER-PC" & vbTab & "66-77-88-99-AA-BB" & vbTab & "2026/01/01 10:00:00")
+        Assert.That(CloudSync.bSky_UseCls(Nbx, "", 0, ""), [Is].True)
+        Assert.That(CloudSync.nSky_UseCnf(Nbx, 3, "", 0, ""), [Is].EqualTo(1))
+        Dim nErr As Integer, qErr As String = ""
+        Assert.That(CloudSync.bSky_MalSnd("排他管理クリアされました。", nErr, qErr), [Is].True, qErr)
+    End Sub
+
+    <Test>
+    Public Sub SharedMessageIsReadFromTheCustomersFolder()
+        Ftp(Dat & "kob7x.mes", "本日は午後から点検です")
+        Dim qMes As String = ""
+        Assert.That(CloudSync.bSky_MesDtx(ActionHelpers.GetFileName("etc", -21), Nbx, qMes, 0, ""), [Is].True)
+        Assert.That(qMes, [Is].EqualTo("本日は午後から点検です"))
+        Ftp(Dat & "kob7x.mes", , WebRequestMethods.Ftp.DeleteFile)
+    End Sub
+
+    <Test>
+    Public Sub SpeedTestTimesATransferBothWays()
+        Dim jUpl As Double, jDwl As Double
+        Assert.That(CloudSync.bSky_Spd(AppConfig.z1AppId, jUpl, jDwl, 0, ""), [Is].True)
+        Assert.That(jUpl > 0 And jDwl > 0, [Is].True)
+    End Sub
+
+    <Test>
+    Public Sub LicenceRegistrationIsRefused()
+        Dim nErr As Integer, qErr As String = ""
+        Assert.That(CloudSync.bSky_Reg(Nbx, "newpass", "user@example.com", nErr, qErr), [Is].False)
+        Assert.That(nErr, [Is].EqualTo(501))
+        Assert.That(qErr, [Is].Not.Empty)
+    End Sub
+
+    ' --- the cloud edition ---
+
+    <Test>
+    Public Sub SkyFileGoesUpAndComesBackIntoTheDataFolder()
+        FormUtil.o0App.nKndPay = 1 : FormUtil.o0App.nKndEdi = 2 : FormUtil.o0App.qFolDatS = qTmp
+        File.WriteAllText(qTmp & "kob7x002.mdb", "group 2")
+        Assert.That(CloudSync.bSky_UseUpl("kob7x002.mdb", 0, ""), [Is].True)
+        File.Delete(qTmp & "kob7x002.mdb")
+        Assert.That(CloudSync.bSky_UseDwl("kob7x002.mdb", 2, 0, ""), [Is].True)
+        Assert.That(File.ReadAllText(qTmp & "kob7x002.mdb"), [Is].EqualTo("group 2"))
+        Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x002.use"), Does.StartWith(Environment.MachineName))
+    End Sub
+
+    <Test>
+    Public Sub AFailedTransferReportsItsErrorNumberAndText()
+        Dim nErr As Integer, qErr As String = ""
+        Assert.That(CloudSync.bSky_DwlFilEch(0, Dat, qTmp, "kob7x999.mdb", nErr, qErr), [Is].False)
+        Assert.That(nErr, [Is].EqualTo(550))
+        Assert.That(qErr, Does.StartWith("550"))
+    End Sub
+
+End Class
