@@ -52,6 +52,18 @@ Public Class CloudTests
         Return ""
     End Function
 
+    ' Closes the message boxes a job shows (a timer ticking in their modal loop)
+    Private Function AutoClose() As System.Windows.Forms.Timer
+        Dim oTmr As New System.Windows.Forms.Timer With {.Interval = 300}
+        AddHandler oTmr.Tick, Sub() Application.OpenForms.Cast(Of Form).ToList().ForEach(Sub(f) f.Close())
+        oTmr.Start()
+        Return oTmr
+    End Function
+
+    Private Sub Run(qSub As String)
+        GetType(AppConfig).GetMethod(qSub, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+    End Sub
+
     ' --- the start ---
 
     <Test>
@@ -60,6 +72,19 @@ Public Class CloudTests
             ActionHelpers.CheckMaintenance(oLbl, oTmr)
             Assert.That(oLbl.Visible, [Is].False)
         End Using
+    End Sub
+
+    <Test, Ignore("until MessageForm lands")>
+    Public Sub MaintenanceCheckShowsTheLabelAndTheNoticeWhileANoticeIsServed()
+        Ftp(AppConfig.FtpBaseUrl & "kob7mnt.dat", "定期メンテナンス中")
+        Try
+            Using oLbl As New Label With {.Visible = False}, oTmr As New System.Windows.Forms.Timer With {.Enabled = True}, oCls = AutoClose()
+                ActionHelpers.CheckMaintenance(oLbl, oTmr)
+                Assert.That(oLbl.Visible And oTmr.Enabled, [Is].True)
+            End Using
+        Finally
+            Ftp(AppConfig.FtpBaseUrl & "kob7mnt.dat", "")
+        End Try
     End Sub
 
     <Test>
@@ -150,6 +175,27 @@ Public Class CloudTests
     End Sub
 
     ' --- the cloud edition ---
+
+    <Test, Ignore("until MessageForm lands")>
+    Public Sub EverEditionHoldsItsGroupWhileInUseAndBacksUpToTheCloudAtTheEnd()
+        Dim oFnc = ActionHelpers.Features, oMax = ActionHelpers.o1Max
+        ActionHelpers.o1Max.GroupLimit = 1
+        With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 1 : .qFolDatE = qTmp : .nGrpNow = 1 : .qCldBak = "" : End With
+        ActionHelpers.Features.CalendarBackup = True
+        File.WriteAllText(qTmp & "kob7x001.mdb", "group 1")
+        Try
+            Run("aZza_EvrFst")
+            Assert.That(Ftp(Dat & "kob7x001.use"), Does.StartWith(Environment.MachineName & vbTab))
+            Using oCls = AutoClose()
+                Run("aZza_EvrEnd")
+            End Using
+            Assert.Throws(Of WebException)(Sub() Ftp(Dat & "kob7x001.use"))
+            Assert.That(Ftp(AppConfig.FtpEvrBackupUrl & Nbx & "/kob7x001.mdb"), [Is].EqualTo("group 1"))
+            Assert.That(FormUtil.b0CldBak And FormUtil.o0App.qCldBak <> "", [Is].True)
+        Finally
+            ActionHelpers.Features = oFnc : ActionHelpers.o1Max = oMax : FormUtil.b0CldBak = False
+        End Try
+    End Sub
 
     <Test>
     Public Sub SkyFileGoesUpAndComesBackIntoTheDataFolder()
