@@ -197,6 +197,26 @@ Public Class CloudTests
         End Try
     End Sub
 
+    <Test, Ignore("until FormUtil.2 and MessageForm land")>
+    Public Sub SkyEditionUploadsItsFilesAtTheEndAndFetchesThemAtTheStart()
+        Dim oMax = ActionHelpers.o1Max, oLcl = AaxRecordLoader.LocalData
+        ActionHelpers.o1Max.GroupLimit = 1
+        AaxRecordLoader.LocalData.CheckSkyMdb = False : AaxRecordLoader.LocalData.CheckSkyTemplate = False
+        With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 2 : .qFolDatS = qTmp : .nGrpNow = 1 : End With
+        File.WriteAllText(qTmp & "kob7x001.mdb", "group 1")
+        Try
+            Using oCls = AutoClose()
+                AppConfig.aZza_SkyEnd()
+                Assert.That(File.Exists(qTmp & "kob7x001.mdx") And Not File.Exists(qTmp & "kob7x001.mdb"), [Is].True)
+                Run("aZza_SkyFst")
+            End Using
+            Assert.That(File.ReadAllText(qTmp & "kob7x001.mdb"), [Is].EqualTo("group 1"))
+            Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x001.use"), Does.StartWith(Environment.MachineName & vbTab))
+        Finally
+            ActionHelpers.o1Max = oMax : AaxRecordLoader.LocalData = oLcl
+        End Try
+    End Sub
+
     <Test>
     Public Sub SkyFileGoesUpAndComesBackIntoTheDataFolder()
         FormUtil.o0App.nKndPay = 1 : FormUtil.o0App.nKndEdi = 2 : FormUtil.o0App.qFolDatS = qTmp
