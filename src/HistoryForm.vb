@@ -4,4 +4,8 @@ Public Class HistoryForm
     Friend WithEvents XssAah1 As New FarPoint.Win.Spread.FpSpread
     Friend WithEvents XssTop1 As New FarPoint.Win.Spread.FpSpread
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
 End Class

@@ -11,4 +11,13 @@ Public Class InspectionSheetForm
     Friend WithEvents XpdClpN As New TextBox
     Friend WithEvents XpdClpC As New TextBox
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    '（備考の編集）
+    Private Sub TxtObo_TextChanged(sender As Object, e As EventArgs) Handles TxtObo1.TextChanged, TxtObo2.TextChanged
+        If FormUtil.b0Evt Then AppConfig.IsChanged = True
+    End Sub
+
 End Class

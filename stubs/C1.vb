@@ -1,10 +1,17 @@
 ' Stand-in for the ComponentOne controls (C1Ribbon items, C1PrintPreviewControl / C1PrintDocument,
 ' C1BarCode), commercial controls that no registry here serves. Only the members the program calls;
 ' see the README.
+' - Ribbon items are plain clickable items (Text, Enabled, Click) of a WinForms MenuStrip: a group is
+'   a drop-down holding its buttons.
+' - The print document prints through System.Drawing.Printing.
+' - The barcode control hands the drawing on to ZXing.Net (NuGet); a code type ZXing lacks throws.
 
 Namespace Global.C1.Win.C1Ribbon
     Public Class RibbonButton
-        Inherits ToolStripButton
+        Inherits ToolStripMenuItem
+        Public Sub New(qTxt As String)
+            MyBase.New(qTxt)
+        End Sub
     End Class
 
     Public Class RibbonComboBox
@@ -12,14 +19,17 @@ Namespace Global.C1.Win.C1Ribbon
     End Class
 
     Public Class RibbonGroup
-        Inherits ToolStripDropDownButton
+        Inherits ToolStripMenuItem
+        Public Sub New(qTxt As String)
+            MyBase.New(qTxt)
+        End Sub
     End Class
 End Namespace
 
 Namespace Global.C1.C1Preview
     Public Class C1PageSettings
         Public Property Landscape As Boolean
-        Public Property PaperKind As System.Drawing.Printing.PaperKind
+        Public Property PaperKind As System.Drawing.Printing.PaperKind = System.Drawing.Printing.PaperKind.A4
     End Class
 
     Public Class PageLayout
@@ -28,8 +38,21 @@ Namespace Global.C1.C1Preview
 
     Public Class C1PrintDocument
         Public Property PageLayout As New PageLayout
+
+        ' Prints on oPrt; with bShwDia the print dialog comes first and its cancel prints nothing.
+        ' The program adds no content of its own, so each page is the empty page of that layout.
         Public Sub Print(oPrt As System.Drawing.Printing.PrinterSettings, bShwDia As Boolean)
-            Throw New NotImplementedException()
+            Using oDoc As New System.Drawing.Printing.PrintDocument
+                oDoc.PrinterSettings = oPrt
+                oDoc.DefaultPageSettings.Landscape = PageLayout.PageSettings.Landscape
+                If bShwDia Then
+                    Using oDia As New PrintDialog
+                        oDia.Document = oDoc
+                        If oDia.ShowDialog() <> DialogResult.OK Then Exit Sub
+                    End Using
+                End If
+                oDoc.Print()
+            End Using
         End Sub
     End Class
 End Namespace
@@ -63,9 +86,36 @@ Namespace Global.C1.Win.BarCode
         Inherits Control
         Public Property CodeType As C1.BarCode.CodeType
         Public Property CheckSumEnabled As Boolean
+
+        ' The bar code of Text drawn by ZXing.Net; Japanese postal has no ZXing writer and throws.
+        ' EAN always carries its check digit; CheckSumEnabled adds the mod-43 character to Code39.
         Public ReadOnly Property Image As Image
             Get
-                Throw New NotImplementedException()
+                Dim qTxt As String = Text
+                Dim oFmt As ZXing.BarcodeFormat
+                Select Case CodeType
+                    Case C1.BarCode.CodeType.EAN_8 : oFmt = ZXing.BarcodeFormat.EAN_8
+                    Case C1.BarCode.CodeType.EAN_13 : oFmt = ZXing.BarcodeFormat.EAN_13
+                    Case C1.BarCode.CodeType.Code39 : oFmt = ZXing.BarcodeFormat.CODE_39
+                    Case C1.BarCode.CodeType.Code_128_A : oFmt = ZXing.BarcodeFormat.CODE_128
+                    Case C1.BarCode.CodeType.Code25intlv : oFmt = ZXing.BarcodeFormat.ITF
+                    Case C1.BarCode.CodeType.Codabar : oFmt = ZXing.BarcodeFormat.CODABAR
+                    Case C1.BarCode.CodeType.QRCode : oFmt = ZXing.BarcodeFormat.QR_CODE
+                    Case Else
+                        Throw New NotSupportedException(CodeType.ToString)
+                End Select
+                Dim oWrt As New ZXing.BarcodeWriter With {.Format = oFmt}
+                oWrt.Options.Height = Math.Max(Height, 50)
+                oWrt.Options.Width = Math.Max(Width, 50)
+                If CheckSumEnabled AndAlso CodeType = C1.BarCode.CodeType.Code39 Then
+                    Const qC39 As String = "0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ-. $/+%"
+                    Dim nSum As Integer = 0
+                    For Each c As Char In qTxt
+                        nSum += Math.Max(qC39.IndexOf(c), 0)
+                    Next
+                    qTxt &= qC39(nSum Mod 43)
+                End If
+                Return oWrt.Write(qTxt)
             End Get
         End Property
     End Class
