@@ -84,6 +84,9 @@ Partial Class MainWindowForm
         aRbn_Add(oGrp, "rdn", "行を下へ", "", "aah")
         aRbn_Add(oGrp, "rln", "最終行の次へ", "", "aah")
         aRbn_Add(oGrp, "sum", "累計を再計算", "", "aah")
+        aRbn_Add(oGrp, "hmc", "選択候補から選ぶ", "", "aah")
+        aRbn_Add(oGrp, "hmr", "選択候補に登録", "", "aah")
+        aRbn_Add(oGrp, "hme", "選択候補を編集", "", "aah")
         RbnRbn1.Items.Add(oGrp)
 
         oGrp = New RibbonGroup("ツール")
@@ -148,8 +151,8 @@ Partial Class MainWindowForm
         End With
         nTop += 26
         Dim nLft As Integer = 8
-        For Each oPar In {New Object() {BtnNav11, "|<", 11}, New Object() {BtnNav12, "<<", 12}, New Object() {BtnNav13, "<", 13},
-                          New Object() {BtnNav21, ">", 21}, New Object() {BtnNav22, ">>", 22}, New Object() {BtnNav23, ">|", 23}}
+        For Each oPar In {New Object() {BtnNav11, "|<", 11}, New Object() {BtnNav12, "≪", 12}, New Object() {BtnNav13, "<", 13},
+                          New Object() {BtnNav21, ">", 21}, New Object() {BtnNav22, "≫", 22}, New Object() {BtnNav23, ">|", 23}}
             With CType(oPar(0), Button)
                 .Text = oPar(1) : .Tag = oPar(2)
                 .SetBounds(nLft, nTop, 25, 26)

@@ -90,14 +90,21 @@ Public Class MainWindowForm
         ActionHelpers.aZzc_AasFixCol(AppForms.o1FrmAas1.XssAas1)
         CboFix1.SelectedIndex = Math.Min(Math.Max(AaxRecordLoader.IniData.nAasFixColS, 0), CboFix1.Items.Count - 1)
 
-        ' 一覧・基本入力・履歴入力の項目設定（一覧の読込を含む）
+        ' 一覧・基本入力・履歴入力の項目設定（一覧の読込を含む）と、基本入力のボタン・項目紐付け
+        AppForms.o1FrmAab1.aAab_Btn()
         ActionHelpers.FormatHeaders(0)
         If AppConfig.FlowState = "abt" Then Exit Sub
+        ActionHelpers.aZzc_LnkSet()
 
         aAaa_Aaa("aas")
         ActionHelpers.aZzc_NavDsp()
         FormUtil.b0Evt = True
 
+    End Sub
+
+    Private Sub MainWindowForm_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        ' F3：次を検索
+        If e.KeyCode = Keys.F3 AndAlso oRbnBtnD("fnx").Enabled Then e.Handled = True : aAaa_Cmd("fnx")
     End Sub
 
     Private Sub MainWindowForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
@@ -149,6 +156,11 @@ Public Class MainWindowForm
         Next
         ActionHelpers.SetRibbonEnabled("zip", RbnZip1, Nothing, Nothing, AppConfig.AaaKind = "aab")
         CboFix1.Enabled = AppConfig.AaaKind = "aas"
+    End Sub
+
+    ' 画面上のボタンからリボンのコマンドを押す（使えないときは何もしない）
+    Public Sub aRbn_Clk(qKey As String)
+        If oRbnBtnD(qKey).Enabled AndAlso (qKey.StartsWith("z") = False OrElse RbnZip1.Enabled) Then aAaa_Cmd(qKey)
     End Sub
 
     Private Sub Rbn_Click(sender As Object, e As EventArgs)
@@ -258,6 +270,14 @@ Public Class MainWindowForm
             Case "rdn" : ActionHelpers.aZzc_AahRowMve(2)
             Case "rln" : ActionHelpers.aZzc_AahRowLN()
             Case "sum" : ActionHelpers.aZzc_AahSum()
+            Case "hmc", "hmr", "hme"
+                ' 履歴の文字列（3-6列）の選択候補：1 選ぶ 2 登録 3 編集
+                With AppForms.o1FrmAah1.XssAah1.ActiveSheet
+                    If .ActiveColumnIndex + 1 >= 3 AndAlso .ActiveColumnIndex + 1 <= 6 Then
+                        ActionHelpers.HandleSpreadCell(AppForms.o1FrmAah1.XssAah1, "cre".IndexOf(qKey(2)) + 1,
+                                                       .ActiveColumnIndex + 1, .ActiveRowIndex + 1)
+                    End If
+                End With
 
             '■ツール・ヘルプ
             Case "tmp" : ActionHelpers.ClearLocalData()
