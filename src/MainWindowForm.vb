@@ -222,10 +222,7 @@ Public Class MainWindowForm
             Case "fnd" : ActionHelpers.FindText(True)
             Case "fnx" : ActionHelpers.FindText(False)
             Case "ipf" : ActionHelpers.ChooseQuickSearchColumns(True)
-            Case "sch"
-                Using oFrm As New ConditionSearchForm
-                    oFrm.ShowDialog(Me)
-                End Using
+            Case "sch" : AppForms.aZzb_Aaa("sch1")
             Case "flt"
                 ActionHelpers.ClearFilter(True, "条件検索で絞り込み中です。", True)
 
