@@ -10,6 +10,21 @@ Public Class CustomerListForm
 
     Public Sub New()
         InitializeComponent()
+        ' 一覧の表（グリッド部品が中に持つ表）の利用者操作
+        For Each oDgv In XssAas1.Controls.OfType(Of DataGridView)()
+            AddHandler oDgv.CellDoubleClick, AddressOf XssAas1_CellDoubleClick
+            AddHandler oDgv.CurrentCellChanged, AddressOf XssAas1_CurrentCellChanged
+        Next
+    End Sub
+
+    '（行のダブルクリック：その顧客の基本入力を開く）
+    Private Sub XssAas1_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs)
+        If e.RowIndex >= 0 Then AppForms.o1FrmAaa1.aAaa_Aaa("aab")
+    End Sub
+
+    '（選択行の移動：ナビゲート表示）
+    Private Sub XssAas1_CurrentCellChanged(sender As Object, e As EventArgs)
+        If FormUtil.b0Evt AndAlso AppForms.o1FrmAaa1 IsNot Nothing Then ActionHelpers.aZzc_NavDsp()
     End Sub
 
     '（一発検索：Enter）

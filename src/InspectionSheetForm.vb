@@ -13,6 +13,23 @@ Public Class InspectionSheetForm
 
     Public Sub New()
         InitializeComponent()
+        For Each oDgv In XssAab1.Controls.OfType(Of DataGridView)()
+            AddHandler oDgv.CellValuePushed, AddressOf XssAab1_Edited
+        Next
+    End Sub
+
+    '（利用者の入力：変更あり。年齢・年数の日付とチェック数は表示し直す）
+    Private Sub XssAab1_Edited(sender As Object, e As DataGridViewCellValueEventArgs)
+        If Not FormUtil.b0Evt Then Exit Sub
+        AppConfig.IsChanged = True
+        If e.ColumnIndex + 1 = z1ColAabDat2 Then
+            Select Case e.RowIndex + 1
+                Case AaxRecordLoader.Header.nHedAge, AaxRecordLoader.Header.nHedYearS
+                    ActionHelpers.aZzc_AgeYearS()
+                Case z1RowAabChk1 To z1RowAabChk2
+                    ActionHelpers.CheckAabRows(0)
+            End Select
+        End If
     End Sub
 
     ' 操作ボタン（XssAab2 の行）と、項目紐付け解除・選択候補のボタン（XssAab1 の列）を置く
