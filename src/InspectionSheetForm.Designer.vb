@@ -15,7 +15,8 @@ Partial Class InspectionSheetForm
         With XssAab2
             .Name = "XssAab2"
             .Dock = DockStyle.Right
-            .Width = 190
+            .Width = 230
+            .ActiveSheet.Columns(0).Width = 170
             ' 1:写真 2-4:写真設定・消去・表示 5:年齢 6:年数 7-10:郵便番号住所 11-13:メール・ブラウザ
             ' 14:更新日 15:メモ 16:拡張 17:画像 18:PDF 19:地図 20:バーコード 21:チェック数
             .ActiveSheet.ColumnCount = 1

@@ -43,9 +43,12 @@ Public Class MainWindowForm
         Dim oFrm As Form
         Dim qTtl As String
 
-        ' 一覧へ戻るときは、編集中の顧客を保存するか聞く（取消なら今の画面のまま）
+        Dim bRld As Boolean = False
+
+        ' 一覧へ戻るときは、編集中の顧客を保存するか聞き（取消なら今の画面のまま）、一覧を読み直す
         If qKnd = "aas" AndAlso qOld <> "aas" AndAlso qOld <> "" Then
             If Not ActionHelpers.ConfirmSaveChanges() Then Exit Sub
+            bRld = True
         End If
 
         Select Case qKnd
@@ -69,6 +72,9 @@ Public Class MainWindowForm
         ' 一覧から入るときは一覧の選択行の顧客を読み込む（失敗すれば LoadAaxToTop が一覧へ戻す）
         If qKnd <> "aas" AndAlso (qOld = "aas" OrElse qOld = "") Then
             ActionHelpers.LoadAaxToTop(True)
+        ElseIf bRld Then
+            ' 保存した内容を一覧に出す（選択は表示中の ID の行）
+            If Not ActionHelpers.LoadAasSheet(0, 0, 0, True) Then AppConfig.FlowState = "abt" : Me.Close()
         End If
 
     End Sub
@@ -89,6 +95,10 @@ Public Class MainWindowForm
         ActionHelpers.ChooseQuickSearchColumns(False)
         ActionHelpers.aZzc_AasFixCol(AppForms.o1FrmAas1.XssAas1)
         CboFix1.SelectedIndex = Math.Min(Math.Max(AaxRecordLoader.IniData.nAasFixColS, 0), CboFix1.Items.Count - 1)
+
+        ' 基本入力・履歴入力の列幅（一覧の列幅は LoadAasSheet が合わせる）
+        SpreadReader.aXss_ColWidFil(AppForms.o1FrmAab1.XssAab1, 1, z1ColAabLnx2, AaxRecordLoader.LocalData.ClipboardAabWidth)
+        SpreadReader.aXss_ColWidFil(AppForms.o1FrmAah1.XssAah1, 1, z1ColAahSum, AaxRecordLoader.LocalData.ClipboardAahWidth)
 
         ' 一覧・基本入力・履歴入力の項目設定（一覧の読込を含む）と、基本入力のボタン・項目紐付け
         AppForms.o1FrmAab1.aAab_Btn()
