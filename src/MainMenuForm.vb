@@ -538,7 +538,7 @@ ExitSub:
 
             If bZzc_FolTmp1(Me, nErrNum, qErrMsg) = False Then GoTo ExitSub
 
-            qOptArg = o0App.qFolTmp & " kob7pwd"
+            qOptArg = o0App.qFolTmp.TrimEnd("\"c) & " kob7pwd"
             With Process.Start(q_AppPth(True) & "dbx1.exe", qOptArg)
                 .WaitForExit()
                 .Dispose()
