@@ -5,6 +5,20 @@ Imports FarPoint.Win.Spread
 <TestFixture>
 Public Class GridTests
 
+    ''' <summary>開いた MessageForm に「はい」「ＯＫ」で答え続ける（テストの間だけ）</summary>
+    Private Shared Function oAutoYes() As Timer
+        Dim oTmr As New Timer With {.Interval = 100}
+        AddHandler oTmr.Tick,
+            Sub()
+                For Each oFrm In Application.OpenForms.OfType(Of MessageForm).ToList
+                    Dim oBtn = oFrm.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.StartsWith("はい") OrElse b.Text.StartsWith("ＯＫ"))
+                    If oBtn IsNot Nothing AndAlso oFrm.Visible Then oBtn.PerformClick()
+                Next
+            End Sub
+        oTmr.Start()
+        Return oTmr
+    End Function
+
     Private Shared Function oOpenSearch() As ConditionSearchForm
         ActionHelpers.ResetSearchState()
         Dim oFrm As New ConditionSearchForm
@@ -46,6 +60,28 @@ Public Class GridTests
         Finally
             oFrm.Close()
             ActionHelpers.ResetSearchState()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub ConditionSearchPatternSaveAndLoadRoundTripsTheGrid()
+        Dim oFrm = oOpenSearch()
+        Dim oTmr = oAutoYes()
+        Dim qPth = FormUtil.q_AppPth(True) & FormUtil.q_FilNmePtn(1)
+        Try
+            aSetRow(oFrm, 2, "2" & vbTab & "山田" & vbTab & vbTab & "101")
+            SpreadReader.aXss_SetClp(oFrm.ResultSpread, 2, 2, 4, 2, "氏名" & vbTab & vbTab & "山田 を含む", False, True)
+            Dim qClp = SpreadReader.qXss_GetClp(oFrm.ResultSpread, 1, 1, 9, 16, False)
+            oFrm.BtnReg1.PerformClick()
+            SpreadReader.aXss_Cls(oFrm.ResultSpread, 1, 1, 9, 16, True)
+            Assert.That(SpreadReader.qXss_GetTxt(oFrm.ResultSpread, 4, 2), [Is].EqualTo(""))
+            oFrm.BtnCll1.PerformClick()
+            Assert.That(SpreadReader.qXss_GetClp(oFrm.ResultSpread, 1, 1, 9, 16, False), [Is].EqualTo(qClp))
+            Assert.That(SpreadReader.qXss_GetTxt(oFrm.ResultSpread, 4, 2), [Is].EqualTo("山田 を含む"))
+        Finally
+            oTmr.Dispose()
+            oFrm.Close()
+            IO.File.Delete(qPth.Replace("\"c, IO.Path.DirectorySeparatorChar))
         End Try
     End Sub
 
