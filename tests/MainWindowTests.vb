@@ -1,0 +1,358 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Mono.Data.Sqlite
+
+' The list screen's jobs on the main window as the program makes it (New MainWindowForm, shown: its
+' Shown formats the grids and loads the list), each through ActionHelpers' own entry point, on a data
+' folder made from the template (src/bin/.../tpl), in the free edition the start sets up
+' (AppConfig's aZza_Ini then aZza_Set with nKndPay 0).
+<TestFixture>
+Public Class MainWindowTests
+
+    Private Shared ReadOnly qTpl As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl")) & "/"
+    Private qFol As String
+    Private oApp As FormUtil.AppStr
+    Private oMax As ActionHelpers.MaxStr
+    Private oFnc As ActionHelpers.FncStr
+    Private oGrpA As FormUtil.GrpStr()
+    Private oSksA As CloudSync.SksStr()
+    Private ReadOnly oTmrL As New List(Of Timer)
+
+    <SetUp>
+    Public Sub MakeDataFolder()
+        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oFnc = ActionHelpers.Features : oGrpA = FormUtil.o0GrpA : oSksA = CloudSync.o0SksA
+        qFol = Path.Combine(Path.GetTempPath(), "kob7w-" & Guid.NewGuid().ToString("N")) & "/"
+        Directory.CreateDirectory(qFol & "tmp")
+        For Each f In Directory.GetFiles(qTpl)
+            File.Copy(f, qFol & Path.GetFileName(f))
+        Next
+        GetType(AppConfig).GetMethod("aZza_Ini", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+        With FormUtil.o0App
+            .nKndPay = 0 : .qEdi = "" : .nKndEdi = 1 : .qFolDatF = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
+        End With
+        AppConfig.aZza_Set()
+        AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
+        ' The cloud module as AppConfig.Main configures it (the exclusive-use files of every edition)
+        CloudSync.aSky_SetBas(AppConfig.FtpBaseUrl, AppConfig.FtpEvrAcoUrl, AppConfig.z1Ftpkob7EvrLog, AppConfig.FtpSkyAcoUrl, AppConfig.z1Ftpkob7SkyLog, AppConfig.FtpLogin, AppConfig.FtpPassword,
+                              AppConfig.z1UrlKob7Rot, AppConfig.z1UrlKob7EvrAco, AppConfig.z1UrlKob7SkyAco, AppConfig.HeaderFileName, qFol)
+        CloudSync.aSky_SetApp(False, AppConfig.HeaderFileName, 30, 1, AppConfig.z1AppNme, AppConfig.z1AppVer, AppConfig.DatabasePassword,
+                              Environment.MachineName, "00-11-22-33-44-55", 1, AppConfig.z1AdrFrom, AppConfig.z1NmeFrom, AppConfig.SmtpServer, AppConfig.SmtpPort, AppConfig.CredentialUser, AppConfig.CredentialPassword)
+        ReDim CloudSync.o0SksA(FormUtil.o0App.nSvrS + 1)
+        CloudSync.aSky_SetEch(1, AppConfig.FtpEvrDataUrl, AppConfig.FtpEvrBackupUrl, AppConfig.FtpSkyDataUrl, AppConfig.FtpLogin2, AppConfig.FtpPassword2)
+        AppConfig.FlowState = "" : AppConfig.IsChanged = False
+    End Sub
+
+    <TearDown>
+    Public Sub DropDataFolder()
+        For Each oTmr In oTmrL : oTmr.Stop() : oTmr.Dispose() : Next
+        If AppForms.o1FrmAaa1 IsNot Nothing Then
+            AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
+        End If
+        AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
+        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : CloudSync.o0SksA = oSksA
+        AppConfig.FlowState = "" : AppConfig.AaaKind = "" : AppConfig.IsChanged = False
+        ActionHelpers.ResetSearchState() : ActionHelpers.ResetScheduleState()
+        Directory.Delete(qFol, True)
+    End Sub
+
+    ' Answers the modal windows the code under test opens, in turn: each act runs on the next one shown.
+    Private Sub Answer(ParamArray oActA() As Action(Of Form))
+        Dim nNxt As Integer = 0, nTck As Integer = 0
+        Dim oTmr As New Timer With {.Interval = 40}
+        AddHandler oTmr.Tick, Sub()
+                                  nTck += 1
+                                  If nNxt >= oActA.Length OrElse nTck > 400 Then oTmr.Stop() : Exit Sub
+                                  Dim oFrm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
+                                  If oFrm Is Nothing Then Exit Sub
+                                  nNxt += 1
+                                  oActA(nNxt - 1)(oFrm)
+                              End Sub
+        oTmrL.Add(oTmr)
+        oTmr.Start()
+    End Sub
+
+    ' Sets what oSet sets on the window, then presses its button qBtn.
+    Private Shared Function Press(qBtn As String, Optional oSet As Action(Of Form) = Nothing) As Action(Of Form)
+        Return Sub(f)
+                   If oSet IsNot Nothing Then oSet(f)
+                   CType(f.GetType().GetProperty(qBtn, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), Button).PerformClick()
+               End Sub
+    End Function
+
+    Private Shared ReadOnly Yes As Action(Of Form) = Press("BtnAns1")
+    Private Shared ReadOnly No As Action(Of Form) = Press("BtnAns2")
+    Private Shared ReadOnly Cancel As Action(Of Form) = Sub(f) f.Close()
+
+    Private Function Sql(qSql As String) As Object
+        Using cn As New SqliteConnection("Data Source=" & qFol & "kob7x001.mdb;FailIfMissing=True")
+            cn.Open()
+            Using cm As New SqliteCommand(qSql, cn)
+                Return cm.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    ' Customers "100000000000000n" with their name (text item 8) and phone (text item 12), in the
+    ' list's columns and in the sheet's clip text.
+    Private Sub AddCustomers(ParamArray qNmeA() As String)
+        For n = 1 To qNmeA.Length
+            Dim qNme As String = qNmeA(n - 1), qTel As String = "03-1234-000" & n
+            Sql("INSERT INTO TblAax([qIdz],[qStr08],[qStr12],[qClpStr]) VALUES ('" & (1000000000000000L + n).ToString & "','" & qNme & "','" & qTel &
+                "','" & String.Join(vbCrLf, Enumerable.Range(1, 12).Select(Function(i) If(i = 8, qNme, If(i = 12, qTel, "")))) & "')")
+        Next
+    End Sub
+
+    Private Sub OpenWindow(ParamArray oAnsA() As Action(Of Form))
+        Answer(oAnsA)
+        AppForms.o1FrmAaa1 = New MainWindowForm
+        AppForms.o1FrmAaa1.Show()
+        Application.DoEvents()
+    End Sub
+
+    Private ReadOnly Property List As FarPoint.Win.Spread.SheetView
+        Get
+            Return AppForms.o1FrmAas1.XssAas1.ActiveSheet
+        End Get
+    End Property
+
+    Private Function ListName(nRow As Integer) As String
+        Return SpreadReader.qXss_GetTxt(AppForms.o1FrmAas1.XssAas1, 9, nRow)
+    End Function
+
+    '--- 新規作成・顧客を開く・ナビゲート ---------------------------------------------------------
+
+    <Test>
+    Public Sub NewCustomerOnAnEmptyGroupAndFromTheRibbon()
+        OpenWindow(Yes)
+        Assert.That(List.RowCount, [Is].EqualTo(1))
+        AppForms.o1FrmAaa1.aAaa_Cmd("new")
+        Assert.That(Sql("SELECT COUNT(*) FROM TblAax"), [Is].EqualTo(2))
+        Assert.That(AppConfig.AaaKind, [Is].EqualTo("aab"))
+        Assert.That(AppForms.o1FrmAaa1.LblNav1.Text, [Is].EqualTo("2/2"))
+        Assert.That(AppForms.o1FrmAaa1.LblIdz1.Text, [Is].EqualTo(SpreadReader.qXss_Idz(AppForms.o1FrmAas1.XssAas1, 85, 2)))
+    End Sub
+
+    <Test>
+    Public Sub FreeEditionStopsNewCustomersAtTenRows()
+        AddCustomers("1", "2", "3", "4", "5", "6", "7", "8", "9", "10")
+        OpenWindow()
+        Answer(Yes)
+        Assert.That(ActionHelpers.bZzc_FilNew(), [Is].True)
+        Assert.That(Sql("SELECT COUNT(*) FROM TblAax"), [Is].EqualTo(10))
+        Assert.That(List.RowCount, [Is].EqualTo(10))
+    End Sub
+
+    <Test>
+    Public Sub CustomerOpensFromTheListAndNavigatesWithTheCounter()
+        AddCustomers("Aoki", "Baba", "Chiba")
+        OpenWindow()
+        Assert.That(AppForms.o1FrmAaa1.LblNav1.Text, [Is].EqualTo("1/3"))
+        AppForms.o1FrmAaa1.aAaa_Aaa("aab")
+        Assert.That(SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, 2, 8), [Is].EqualTo("Aoki"))
+        For Each oNav In {New Object() {23, "3/3", "Chiba"}, New Object() {13, "2/3", "Baba"},
+                          New Object() {11, "1/3", "Aoki"}, New Object() {21, "2/3", "Baba"}}
+            ActionHelpers.aZzc_NavMov(oNav(0))
+            Assert.That(AppForms.o1FrmAaa1.LblNav1.Text, [Is].EqualTo(oNav(1)))
+            Assert.That(SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, 2, 8), [Is].EqualTo(oNav(2)))
+        Next
+        Assert.That(AppForms.o1FrmAaa1.LblIdz1.Text, [Is].EqualTo("1000000000000002"))
+    End Sub
+
+    <Test>
+    Public Sub LeavingAChangedCustomerAsksToSaveAndCancelStays()
+        AddCustomers("Aoki")
+        OpenWindow()
+        AppForms.o1FrmAaa1.aAaa_Aaa("aab")
+        SpreadReader.aXss_SetTxt(AppForms.o1FrmAab1.XssAab1, 2, 8, "Abe")
+        AppConfig.IsChanged = True
+        Answer(Press("BtnAns3"))
+        AppForms.o1FrmAaa1.aAaa_Aaa("aas")
+        Assert.That(AppConfig.AaaKind, [Is].EqualTo("aab"))
+        Answer(Yes)
+        AppForms.o1FrmAaa1.aAaa_Aaa("aas")
+        Assert.That(AppConfig.AaaKind, [Is].EqualTo("aas"))
+        Assert.That(Sql("SELECT [qStr08] FROM TblAax"), [Is].EqualTo("Abe"))
+        Assert.That(ListName(1), [Is].EqualTo("Abe"))
+    End Sub
+
+    '--- コピー・移動・削除 -----------------------------------------------------------------------
+
+    <Test>
+    Public Sub CurrentCustomerCopiesMovesAndDeletes()
+        AddCustomers("Aoki", "Baba")
+        OpenWindow()
+        Answer(Yes, Yes)
+        ActionHelpers.CopyCustomerFile()
+        Assert.That(List.RowCount, [Is].EqualTo(3))
+        Assert.That(ListName(3), [Is].EqualTo("Aoki"))
+        SpreadReader.aXss_SelFoc(AppForms.o1FrmAas1.XssAas1, 2, 1)
+        Answer(Yes, Yes)
+        ActionHelpers.MoveCustomerFile()
+        Assert.That({ListName(1), ListName(2), ListName(3)}, [Is].EqualTo({"Baba", "Aoki", "Aoki"}))
+        Answer(Yes, Yes)
+        ActionHelpers.aZzc_FilDel()
+        Assert.That(Sql("SELECT COUNT(*) FROM TblAax"), [Is].EqualTo(2))
+        Assert.That(List.RowCount, [Is].EqualTo(2))
+    End Sub
+
+    <Test>
+    Public Sub SelectedCustomersCopyAndDelete()
+        AddCustomers("Aoki", "Baba", "Chiba")
+        OpenWindow()
+        Answer(Press("BtnOk1", Sub(f) CType(f, RowSelectDialog).BtnAll1.PerformClick()), Yes, Yes)
+        ActionHelpers.CopyCustomerFiles()
+        Assert.That(List.RowCount, [Is].EqualTo(6))
+        Answer(Sub(f)
+                   With CType(f, RowSelectDialog)
+                       For n = 0 To .LstRow1.Items.Count - 1 : .LstRow1.SetItemChecked(n, n < 4) : Next
+                       .BtnOk1.PerformClick()
+                   End With
+               End Sub, Yes, Yes)
+        ActionHelpers.aZzc_FlxDel()
+        Assert.That(Sql("SELECT COUNT(*) FROM TblAax"), [Is].EqualTo(2))
+        Assert.That({ListName(1), ListName(2)}, [Is].EqualTo({"Baba", "Chiba"}))
+    End Sub
+
+    ' Rule: with the confirm-before-delete setting off, the current customer goes without a question.
+    <Test>
+    Public Sub DeleteAsksFirstOnlyWithTheConfirmSetting()
+        AddCustomers("Aoki", "Baba")
+        OpenWindow()
+        AaxRecordLoader.IniData.CheckDialogFinish = False
+        Answer(No)
+        ActionHelpers.aZzc_FilDel()
+        Assert.That(List.RowCount, [Is].EqualTo(2))
+        AaxRecordLoader.IniData.CheckConfirmDelete = False
+        Answer(No)
+        ActionHelpers.aZzc_FilDel()
+        Assert.That(List.RowCount, [Is].EqualTo(1))
+    End Sub
+
+    '--- グループ・検索 --------------------------------------------------------------------------
+
+    <Test>
+    Public Sub GroupChangesAndACancelledChoiceKeepsIt()
+        AddCustomers("Aoki")
+        ActionHelpers.o1Max.GroupLimit = 3
+        OpenWindow()
+        Answer(Cancel)
+        ActionHelpers.ChangeGroup()
+        Assert.That(FormUtil.o0App.nGrpNow, [Is].EqualTo(1))
+        Answer(Press("BtnOk1", Sub(f) CType(f, GroupSelectDialog).LstGrp1.SelectedIndex = 1), Yes)
+        ActionHelpers.ChangeGroup()
+        Assert.That(FormUtil.o0App.nGrpNow, [Is].EqualTo(2))
+        Assert.That(AppForms.o1FrmAaa1.LblGrp1.Text, [Is].EqualTo(FormUtil.o0GrpA(2).qGrp))
+        Assert.That(List.RowCount, [Is].EqualTo(1))
+        Assert.That(ListName(1), [Is].EqualTo(""))
+    End Sub
+
+    <Test>
+    Public Sub FindAndFindNextAndACancelledFind()
+        AddCustomers("Aoki", "Baba", "Chiba")
+        OpenWindow()
+        ActionHelpers.Find.FindText1 = ""
+        Answer(Press("BtnOk1", Sub(f) CType(f, FindDialog).CboFnd1.Text = "ba"))
+        ActionHelpers.FindText(True)
+        Assert.That(AppForms.o1FrmAaa1.LblNav1.Text, [Is].EqualTo("2/3"))
+        ActionHelpers.FindText(False)
+        Assert.That(AppForms.o1FrmAaa1.LblNav1.Text, [Is].EqualTo("3/3"))
+        Answer(Cancel)
+        ActionHelpers.FindText(True)
+        Assert.That(List.ActiveRowIndex, [Is].EqualTo(2))
+    End Sub
+
+    <Test>
+    Public Sub QuickSearchOnItsChosenColumn()
+        AddCustomers("Aoki", "Baba", "Chiba")
+        OpenWindow()
+        Answer(Cancel)
+        ActionHelpers.ChooseQuickSearchColumns(True)
+        Assert.That(AaxRecordLoader.LocalData.ImportHeader, [Is].EqualTo(12))
+        Answer(Press("BtnOk1", Sub(f) CType(f, ItemSelectDialog).LstSel1.SelectedIndex = 7))
+        ActionHelpers.ChooseQuickSearchColumns(True)
+        Assert.That(AaxRecordLoader.LocalData.ImportHeader, [Is].EqualTo(8))
+        Assert.That(AppForms.o1FrmAas1.LblIpf1.Text, [Is].EqualTo("名前1"))
+        AppForms.o1FrmAas1.TxtIpf1.Text = "Chi"
+        ActionHelpers.QuickFind()
+        Assert.That(List.ActiveRowIndex, [Is].EqualTo(2))
+    End Sub
+
+    <Test>
+    Public Sub BarcodeFindsItsCustomer()
+        AddCustomers("Aoki", "Baba", "Chiba")
+        OpenWindow()
+        AaxRecordLoader.Header.HeaderBarcode = 12
+        AaxRecordLoader.IniData.ComboBarcodeEdit = 1
+        AaxRecordLoader.IniData.CheckBarcodeAab = False
+        AppForms.o1FrmAas1.TxtBcd1.Text = "03-1234-0002X"
+        ActionHelpers.FindBarcodeRow()
+        Assert.That(List.ActiveRowIndex, [Is].EqualTo(1))
+        Assert.That(AppForms.o1FrmAas1.TxtBcd1.Text, [Is].EqualTo("03-1234-0002"))
+    End Sub
+
+    <Test>
+    Public Sub ConditionSearchFiltersTheListUntilCleared()
+        AddCustomers("Aoki", "Baba", "Chiba")
+        OpenWindow()
+        ActionHelpers.SearchData.Sql = " WHERE [qStr08] LIKE '%i%'"
+        ActionHelpers.RunSearch()
+        Assert.That(List.RowCount, [Is].EqualTo(2))
+        Assert.That(AppForms.o1FrmAas1.LblFlt1.Text, [Is].EqualTo("条件検索実行中"))
+        Assert.That(AppForms.o1FrmAas1.BtnFlt1.Enabled, [Is].True)
+        Answer(Yes)
+        AppForms.o1FrmAaa1.aAaa_Cmd("flt")
+        Assert.That(List.RowCount, [Is].EqualTo(3))
+        Assert.That(AppForms.o1FrmAas1.BtnFlt1.Enabled, [Is].False)
+    End Sub
+
+    '--- 列固定・印刷・電話番号・入出力 -----------------------------------------------------------------
+
+    <Test>
+    Public Sub FreezeColumnsFromTheRibbon()
+        AddCustomers("Aoki")
+        OpenWindow()
+        AppForms.o1FrmAaa1.CboFix1.SelectedIndex = 3
+        Assert.That(AaxRecordLoader.IniData.nAasFixColS, [Is].EqualTo(3))
+        Assert.That(List.FrozenColumnCount, [Is].EqualTo(4))
+    End Sub
+
+    <Test>
+    Public Sub PrintPreviewOfARowRange()
+        AddCustomers("Aoki", "Baba", "Chiba")
+        OpenWindow()
+        ActionHelpers.ResetPrintState()
+        PrintHelpers.o1PrnT.nStt = 2
+        Answer(Cancel)
+        ActionHelpers.PrintRowRange()
+        Assert.That(List.PrintInfo.RowStart, [Is].EqualTo(1))
+        Assert.That(List.PrintInfo.RowEnd, [Is].EqualTo(2))
+    End Sub
+
+    <Test>
+    Public Sub PhoneNumbersBecomeDigitsWhereTheEditionAllowsIt()
+        AddCustomers("Aoki")
+        OpenWindow()
+        Assert.That(AppForms.o1FrmAaa1.RbnRbn1.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(g) g.DropDownItems.OfType(Of ToolStripItem)()).
+                    First(Function(b) CStr(b.Tag) = "tln").Enabled, [Is].False)
+        AaxRecordLoader.Header.HeaderPhone = 12
+        Answer(Yes, Yes)
+        ActionHelpers.ConvertPhoneToNumbers()
+        Assert.That(Sql("SELECT [qStr12] FROM TblAax"), [Is].EqualTo("0312340001"))
+    End Sub
+
+    <Test>
+    Public Sub ListRowsExportAndImportAsShiftJisText()
+        AddCustomers("青木", "馬場")
+        OpenWindow()
+        Dim qFil As String = qFol & "aas.txt"
+        Dim oDio As Action(Of Form) = Press("BtnOk1", Sub(f) CType(f, TransferDialog).TxtFil1.Text = qFil)
+        Answer(oDio, Yes)
+        ActionHelpers.RunImportExport(12)
+        Assert.That(File.ReadAllText(qFil, Text.Encoding.GetEncoding("shift_jis")), Does.Contain("青木").And.Contain("馬場"))
+        Answer(oDio, Yes)
+        ActionHelpers.RunImportExport(11)
+        Assert.That(Sql("SELECT COUNT(*) FROM TblAax WHERE [qStr08]='馬場'"), [Is].EqualTo(2))
+        Assert.That(List.RowCount, [Is].EqualTo(4))
+    End Sub
+
+End Class
