@@ -105,6 +105,11 @@ Public Class MainWindowForm
         ActionHelpers.FormatHeaders(0)
         If AppConfig.FlowState = "abt" Then Exit Sub
         ActionHelpers.aZzc_LnkSet()
+        ' 履歴入力の上の一行（一覧の文字 1-36 列の写し）の見出しも一覧と同じに
+        For nCol As Integer = 1 To 36
+            AppForms.o1FrmAah1.XssTop1.ActiveSheet.ColumnHeader.Cells(0, nCol - 1).Text =
+                AppForms.o1FrmAas1.XssAas1.ActiveSheet.ColumnHeader.Cells(0, nCol).Text
+        Next
 
         aAaa_Aaa("aas")
         ActionHelpers.aZzc_NavDsp()
