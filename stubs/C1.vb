@@ -105,6 +105,8 @@ Namespace Global.C1.Win.BarCode
                         Throw New NotSupportedException(CodeType.ToString)
                 End Select
                 Dim oWrt As New ZXing.BarcodeWriter With {.Format = oFmt}
+                ' QR carries Japanese text as UTF-8 (ZXing's default character set has no kana/kanji)
+                If oFmt = ZXing.BarcodeFormat.QR_CODE Then oWrt.Options = New ZXing.QrCode.QrCodeEncodingOptions With {.CharacterSet = "UTF-8"}
                 oWrt.Options.Height = Math.Max(Height, 50)
                 oWrt.Options.Width = Math.Max(Width, 50)
                 If CheckSumEnabled AndAlso CodeType = C1.BarCode.CodeType.Code39 Then

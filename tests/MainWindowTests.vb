@@ -305,6 +305,20 @@ Public Class MainWindowTests
         Assert.That(AppForms.o1FrmAas1.BtnFlt1.Enabled, [Is].False)
     End Sub
 
+    <Test>
+    Public Sub BarcodeImageOfEachKindAndNoneForJapanesePostal()
+        AddCustomers("Aoki")
+        OpenWindow()
+        Dim bOk As Boolean
+        For Each oKnd In {New Object() {2, "4901234567894"}, New Object() {3, "ABC-123"}, New Object() {7, "顧客 1"}}
+            bOk = False
+            Assert.That(ActionHelpers.oZzc_BcdImg(oKnd(0), oKnd(1), bOk), [Is].Not.Null)
+            Assert.That(bOk, [Is].True)
+        Next
+        Assert.That(ActionHelpers.oZzc_BcdImg(8, "1000001", bOk), [Is].Null)
+        Assert.That(bOk, [Is].False)
+    End Sub
+
     '--- 列固定・印刷・電話番号・入出力 -----------------------------------------------------------------
 
     <Test>
