@@ -47,6 +47,7 @@ Public Class MenuDataTests
     ' in qMsgA.
     Private Sub Answer(ParamArray qAnsA() As String)
         oAnsQ = New Queue(Of String)(qAnsA) : qMsgA = New List(Of String)
+        If oTmr IsNot Nothing Then oTmr.Dispose()
         oTmr = New Timer With {.Interval = 100}
         AddHandler oTmr.Tick, AddressOf AnswerOpenDialog
         oTmr.Start()
@@ -106,7 +107,6 @@ Public Class MenuDataTests
             Using oCmd As New SqliteCommand(qSql, oCon) : Return oCmd.ExecuteScalar() : End Using
         End Using
     End Function
-
 
     '--- バックアップ・リストア ----------------------------------------------------------------------
 
