@@ -11,10 +11,11 @@ Public Class DataTests
     Private oApp As FormUtil.AppStr
     Private oMax As ActionHelpers.MaxStr
     Private oGrpA As FormUtil.GrpStr()
+    Private oFnc As ActionHelpers.FncStr
 
     <SetUp>
     Public Sub MakeDataFolder()
-        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oGrpA = FormUtil.o0GrpA
+        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oGrpA = FormUtil.o0GrpA : oFnc = ActionHelpers.Features
         ReDim FormUtil.o0GrpA(1000)
         qFol = Path.Combine(Path.GetTempPath(), "kob7x-" & Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(qFol & "tmp")
@@ -30,11 +31,27 @@ Public Class DataTests
 
     <TearDown>
     Public Sub DropDataFolder()
-        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : FormUtil.o0GrpA = oGrpA
+        CloseWindow()
+        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : FormUtil.o0GrpA = oGrpA : ActionHelpers.Features = oFnc
+        If oTmr IsNot Nothing Then oTmr.Dispose() : oTmr = Nothing
         Directory.Delete(qFol, True)
     End Sub
 
     ' Runs SQL on a data file of the folder and returns the first value.
+    ' Answers every message box the job shows with button nBtn (1 OK/retry, 2 cancel) and keeps their texts.
+    Private oTmr As Timer
+    Private qMsgA As New List(Of String)
+    Private Sub Answer(nBtn As Integer)
+        oTmr = New Timer With {.Interval = 50}
+        AddHandler oTmr.Tick, Sub()
+                                  For Each m In Application.OpenForms.OfType(Of MessageForm).Where(Function(f) f.Visible).ToList()
+                                      qMsgA.Add(m.LblMsg1.Text)
+                                      If nBtn = 1 Then m.BtnAns1.PerformClick() Else m.BtnAns2.PerformClick()
+                                  Next
+                              End Sub
+        oTmr.Start()
+    End Sub
+
     Private Function Sql(qFil As String, qSql As String) As Object
         Using cn As New SqliteConnection("Data Source=" & qFol & qFil & ";FailIfMissing=True")
             cn.Open()
@@ -45,7 +62,9 @@ Public Class DataTests
     End Function
 
     Private Sub AddCustomer(nGrp As Integer, qIdz As String, qName As String, Optional qTel As String = "")
-        Sql("kob7x" & nGrp.ToString("000") & ".mdb", "INSERT INTO TblAax([qIdz],[qStr08],[qStr12]) VALUES ('" & qIdz & "','" & qName & "','" & qTel & "')")
+        ' The sheet shows a record from its clip text, qStr01..36 joined by line breaks.
+        Dim qClp As String = String.Join(vbCrLf, Enumerable.Range(1, 12).Select(Function(n) If(n = 8, qName, If(n = 12, qTel, ""))))
+        Sql("kob7x" & nGrp.ToString("000") & ".mdb", "INSERT INTO TblAax([qIdz],[qStr08],[qStr12],[qClpStr]) VALUES ('" & qIdz & "','" & qName & "','" & qTel & "','" & qClp & "')")
     End Sub
 
     '--- 設定（kob7x000.mdb）・ローカル -------------------------------------------------------------
@@ -92,7 +111,7 @@ Public Class DataTests
         Assert.That(AaxRecordLoader.MasterData.Clipboard, [Is].EqualTo("東京" & vbCrLf & "大阪"))
     End Sub
 
-    <Test, Ignore("waits for FormUtil.2 / MessageForm")>
+    <Test>
     Public Sub LocalSettingsSaveAndLoadBack()
         Dim qLcl As String = FormUtil.q_AppPth(True) & "kob7x.lcl"
         Try
@@ -110,7 +129,7 @@ Public Class DataTests
 
     '--- グループ ----------------------------------------------------------------------------------
 
-    <Test, Ignore("waits for FormUtil.2 / MessageForm")>
+    <Test>
     Public Sub GroupsAreCountedAndSaved()
         AddCustomer(2, "1000000000000001", "山田")
         AddCustomer(2, "1000000000000002", "佐藤")
@@ -122,9 +141,10 @@ Public Class DataTests
         Assert.That(File.ReadAllLines(qFol & "kob7x.grp", Text.Encoding.GetEncoding("shift_jis"))(1), Does.EndWith(vbTab & "2" & vbTab))
     End Sub
 
-    <Test, Ignore("waits for FormUtil.2 / MessageForm")>
+    <Test>
     Public Sub AMissingGroupFileFailsAndIsNotCreated()
         File.Delete(qFol & "kob7x003.mdb")
+        Answer(2)
         Assert.That(AaxRecordLoader.ProcessData("aas", 3, Nothing, 0, ""), [Is].False)
         Assert.That(AaxRecordLoader.ProcessData("grj", 0, Nothing, 0, ""), [Is].False)
         Assert.That(File.Exists(qFol & "kob7x003.mdb"), [Is].False)
@@ -145,7 +165,7 @@ Public Class DataTests
 
     '--- 検索パターン --------------------------------------------------------------------------------
 
-    <Test, Ignore("waits for FormUtil.2 / MessageForm")>
+    <Test>
     Public Sub SearchPatternSavesAndLoads()
         Dim qPtn As String = FormUtil.q_AppPth(True) & FormUtil.q_FilNmePtn(1)
         Try
@@ -173,6 +193,131 @@ Public Class DataTests
         Assert.That(Sql("tmp/kob7x000.mdb", "SELECT COUNT(*) FROM TblMas WHERE [nKnd]=1002 AND [qClp]<>''"), [Is].EqualTo(0))
     End Sub
 
+    '--- 一覧・顧客票の仕事（メイン画面を プログラムと同じく開き、その表で）-------------------------------
+
+    Private Sub OpenWindow()
+        GetType(AppConfig).GetMethod("aZza_Ini", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
+        With FormUtil.o0App
+            .nKndPay = 0 : .nKndEdi = 1 : .qFolDatF = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
+        End With
+        AppConfig.aZza_Set()
+        ActionHelpers.o1Max.nAasRowS = 100
+        AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
+        AppForms.o1FrmAaa1 = New MainWindowForm
+        AppForms.o1FrmAaa1.Show()
+        Application.DoEvents()
+    End Sub
+
+    Private Sub CloseWindow()
+        If AppForms.o1FrmAaa1 Is Nothing Then Exit Sub
+        AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
+        AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
+        AppConfig.FlowState = "" : AppConfig.IsChanged = False
+    End Sub
+
+    Private ReadOnly Property Aas As FarPoint.Win.Spread.FpSpread
+        Get
+            Return AppForms.o1FrmAas1.XssAas1
+        End Get
+    End Property
+
+    <Test>
+    Public Sub ListRecordAndChangedRowsLoadAndSave()
+        AddCustomer(1, "1000000000000001", "青木", "03-1111") : AddCustomer(1, "1000000000000002", "馬場")
+        OpenWindow()
+        Assert.That(AaxRecordLoader.LoadFile("aas"), [Is].True)
+        Assert.That(SpreadReader.qXss_GetTxt(Aas, 9, 2), [Is].EqualTo("馬場"))
+        SpreadReader.aXss_SelFoc(Aas, 2, 2)
+        Assert.That(AaxRecordLoader.LoadFile("aax"), [Is].True)
+        Assert.That(SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, 2, 8), [Is].EqualTo("馬場"))
+        SpreadReader.aXss_SetTxt(AppForms.o1FrmAab1.XssAab1, 2, 8, "馬場'2")
+        Assert.That(AaxRecordLoader.SaveFile("aax", AaxRecordLoader.Header), [Is].True)
+        Assert.That(Sql("kob7x001.mdb", "SELECT [qStr08] FROM TblAax WHERE [qIdz]='1000000000000002'"), [Is].EqualTo("馬場'2"))
+        SpreadReader.aXss_SetTxt(Aas, 9, 1, "青木2")
+        Aas.ActiveSheet.SetValue(0, 85, True)
+        Assert.That(AaxRecordLoader.SaveFile("chg", AaxRecordLoader.Header, False, Aas), [Is].True)
+        Assert.That(Sql("kob7x001.mdb", "SELECT [qStr08] || [qStr12] FROM TblAax WHERE [qIdz]='1000000000000001'"), [Is].EqualTo("青木203-1111"))
+    End Sub
+
+    <Test>
+    Public Sub RecordsCopyMoveAndDeleteWithinAndAcrossGroups()
+        AddCustomer(1, "1000000000000001", "青木") : AddCustomer(1, "1000000000000002", "馬場")
+        AddCustomer(2, "1000000000000009", "千葉")
+        OpenWindow()
+        Assert.That(AaxRecordLoader.ProcessFile("cpy", 1, 1, 1, {"", "1000000000000001"}, {0, 1}), [Is].True)
+        Assert.That(Aas.ActiveSheet.RowCount, [Is].EqualTo(3))
+        Assert.That(Sql("kob7x001.mdb", "SELECT COUNT(*) FROM TblAax WHERE [qStr08]='青木'"), [Is].EqualTo(2))
+        Assert.That(AaxRecordLoader.ProcessFile("mve", 1, 2, 1, {"", "1000000000000002"}, {0, 2}), [Is].True)
+        Assert.That(Sql("kob7x002.mdb", "SELECT group_concat([qIdz] || [qStr08]) FROM TblAax"), [Is].EqualTo("1000000000000009千葉,1000000000000011馬場"))
+        Assert.That(Sql("kob7x001.mdb", "SELECT COUNT(*) FROM TblAax WHERE [qStr08]='馬場'"), [Is].EqualTo(0))
+        Assert.That(AaxRecordLoader.ProcessFile("del", 1, 1, 1, {"", "1000000000000001"}, {0, 1}), [Is].True)
+        Assert.That(Sql("kob7x001.mdb", "SELECT COUNT(*) FROM TblAax"), [Is].EqualTo(1))
+        Assert.That(Aas.ActiveSheet.RowCount, [Is].EqualTo(1))
+    End Sub
+
+    <Test>
+    Public Sub ImportStopsAtTheGroupRowLimitAndPhonesBecomeDigits()
+        AddCustomer(1, "1000000000000001", "青木", "03-1111")
+        OpenWindow()
+        ActionHelpers.o1Max.nAasRowS = 2
+        Dim qClp As String = String.Join(vbTab, Enumerable.Range(1, 8).Select(Function(n) If(n = 8, "馬場", ""))) & vbTab & "" & vbTab & "" & vbTab & "" & vbTab & "０６－２２２２" & vbCrLf & "千葉" & vbCrLf
+        Assert.That(AaxRecordLoader.ProcessData("imp", 0, Nothing, 0, qClp), [Is].True)
+        Assert.That(Sql("kob7x001.mdb", "SELECT group_concat([qIdz] || [qStr08]) FROM TblAax"), [Is].EqualTo("1000000000000001青木,1000000000000003馬場"))
+        Assert.That(AaxRecordLoader.ProcessData("tln", 12, Nothing, 0, ""), [Is].True)
+        Assert.That(Sql("kob7x001.mdb", "SELECT group_concat([qStr12]) FROM TblAax"), [Is].EqualTo("031111,062222"))
+    End Sub
+
+    <Test>
+    Public Sub ADuplicateValueBlocksTheSave()
+        AddCustomer(1, "1000000000000001", "青木") : AddCustomer(1, "1000000000000002", "馬場")
+        OpenWindow()
+        ActionHelpers.Features.bNot = True : AaxRecordLoader.Header.nHedNot = 8
+        SpreadReader.aXss_SelFoc(Aas, 2, 2) : AaxRecordLoader.LoadFile("aax")
+        Assert.That(AaxRecordLoader.bZzf_Not(), [Is].True)
+        SpreadReader.aXss_SetTxt(AppForms.o1FrmAab1.XssAab1, 2, 8, "青木")
+        Answer(1)
+        Assert.That(AaxRecordLoader.bZzf_Not(), [Is].False)
+        Assert.That(qMsgA.Single(), Does.Contain("重複データ： 青木"))
+    End Sub
+
+    <Test>
+    Public Sub TemplateSavedFromTheSheetMakesNewRecords()
+        AddCustomer(1, "1000000000000001", "青木")
+        OpenWindow()
+        SpreadReader.aXss_SelFoc(Aas, 2, 1) : AaxRecordLoader.LoadFile("aax")
+        SpreadReader.aXss_SetTxt(AppForms.o1FrmAab1.XssAab1, 2, 3, "法人")
+        Assert.That(AaxRecordLoader.SaveFile("tpl", AaxRecordLoader.Header), [Is].True)
+        Assert.That(Sql("kob7xtpl.mdb", "SELECT [qIdz] || [qStr03] || [qStr08] FROM TblAax"), [Is].EqualTo("1000000000000000法人青木"))
+        Assert.That(AaxRecordLoader.bZzf_New("tpl"), [Is].True)
+        Assert.That(Sql("kob7x001.mdb", "SELECT [qStr03] FROM TblAax WHERE [qIdz]='" & AppConfig.IdzNewCopy & "'"), [Is].EqualTo("法人"))
+    End Sub
+
+    <Test>
+    Public Sub FieldsReorderInRecordsAndHeader()
+        AddCustomer(1, "1000000000000001", "青木", "03-1111")
+        OpenWindow()
+        For Each f In {"kob7x000.mdb", "kob7xtpl.mdb", "kob7x001.mdb", "kob7x002.mdb", "kob7x003.mdb"}
+            File.Copy(qFol & f, qFol & "tmp/" & f)
+        Next
+        Dim nDatA(72) As Integer
+        For n = 1 To 72 : nDatA(n) = If(n <= 36, n, If(n <= 48, n - 36, If(n <= 60, n - 48, n - 60))) : Next
+        nDatA(8) = 12 : nDatA(12) = 8
+        Assert.That(AaxRecordLoader.ProcessData("mvh", 0, nDatA, 0, ""), [Is].True)
+        Assert.That(Sql("tmp/kob7x001.mdb", "SELECT [qStr08] || '/' || [qStr12] FROM TblAax"), [Is].EqualTo("03-1111/青木"))
+        Assert.That(AaxRecordLoader.ProcessData("mvi", 0, nDatA, 0, ""), [Is].True)
+        Assert.That(CStr(Sql("tmp/kob7x000.mdb", "SELECT [qClpStrNme] FROM TblHed")).Split({vbCrLf}, StringSplitOptions.None)(7), [Is].EqualTo("電話番号"))
+    End Sub
+
+    <Test>
+    Public Sub GroupFileSavesAndLoads()
+        Assert.That(ActionHelpers.SaveOrLoadGroup("lod", 0, 0), [Is].EqualTo(""))
+        Assert.That(FormUtil.o0GrpA(3).qGrp, [Is].EqualTo("＜グループ3＞"))
+        Assert.That(ActionHelpers.SaveOrLoadGroup("sve", 2, 5), [Is].EqualTo(""))
+        ReDim FormUtil.o0GrpA(1000)
+        ActionHelpers.SaveOrLoadGroup("lod", 0, 0)
+        Assert.That(FormUtil.o0GrpA(2).nFilS, [Is].EqualTo(5))
+    End Sub
+
     '--- コンバージョン（旧データは data-layer の旧スキーマで作る）----------------------------------------
 
     Private Function OldFolder(ParamArray qSqlA As String()) As String
@@ -189,10 +334,11 @@ Public Class DataTests
 
     Private Sub Convert(nVer As Integer, qOld As String)
         AaxRecordLoader.LoadFile("hed")
+        Answer(1)
         DatabaseConverter.RunConversion(New Form, New ToolStrip, New ToolStripStatusLabel, nVer, qOld, True)
     End Sub
 
-    <Test, Ignore("waits for FormUtil.2 / MessageForm")>
+    <Test>
     Public Sub Version5LedgerIsConverted()
         Dim qAax As String = "CREATE TABLE TblAax (qIdz TEXT, qClpStr MEMO, qClpNum MEMO, qClpChk MEMO, nXpdRowS INT, qClpXpdStr MEMO, qClpXpdDte MEMO, qClpXpdNum MEMO, qClpXpdChk MEMO," &
             " nAahRowS INT, nAahChkS INT, nAahDteLast INT, dAahNum2 DOUBLE, qClpAahChk MEMO, qClpAahDte MEMO, qClpAahStr1 MEMO, qClpAahStr2 MEMO, qClpAahStr3 MEMO, qClpAahStr4 MEMO," &
@@ -213,7 +359,7 @@ Public Class DataTests
         Assert.That(qGrp(0), [Is].EqualTo("0" & vbTab & vbTab & "得意先" & vbTab & "1" & vbTab))
     End Sub
 
-    <Test, Ignore("waits for FormUtil.2 / MessageForm")>
+    <Test>
     Public Sub Version6LedgerIsConverted()
         Dim qOld As String = qFol & "old/"
         Directory.CreateDirectory(qOld)
