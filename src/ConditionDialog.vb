@@ -67,7 +67,7 @@ Public Class ConditionDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.Name = "ConditionDialog"
     End Sub
 

@@ -33,7 +33,7 @@ Public Class GroupSelectDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.Name = "GroupSelectDialog"
     End Sub
 

@@ -40,7 +40,7 @@ Public Class GroupSettingsDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.Name = "GroupSettingsDialog"
     End Sub
 

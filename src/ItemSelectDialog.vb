@@ -37,7 +37,7 @@ Public Class ItemSelectDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.Name = "ItemSelectDialog"
     End Sub
 

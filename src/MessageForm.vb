@@ -160,6 +160,7 @@ Public Class MessageForm
             End With
         Next
         Me.AcceptButton = BtnAns1
+        Me.CancelButton = oBtnA(nNon - 1)
 
         nAns = nNon
         nAnsNon = nNon

@@ -31,7 +31,7 @@ Public Class SharedMessageDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.Name = "SharedMessageDialog"
     End Sub
 

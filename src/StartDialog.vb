@@ -18,19 +18,19 @@ Public Class StartDialog
         Me.LblApp1.Location = New Point(16, 16)
         Me.LblApp1.AutoSize = True
         Me.BtnFst1.Text = "初期メニュー(&M)"
-        Me.BtnFst1.Location = New Point(16, 72)
+        Me.BtnFst1.Location = New Point(16, 84)
         Me.BtnFst1.Size = New Size(150, 36)
         Me.BtnStt1.Text = "『顧客番』稼働(&S)"
-        Me.BtnStt1.Location = New Point(172, 72)
+        Me.BtnStt1.Location = New Point(172, 84)
         Me.BtnStt1.Size = New Size(150, 36)
         Me.BtnEnd1.Text = "終了(&X)"
-        Me.BtnEnd1.Location = New Point(328, 72)
+        Me.BtnEnd1.Location = New Point(328, 84)
         Me.BtnEnd1.Size = New Size(110, 36)
         Me.Controls.Add(Me.LblApp1)
         Me.Controls.Add(Me.BtnFst1)
         Me.Controls.Add(Me.BtnStt1)
         Me.Controls.Add(Me.BtnEnd1)
-        Me.ClientSize = New Size(454, 124)
+        Me.ClientSize = New Size(454, 136)
         Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
