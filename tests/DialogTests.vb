@@ -106,19 +106,9 @@ Public Class DialogTests
     End Sub
 
     <Test>
-    Public Sub ConditionDialogReturnsTheCodesTheSearchReads()
+    Public Sub ConditionDialogGivesTheMonthCodeAndNothingOnCancel()
         With ActionHelpers.SearchData
-            .bTmpEnt = False : .nTmpHed = 78 : .qTmpCon1 = "" : .qTmpCon2 = "" : .nTmpNbr = 0 : .qTmpConDsp = ""
-        End With
-        OnShow(Of ConditionDialog)(Sub(d)
-                                       d.TxtCon1.Text = "山田"
-                                       d.BtnOk1.PerformClick()
-                                   End Sub)
-        AppForms.aZzb_Aaa("sch2")
-        With ActionHelpers.SearchData
-            Assert.That({ .bTmpEnt, .nTmpNbr, .qTmpCon1}, [Is].EqualTo({CObj(True), 101, "山田"}))
-            ' A date item by month: April is 214.
-            .bTmpEnt = False : .nTmpHed = 77
+            .bTmpEnt = False : .nTmpHed = 77 : .qTmpCon1 = "" : .qTmpCon2 = "" : .nTmpNbr = 0 : .qTmpConDsp = ""
         End With
         OnShow(Of ConditionDialog)(Sub(d)
                                        d.RadCon5.Checked = True
@@ -181,16 +171,73 @@ Public Class DialogTests
     End Sub
 
     <Test>
-    Public Sub PasswordIsMaskedAndEmptyOnCancel()
-        Dim bChk As Boolean
+    Public Sub WrongPasswordIsRefusedWithItsMessage()
+        FormUtil.o0App.qPwd = "right"
+        Dim qShown As String = ""
         OnShow(Of PasswordDialog)(Sub(d)
                                       Assert.That(d.TxtPwd1.PasswordChar, [Is].EqualTo("*"c))
-                                      d.TxtPwd1.Text = "abc"
+                                      d.TxtPwd1.Text = "wrong"
                                       d.BtnOk1.PerformClick()
                                   End Sub)
-        Assert.That(AaxDatabase.My.MyProject.Forms.PasswordDialog.q_Pwd("m", "t", "", bChk), [Is].EqualTo("abc"))
+        OnShow(Of MessageForm)(Sub(m)
+                                   qShown = m.LblMsg1.Text
+                                   m.BtnAns1.PerformClick()
+                               End Sub)
+        Using oMnu As New MainMenuForm
+            RunPrivate(oMnu, "aFst_Pwd")
+        End Using
+        Assert.That(qShown, [Is].EqualTo("パスワードが異なります。"))
+        ' Cancelled: "" and nothing else happens.
+        Dim bChk As Boolean = True
         OnShow(Of PasswordDialog)(Sub(d) d.BtnCan1.PerformClick())
         Assert.That(AaxDatabase.My.MyProject.Forms.PasswordDialog.q_Pwd("m", "t", "", bChk), [Is].EqualTo(""))
+        Assert.That(bChk, [Is].False)
+    End Sub
+
+    <Test>
+    Public Sub GroupSettingsSaveTheNamesToTheGroupFile()
+        Dim qTmp As String = Path.Combine(Path.GetTempPath(), "dlg" & Guid.NewGuid().ToString("N")) & "/"
+        Directory.CreateDirectory(qTmp)
+        ReDim FormUtil.o0GrpA(1000)
+        ActionHelpers.o1Max.GroupLimit = 2
+        With FormUtil.o0App : .nKndPay = 0 : .nKndEdi = 1 : .qFolDatF = qTmp : .nGrpNow = 1 : End With
+        Try
+            OnShow(Of GroupSettingsDialog)(Sub(d)
+                                               d.DgvGrp1.Rows(1).Cells(1).Value = "得意先"
+                                               d.BtnSve1.PerformClick()
+                                           End Sub)
+            OnShow(Of MessageForm)(Sub(m) m.BtnAns1.PerformClick())
+            Using oMnu As New MainMenuForm
+                RunPrivate(oMnu, "BtnGrx1_Click", New Object() {Nothing, EventArgs.Empty})
+            End Using
+            FormUtil.o0GrpA(2).qGrp = ""
+            Assert.That(FormUtil.b_GrpLod(qTmp & "kob7x.grp", False, 0, ""), [Is].True)
+            Assert.That(FormUtil.o0GrpA(2).qGrp, [Is].EqualTo("得意先"))
+        Finally
+            Directory.Delete(qTmp, True)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub ConditionSearchPicksAnItemOfTheEightySixAndItsCondition()
+        Dim nItmS As Integer = 0
+        Using oSch As New ConditionSearchForm
+            OnShow(Of ItemSelectDialog)(Sub(d)
+                                            nItmS = d.LstSel1.Items.Count
+                                            d.LstSel1.SelectedIndex = 77
+                                            d.BtnOk1.PerformClick()
+                                        End Sub)
+            RunPrivate(oSch, "aSch_Btn", New Object() {3, 1})
+            OnShow(Of ConditionDialog)(Sub(d)
+                                           d.TxtCon1.Text = "山田"
+                                           d.BtnOk1.PerformClick()
+                                       End Sub)
+            RunPrivate(oSch, "aSch_Btn", New Object() {5, 1})
+            Assert.That(nItmS, [Is].EqualTo(86))
+            Assert.That(SpreadReader.qXss_GetTxt(oSch.ResultSpread, 2, 1), [Is].EqualTo("覚書入力"))
+            Assert.That(SpreadReader.qXss_GetTxt(oSch.ResultSpread, 4, 1), Does.Contain("山田"))
+            Assert.That(SpreadReader.qXss_GetTxt(oSch.ResultSpread, 9, 1), [Is].EqualTo("101"))
+        End Using
     End Sub
 
 End Class
