@@ -15,14 +15,59 @@ Module AppForms
             Case "aaa1"
                 ' 閉じた後も一覧（o1FrmAas1）を読むため Dispose しない
                 o1FrmAaa1 = New MainWindowForm
-                o1FrmAaa1.ShowDialog()
+                aZzb_Dia(o1FrmAaa1)
             Case Else
                 Using oFrm As Form = oZzb_Frm(qKnd)
-                    oFrm.ShowDialog()
+                    aZzb_Dia(oFrm)
                 End Using
         End Select
 
     End Sub
+
+    '---------------------------------------------------------------------------
+    '　機能：モーダル表示
+    '　　　　Mono の ShowDialog は 他のフォームを使用不可にし、その上のコントロールの Enabled も False を
+    '　　　　返す（Windows では True のまま）。表示中に画面のボタンの Enabled を読む処理（条件検索実行後の
+    '　　　　LoadAasSheet の BtnFlt1 等）のため、表示後に 他のフォームを使用可に戻し、その入力（マウス・
+    '　　　　キー）だけを止めて モーダルを保つ
+    '---------------------------------------------------------------------------
+    Private Sub aZzb_Dia(oFrm As Form)
+
+        Dim oFlt As New ZzbFlt
+
+        AddHandler oFrm.Shown, Sub()
+                                   For Each oOth As Form In Application.OpenForms
+                                       If oOth IsNot oFrm AndAlso Not oOth.Enabled Then oFlt.oFrmA.Add(oOth)
+                                   Next
+                                   For Each oOth As Form In oFlt.oFrmA
+                                       oOth.Enabled = True
+                                   Next
+                                   Application.AddMessageFilter(oFlt)
+                               End Sub
+        Try
+            oFrm.ShowDialog()
+        Finally
+            Application.RemoveMessageFilter(oFlt)
+        End Try
+
+    End Sub
+
+    ' 他のフォーム（oFrmA）宛のマウス・キー入力を捨てる
+    Private Class ZzbFlt
+        Implements IMessageFilter
+
+        Public oFrmA As New List(Of Form)
+
+        Public Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+            Select Case m.Msg
+                Case &HA0 To &HAD, &H100 To &H109, &H200 To &H20E       'WM_NC*BUTTON*・WM_KEY*・WM_MOUSE*
+                    Dim oCtl As Control = Control.FromHandle(m.HWnd)
+                    Return oCtl IsNot Nothing AndAlso oFrmA.Contains(oCtl.FindForm())
+            End Select
+            Return False
+        End Function
+
+    End Class
 
     Private Function oZzb_Frm(qKnd As String) As Form
 

@@ -240,4 +240,20 @@ Public Class DialogTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub TheWindowBehindADialogKeepsItsButtonsEnabled()
+        ' The list's filter button is read while the condition search is open (LoadAasSheet).
+        Dim bEnb As Boolean = False
+        Using oWin As New CustomerListForm
+            oWin.Show()
+            oWin.BtnFlt1.Enabled = True
+            OnShow(Of VersionDialog)(Sub(d)
+                                         bEnb = oWin.BtnFlt1.Enabled
+                                         d.Close()
+                                     End Sub)
+            AppForms.aZzb_Aaa("ver1")
+        End Using
+        Assert.That(bEnb, [Is].True)
+    End Sub
+
 End Class
