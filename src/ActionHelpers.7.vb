@@ -34,9 +34,9 @@ Partial Module ActionHelpers
             ' The path gets its trailing separator before the check, so it compares equal to the
             ' reserved folders, which are written with one.
             qFol1 = q_AddYen(qFol1)
-            If (qFol1 <> q_AppPth(True) And qFol1 <> q_AppPth(True) + "dats\" _
-                                        And qFol1 <> q_AppPth(True) + "tmp\" _
-                                        And qFol1 <> q_AppPth(True) + "tpl\") Then
+            If (qFol1 <> q_AppPth(True) And qFol1 <> q_AppPth(True) + q_AddYen("dats") _
+                                        And qFol1 <> q_AppPth(True) + q_AddYen("tmp") _
+                                        And qFol1 <> q_AppPth(True) + q_AddYen("tpl")) Then
                 Exit Do
             Else
                 q0Msg = "ご指定のデータフォルダーは、（ソフト予約済みで）使用できません。" + vbCrLf + vbCrLf + qFol1 + vbCrLf + vbCrLf + vbCrLf + "お手数ですが、他のフォルダーに変更してください。"

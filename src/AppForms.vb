@@ -42,6 +42,8 @@ Module AppForms
             Case "mlx1" : Return New MailDialog               '独自メーラー
             Case "mas1" : Return New MasterDialog             'マスター
             Case "dio1" : Return New TransferDialog           'インポート・エクスポート
+            Case "hed1" : Return New HeaderSettingsDialog     '項目設定
+            Case "mvh1" : Return New ItemMoveDialog           '項目移動
             Case Else
                 Throw New ArgumentException("aZzb_Aaa: " & qKnd)
         End Select

@@ -90,6 +90,8 @@ Partial Class MainWindowForm
         RbnRbn1.Items.Add(oGrp)
 
         oGrp = New RibbonGroup("ツール")
+        aRbn_Add(oGrp, "hed", "項目設定", "", "aas")
+        aRbn_Add(oGrp, "mvh", "項目移動", "mvh", "aas")
         aRbn_Add(oGrp, "tmp", "一時データ消去", "", "")
         aRbn_Add(oGrp, "fol", "データフォルダーを開く", "fol", "")
         aRbn_Add(oGrp, "fos", "ソフトフォルダーを開く", "fol", "")

@@ -287,9 +287,18 @@ Public Class MainWindowForm
                 End With
 
             '■ツール・ヘルプ
+            Case "hed" : AppForms.aZzb_Aaa("hed1")
+            Case "mvh" : AppForms.aZzb_Aaa("mvh1")
             Case "tmp" : ActionHelpers.ClearLocalData()
-            Case "fol" : ActionHelpers.OpenFolderInExplorer(Me, 2)
-            Case "fos" : ActionHelpers.OpenFolderInExplorer(Me, 1)
+            Case "fol", "fos"
+                ' エクスプローラーは別のプログラム：起動できないときは知らせて続ける
+                Try
+                    ActionHelpers.OpenFolderInExplorer(Me, If(qKey = "fol", 2, 1))
+                Catch ex As Exception
+                    FormUtil.q0Msg = "フォルダーを開けませんでした。" & vbCrLf & vbCrLf & "エラー内容： " & ex.Message
+                    FormUtil.q0Ttl = "■ フォルダーを開く ■"
+                    FormUtil.n0Dmy = MessageForm.n_MsgBox(4, FormUtil.q0Msg, FormUtil.q0Ttl, 30, True)
+                End Try
             Case "hlp" : ActionHelpers.ShowHelp(Me, AppConfig.AaaKind & "1")
             Case "wqa" : ActionHelpers.OpenWebSite(True, AppConfig.QuestionUrl)
             Case "wup" : ActionHelpers.OpenWebSite(True, AppConfig.z1UrlUpd)

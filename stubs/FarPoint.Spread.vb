@@ -378,7 +378,16 @@ Namespace Global.FarPoint.Win.Spread
         Public ReadOnly Property DefaultStyle As New StyleInfo
         Public Property SheetName As String
         Public Property ReferenceStyle As Model.ReferenceStyle
+        Private oGryClr As Color
+        ''' <summary>セルの外の背景色（変えると すぐ表示に出す）</summary>
         Public Property GrayAreaBackColor As Color
+            Get
+                Return oGryClr
+            End Get
+            Set(value As Color)
+                oGryClr = value : Touch(True)
+            End Set
+        End Property
         Public Property GridLineColor As Color
         Public Property SelectionBackColor As Color
         Private nColCnt As Integer
