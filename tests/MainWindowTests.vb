@@ -342,15 +342,20 @@ Public Class MainWindowTests
         Assert.That(List.PrintInfo.RowEnd, [Is].EqualTo(2))
     End Sub
 
+    ' The ribbon command is off in the free edition and on where the edition has it (Pro: aZza_SetPro).
     <Test>
     Public Sub PhoneNumbersBecomeDigitsWhereTheEditionAllowsIt()
         AddCustomers("Aoki")
         OpenWindow()
-        Assert.That(AppForms.o1FrmAaa1.RbnRbn1.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(g) g.DropDownItems.OfType(Of ToolStripItem)()).
-                    First(Function(b) CStr(b.Tag) = "tln").Enabled, [Is].False)
+        Dim oTln As ToolStripItem = AppForms.o1FrmAaa1.RbnRbn1.Items.OfType(Of ToolStripMenuItem)().
+            SelectMany(Function(g) g.DropDownItems.OfType(Of ToolStripItem)()).First(Function(b) CStr(b.Tag) = "tln")
+        Assert.That(oTln.Enabled, [Is].False)
+        ActionHelpers.Features.TelephoneLine = True
+        AppForms.o1FrmAaa1.aAaa_Aaa("aas")
+        Assert.That(oTln.Enabled, [Is].True)
         AaxRecordLoader.Header.HeaderPhone = 12
         Answer(Yes, Yes)
-        ActionHelpers.ConvertPhoneToNumbers()
+        oTln.PerformClick()
         Assert.That(Sql("SELECT [qStr12] FROM TblAax"), [Is].EqualTo("0312340001"))
     End Sub
 
