@@ -114,13 +114,16 @@ Namespace Global.System.Data.OleDb
             Return c
         End Function
 
-        ' Jet's "a MOD b" is SQLite's "a % b"; text inside quotes is left alone.
+        ' Jet's "a MOD b" is SQLite's "a % b"; text inside quotes is left alone. A LIKE pattern
+        ' with Jet's bracketed literals ([%] [_] [[]) gets SQLite's ESCAPE form instead.
         Friend Shared Function q_SqlJet(qSql As String) As String
             Dim qPrt() As String = qSql.Split("'"c)
             For i = 0 To qPrt.Length - 1 Step 2
                 qPrt(i) = Regex.Replace(qPrt(i), "\bMOD\b", "%", RegexOptions.IgnoreCase)
             Next
-            Return String.Join("'", qPrt)
+            qSql = String.Join("'", qPrt)
+            Return Regex.Replace(qSql, "(\bLIKE\s*)'((?:[^']|'')*\[(?:[^']|'')*)'", Function(m) m.Groups(1).Value & "'" &
+                m.Groups(2).Value.Replace("\", "\\").Replace("[[]", "[").Replace("[%]", "\%").Replace("[_]", "\_") & "' ESCAPE '\'", RegexOptions.IgnoreCase)
         End Function
 
         Public Function ExecuteReader() As OleDbDataReader

@@ -240,6 +240,21 @@ Public Class DataTests
     End Sub
 
     <Test>
+    Public Sub ListFollowsTheConditionSearchWhere()
+        AddCustomer(1, "1000000000000001", "5%引き") : AddCustomer(1, "1000000000000002", "50円") : AddCustomer(1, "1000000000000003", "5%増し")
+        Sql("kob7x001.mdb", "UPDATE TblAax SET [nDte01]=19800315 WHERE [qIdz]<>'1000000000000003'")
+        OpenWindow()
+        ActionHelpers.SearchData.Sql = " WHERE [qStr08] LIKE'%" & FormUtil.q_SqlWld("5%") & "%' AND (([nDte01] MOD 10000) / 100) BETWEEN 3 AND 3.99"
+        Try
+            Assert.That(AaxRecordLoader.LoadFile("aas"), [Is].True)
+            Assert.That(Aas.ActiveSheet.RowCount, [Is].EqualTo(1))
+            Assert.That(SpreadReader.qXss_GetTxt(Aas, 9, 1), [Is].EqualTo("5%引き"))
+        Finally
+            ActionHelpers.ResetSearchState()
+        End Try
+    End Sub
+
+    <Test>
     Public Sub RecordsCopyMoveAndDeleteWithinAndAcrossGroups()
         AddCustomer(1, "1000000000000001", "青木") : AddCustomer(1, "1000000000000002", "馬場")
         AddCustomer(2, "1000000000000009", "千葉")
@@ -306,6 +321,28 @@ Public Class DataTests
         Assert.That(Sql("tmp/kob7x001.mdb", "SELECT [qStr08] || '/' || [qStr12] FROM TblAax"), [Is].EqualTo("03-1111/青木"))
         Assert.That(AaxRecordLoader.ProcessData("mvi", 0, nDatA, 0, ""), [Is].True)
         Assert.That(CStr(Sql("tmp/kob7x000.mdb", "SELECT [qClpStrNme] FROM TblHed")).Split({vbCrLf}, StringSplitOptions.None)(7), [Is].EqualTo("電話番号"))
+    End Sub
+
+    <Test>
+    Public Sub PostalCodeAndAddressConvertBothWays()
+        Dim qZip As String = FormUtil.q_AppPth(True) & "zip39.mde"
+        File.Copy(qTpl & "../zip39.mde", qZip, True)
+        Try
+            AddCustomer(1, "1000000000000001", "青木")
+            OpenWindow()
+            AaxRecordLoader.Header.HeaderZipCode1 = 4 : AaxRecordLoader.Header.HeaderAddressZip1 = 5
+            SpreadReader.aXss_SelFoc(Aas, 2, 1) : AaxRecordLoader.LoadFile("aax")
+            Dim oAab As FarPoint.Win.Spread.FpSpread = AppForms.o1FrmAab1.XssAab1
+            SpreadReader.aXss_SetTxt(oAab, 2, 4, "１００－０００５")
+            Answer(1)
+            ActionHelpers.aZzc_ZipAdr(1, 1)
+            Assert.That(SpreadReader.qXss_GetTxt(oAab, 2, 5), [Is].EqualTo("東京都千代田区丸の内"))
+            SpreadReader.aXss_SetTxt(oAab, 2, 5, "大阪府大阪市北区梅田1-1")
+            ActionHelpers.aZzc_ZipAdr(1, 2)
+            Assert.That(SpreadReader.qXss_GetTxt(oAab, 2, 4), [Is].EqualTo("530-0001"))
+        Finally
+            File.Delete(qZip)
+        End Try
     End Sub
 
     <Test>
