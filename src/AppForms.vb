@@ -44,6 +44,7 @@ Module AppForms
             Case "dio1" : Return New TransferDialog           'インポート・エクスポート
             Case "hed1" : Return New HeaderSettingsDialog     '項目設定
             Case "mvh1" : Return New ItemMoveDialog           '項目移動
+            Case "prv1" : Return New PrintPreviewForm         '印刷プレビュー（印刷書式）
             Case Else
                 Throw New ArgumentException("aZzb_Aaa: " & qKnd)
         End Select

@@ -54,6 +54,7 @@ Partial Class MainWindowForm
         aRbn_Add(oGrp, "prr", "一覧印刷プレビュー（範囲）", "", "aas")
         aRbn_Add(oGrp, "prb", "基本入力印刷プレビュー", "", "aab")
         aRbn_Add(oGrp, "prh", "履歴入力印刷プレビュー", "", "aah")
+        aRbn_Add(oGrp, "prv", "基本入力印刷（印刷書式）", "", "aab")
         aRbn_Add(oGrp, "clr", "背景色", "", "")
         RbnRbn1.Items.Add(oGrp)
 

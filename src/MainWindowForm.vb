@@ -244,6 +244,7 @@ Public Class MainWindowForm
                 End With
             Case "prb" : ActionHelpers.PreviewFirstForm()
             Case "prh" : ActionHelpers.PreviewSecondForm()
+            Case "prv" : AppForms.aZzb_Aaa("prv1")
             Case "clr"
                 Using oDia As New ColorDialog
                     oDia.Color = AppConfig.BackgroundColor

@@ -3,7 +3,8 @@
 ' see the README.
 ' - Ribbon items are plain clickable items (Text, Enabled, Click) of a WinForms MenuStrip: a group is
 '   a drop-down holding its buttons.
-' - The print document prints through System.Drawing.Printing.
+' - The print document holds lines of text (Body) and prints them through System.Drawing.Printing;
+'   the preview control shows its pages in a WinForms PrintPreviewControl.
 ' - The barcode control hands the drawing on to ZXing.Net (NuGet); a code type ZXing lacks throws.
 
 Namespace Global.C1.Win.C1Ribbon
@@ -36,13 +37,25 @@ Namespace Global.C1.C1Preview
         Public Property PageSettings As New C1PageSettings
     End Class
 
+    ''' <summary>文書の中の一行の文字</summary>
+    Public Class RenderText
+        Public Property Text As String
+        Public Sub New(qTxt As String)
+            Text = qTxt
+        End Sub
+    End Class
+
+    Public Class RenderArea
+        Public ReadOnly Property Children As New List(Of RenderText)
+    End Class
+
     Public Class C1PrintDocument
         Public Property PageLayout As New PageLayout
+        Public ReadOnly Property Body As New RenderArea
 
         ' Prints on oPrt; with bShwDia the print dialog comes first and its cancel prints nothing.
-        ' The program adds no content of its own, so each page is the empty page of that layout.
         Public Sub Print(oPrt As System.Drawing.Printing.PrinterSettings, bShwDia As Boolean)
-            Using oDoc As New System.Drawing.Printing.PrintDocument
+            Using oDoc As System.Drawing.Printing.PrintDocument = MakePrintDocument()
                 oDoc.PrinterSettings = oPrt
                 oDoc.DefaultPageSettings.Landscape = PageLayout.PageSettings.Landscape
                 If bShwDia Then
@@ -54,6 +67,30 @@ Namespace Global.C1.C1Preview
                 oDoc.Print()
             End Using
         End Sub
+
+        ' The body's texts one under another from the top margin, page after page.
+        Friend Function MakePrintDocument() As System.Drawing.Printing.PrintDocument
+            Dim oDoc As New System.Drawing.Printing.PrintDocument
+            Dim nNxt As Integer = 0
+            oDoc.DefaultPageSettings.Landscape = PageLayout.PageSettings.Landscape
+            For Each oSiz As System.Drawing.Printing.PaperSize In oDoc.PrinterSettings.PaperSizes
+                If oSiz.Kind = PageLayout.PageSettings.PaperKind Then oDoc.DefaultPageSettings.PaperSize = oSiz
+            Next
+            AddHandler oDoc.BeginPrint, Sub() nNxt = 0
+            AddHandler oDoc.PrintPage,
+                Sub(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
+                    Using oFnt As New Font("MS UI Gothic", 10)
+                        Dim nTop As Single = e.MarginBounds.Top
+                        Dim nHgt As Single = oFnt.GetHeight(e.Graphics) * 1.3F
+                        While nNxt < Body.Children.Count AndAlso nTop + nHgt <= e.MarginBounds.Bottom
+                            e.Graphics.DrawString(Body.Children(nNxt).Text, oFnt, Brushes.Black, e.MarginBounds.Left, nTop)
+                            nTop += nHgt : nNxt += 1
+                        End While
+                    End Using
+                    e.HasMorePages = nNxt < Body.Children.Count
+                End Sub
+            Return oDoc
+        End Function
     End Class
 End Namespace
 
@@ -62,9 +99,27 @@ Namespace Global.C1.Win.C1Preview
         Public Property PrinterSettings As New System.Drawing.Printing.PrinterSettings
     End Class
 
+    ''' <summary>文書のページを WinForms の PrintPreviewControl で見せる</summary>
     Public Class C1PrintPreviewControl
         Inherits Control
         Public ReadOnly Property PreviewPane As New C1PreviewPane
+        Private ReadOnly oPpc As New PrintPreviewControl With {.Dock = DockStyle.Fill, .AutoZoom = True}
+        Private oDoc As Object
+
+        Public Sub New()
+            Controls.Add(oPpc)
+        End Sub
+
+        Public Property Document As Object
+            Get
+                Return oDoc
+            End Get
+            Set(value As Object)
+                oDoc = value
+                If oPpc.Document IsNot Nothing Then oPpc.Document.Dispose()
+                oPpc.Document = If(value Is Nothing, Nothing, CType(value, C1.C1Preview.C1PrintDocument).MakePrintDocument())
+            End Set
+        End Property
     End Class
 End Namespace
 

@@ -32,7 +32,7 @@ Public Class SettingsTests
             .nKndPay = 0 : .nKndEdi = 1 : .qFolDatF = qFol : .qFolDatE = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
         End With
         ActionHelpers.o1Max.GroupLimit = 1 : ActionHelpers.o1Max.nAasRowS = 10 : ActionHelpers.o1Max.nAahRowS = 10
-        Sql("kob7x001.mdb", "INSERT INTO TblAax([qIdz],[qStr01],[qStr02],[qClpStr]) VALUES ('1000000000000001','法人','A01','')")
+        Sql("kob7x001.mdb", "INSERT INTO TblAax([qIdz],[qStr01],[qStr02],[qClpStr]) VALUES ('1000000000000001','法人','A01','法人' || char(13,10) || 'A01')")
         AaxRecordLoader.LoadFile("hed") : AaxRecordLoader.LoadFile("ini")
         qMsgL.Clear()
     End Sub
@@ -44,7 +44,8 @@ Public Class SettingsTests
             AppConfig.FlowState = "abt" : AppForms.o1FrmAaa1.Dispose() : AppForms.o1FrmAaa1 = Nothing
         End If
         FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA
-        AppConfig.BackgroundColor = oClr : AppConfig.FlowState = ""
+        AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
+        AppConfig.BackgroundColor = oClr : AppConfig.FlowState = "" : AppConfig.AaaKind = "" : AppConfig.IsChanged = False
         Directory.Delete(qFol, True)
     End Sub
 
@@ -202,44 +203,78 @@ Public Class SettingsTests
 
     '--- フォルダー・ローカルデータ・他のプログラム -------------------------------------------------
 
+    ' Runs act on each Mono common dialog (folder browser, print) shown from now on, once each,
+    ' until act returns True.
+    Private Shared Sub OnDialog(act As Func(Of Form, Boolean))
+        Dim tmr As New Timer With {.Interval = 50}
+        Dim oDoneL As New List(Of Form)
+        AddHandler tmr.Tick, Sub()
+                                 Dim oFrm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso Not oDoneL.Contains(f) AndAlso f.GetType().FullName.Contains("CommonDialog"))
+                                 If oFrm Is Nothing Then Exit Sub
+                                 oDoneL.Add(oFrm)
+                                 If act(oFrm) Then tmr.Stop() : tmr.Dispose()
+                             End Sub
+        tmr.Start()
+    End Sub
+
     <Test>
     Public Sub ReservedFoldersAreRefusedAsDataFolder()
         Dim nPck As Integer = 0
         ' The folder dialog: first the program's own tmp folder, then cancel.
-        Dim tmr As New Timer With {.Interval = 50}
-        AddHandler tmr.Tick, Sub()
-                                 Dim oFrm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("FolderBrowser") OrElse f.Visible AndAlso f.GetType().FullName.Contains("CommonDialog"))
-                                 If oFrm Is Nothing Then Exit Sub
-                                 Dim oDia = FindDialog(oFrm)
-                                 nPck += 1
-                                 If nPck = 1 Then
-                                     oDia.SelectedPath = FormUtil.q_AppPth(True) & "tmp"
-                                     oFrm.DialogResult = DialogResult.OK
-                                 Else
-                                     oFrm.DialogResult = DialogResult.Cancel
-                                     tmr.Stop()
-                                 End If
-                             End Sub
-        tmr.Start()
+        OnDialog(Function(oFrm)
+                     nPck += 1
+                     If nPck = 1 Then
+                         ' Mono's dialog form keeps its FolderBrowserDialog in a field of a base type.
+                         Dim t As Type = oFrm.GetType(), f As FieldInfo = Nothing
+                         While f Is Nothing
+                             f = t.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).FirstOrDefault(Function(x) GetType(CommonDialog).IsAssignableFrom(x.FieldType))
+                             t = t.BaseType
+                         End While
+                         CType(f.GetValue(oFrm), FolderBrowserDialog).SelectedPath = FormUtil.q_AppPth(True) & "tmp"
+                     End If
+                     oFrm.DialogResult = If(nPck = 1, DialogResult.OK, DialogResult.Cancel)
+                     Return nPck = 2
+                 End Function)
         Answer(1)
         Assert.That(ActionHelpers.bZzc_FolSet(False), [Is].False)
-        tmr.Dispose()
         Assert.That(nPck, [Is].EqualTo(2))
         Assert.That(qMsgL, Has.Some.StartsWith("ご指定のデータフォルダーは、（ソフト予約済みで）使用できません。"))
         Assert.That(FormUtil.o0App.qFolDatE, [Is].EqualTo(qFol))
     End Sub
 
-    Private Shared Function FindDialog(oFrm As Form) As FolderBrowserDialog
-        Dim t As Type = oFrm.GetType()
-        While t IsNot Nothing
-            For Each f In t.GetFields(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
-                Dim v = f.GetValue(oFrm)
-                If TypeOf v Is FolderBrowserDialog Then Return v
-            Next
-            t = t.BaseType
-        End While
-        Return Nothing
-    End Function
+    <Test>
+    Public Sub PrintPresetSetsPaperAndCopiesOfTheC1Print()
+        ' A preset as the program builds it, renamed and turned to B5 landscape; its name comes from line 2.
+        Dim qPrs As String = ""
+        ActionHelpers.BuildPrintSettings(1, qPrs)
+        AaxRecordLoader.LoadFile("prs")
+        AaxRecordLoader.Preset.Clipboard01 = qPrs.Replace("＜印刷書式－1＞", "案内状").Replace("A4縦", "B5横")
+        ReDim AppConfig.ProfileNames(20)
+        ActionHelpers.LoadClipboardNames()
+        ActionHelpers.o1Max.ProfileLimit = 1
+        Dim oWin = oMain()
+        oWin.aAaa_Aaa("aab")
+        Dim oPrv As PrintPreviewForm = Nothing
+        Dim bDia As Boolean = False
+        OnShow(Of PrintPreviewForm)(Sub(f)
+                                        oPrv = f
+                                        OnDialog(Function(d)
+                                                     bDia = True
+                                                     d.DialogResult = DialogResult.Cancel
+                                                     Return True
+                                                 End Function)
+                                        f.NudCpy1.Value = 2
+                                        f.BtnPrn1.PerformClick()
+                                        f.Close()
+                                    End Sub)
+        oWin.aAaa_Cmd("prv")
+        Assert.That(oPrv.CboPrs1.Items(0), [Is].EqualTo("1：案内状"))
+        Assert.That(oPrv.XpdXpd1.Body.Children(1).Text, [Is].EqualTo("顧客分類：法人"))
+        ' The print dialog came up on the preview's printer settings, with the preset's paper and the copies.
+        Dim oSet = oPrv.XpvXpv1.PreviewPane.PrinterSettings
+        Assert.That({bDia, oSet.DefaultPageSettings.Landscape}, [Is].EqualTo({True, True}))
+        Assert.That(oSet.Copies, [Is].EqualTo(2))
+    End Sub
 
     <Test>
     Public Sub ClearLocalDataEmptiesTheTempFolderAfterYes()
