@@ -96,7 +96,8 @@ Public Class MainWindowForm
         ActionHelpers.aZzc_AasFixCol(AppForms.o1FrmAas1.XssAas1)
         CboFix1.SelectedIndex = Math.Min(Math.Max(AaxRecordLoader.IniData.nAasFixColS, 0), CboFix1.Items.Count - 1)
 
-        ' 基本入力・履歴入力の列幅（一覧の列幅は LoadAasSheet が合わせる）
+        ' 一覧・基本入力・履歴入力の列幅（一覧の列幅は以後 LoadAasSheet が読込ごとに取得・設定する）
+        SpreadReader.aXss_ColWidFil(AppForms.o1FrmAas1.XssAas1, 1, z1ColAasIdz, AaxRecordLoader.LocalData.ClipboardAasWidth)
         SpreadReader.aXss_ColWidFil(AppForms.o1FrmAab1.XssAab1, 1, z1ColAabLnx2, AaxRecordLoader.LocalData.ClipboardAabWidth)
         SpreadReader.aXss_ColWidFil(AppForms.o1FrmAah1.XssAah1, 1, z1ColAahSum, AaxRecordLoader.LocalData.ClipboardAahWidth)
 

@@ -187,11 +187,19 @@ Module SpreadReader
         oXss.ActiveSheet.AlternatingRowBackColors = New Color() {oClr1, oClr2}
     End Sub
 
-    ''' <summary>列幅をタブ区切りの幅（1列目から順）で、nCol1～nCol2 列に</summary>
-    Public Sub aXss_ColWidFil(oXss As FpSpread, nCol1 As Integer, nCol2 As Integer, qWid As String)
+    ''' <summary>列幅（タブ区切り、1列目から順）の設定・取得</summary>
+    Public Sub aXss_ColWidFil(oXss As FpSpread, nKnd As Integer, nColS As Integer, ByRef qWid As String)
+        '列幅: nKnd 1=qWid（タブ区切り）を列 1..nColS に設定、2=列 1..nColS の幅を qWid に取得
         Dim qWidA() As String = If(qWid, "").Split(CChar(vbTab))
         Dim nCol As Integer
-        For nCol = nCol1 To nCol2
+        If nKnd = 2 Then
+            qWid = ""
+            For nCol = 1 To nColS
+                qWid &= CInt(oXss.ActiveSheet.Columns(nCol - 1).Width).ToString & vbTab
+            Next
+            Exit Sub
+        End If
+        For nCol = 1 To nColS
             If nCol - 1 < qWidA.Length AndAlso IsNumeric(qWidA(nCol - 1)) Then
                 oXss.ActiveSheet.Columns(nCol - 1).Width = CSng(qWidA(nCol - 1))
             End If

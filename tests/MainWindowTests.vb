@@ -133,6 +133,16 @@ Public Class MainWindowTests
     End Sub
 
     <Test>
+    Public Sub ListColumnWidthsOutlastAReload()
+        AddCustomers("Aoki")
+        OpenWindow()
+        List.Columns(3).Width = 150
+        ActionHelpers.LoadAasSheet(0)
+        Assert.That(List.Columns(3).Width, [Is].EqualTo(150))
+        Assert.That(AaxRecordLoader.LocalData.ClipboardAasWidth.Split(CChar(vbTab))(3), [Is].EqualTo("150"))
+    End Sub
+
+    <Test>
     Public Sub FreeEditionStopsNewCustomersAtTenRows()
         AddCustomers("1", "2", "3", "4", "5", "6", "7", "8", "9", "10")
         OpenWindow()
