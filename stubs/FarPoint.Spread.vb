@@ -454,7 +454,8 @@ Namespace Global.FarPoint.Win.Spread
         End Property
 
         Public Sub SetActiveCell(nRow As Integer, nCol As Integer)
-            nActRow = nRow
+            ' The active cell stays inside the sheet: a row past the last one makes the last row active.
+            nActRow = If(RowCount > 0, Math.Min(nRow, RowCount - 1), nRow)
             nActCol = nCol
             If oSpd IsNot Nothing Then oSpd.ShowActiveCell()
         End Sub

@@ -199,10 +199,12 @@ Public Class MainWindowTests
         Answer(Yes, Yes)
         ActionHelpers.MoveCustomerFile()
         Assert.That({ListName(1), ListName(2), ListName(3)}, [Is].EqualTo({"Baba", "Aoki", "Aoki"}))
+        SpreadReader.aXss_SelFoc(AppForms.o1FrmAas1.XssAas1, 2, 3)
         Answer(Yes, Yes)
         ActionHelpers.aZzc_FilDel()
         Assert.That(Sql("SELECT COUNT(*) FROM TblAax"), [Is].EqualTo(2))
         Assert.That(List.RowCount, [Is].EqualTo(2))
+        Assert.That(AppForms.o1FrmAaa1.LblNav1.Text, [Is].EqualTo("2/2"))
     End Sub
 
     <Test>
