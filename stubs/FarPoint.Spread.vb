@@ -172,6 +172,8 @@ Namespace Global.FarPoint.Win.Spread
         End Sub
 
         Friend Shared Function FormatText(oVal As Object, oTyp As CellType.ICellType) As String
+            ' 値のないボタンのセルは その表示文字（紐付けの項目名など）
+            If oVal Is Nothing AndAlso TypeOf oTyp Is CellType.ButtonCellType Then Return CType(oTyp, CellType.ButtonCellType).Text
             If oVal Is Nothing OrElse TypeOf oVal Is DBNull OrElse TypeOf oVal Is Image Then Return ""
             Dim oNum = TryCast(oTyp, CellType.NumberCellType)
             If oNum IsNot Nothing AndAlso IsNumeric(oVal) Then

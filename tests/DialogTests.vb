@@ -19,20 +19,6 @@ Public Class DialogTests
         AppForms.o1FrmAas1 = Nothing
     End Sub
 
-    ' Runs act on the first shown form of type T once the modal loop of the code under test is running.
-    Private Shared Sub OnShow(Of T As Form)(act As Action(Of T))
-        Dim tmr As New Timer With {.Interval = 50}
-        Dim nTck As Integer = 0
-        AddHandler tmr.Tick, Sub()
-                                 nTck += 1
-                                 Dim oFrm = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
-                                 If oFrm Is Nothing AndAlso nTck < 100 Then Exit Sub
-                                 tmr.Stop() : tmr.Dispose()
-                                 If oFrm IsNot Nothing Then act(oFrm)
-                             End Sub
-        tmr.Start()
-    End Sub
-
     Private Shared Sub RunPrivate(oObj As Object, qNme As String)
         oObj.GetType().GetMethod(qNme, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oObj, Nothing)
     End Sub
