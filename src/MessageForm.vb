@@ -23,8 +23,6 @@ Public Class MessageForm
         Me.PicIco1.Location = New Point(16, 16)
         Me.PicIco1.Size = New Size(32, 32)
         Me.LblMsg1.Location = New Point(60, 20)
-        Me.LblMsg1.AutoSize = True
-        Me.LblMsg1.MaximumSize = New Size(520, 0)
         Me.BtnAns1.Size = New Size(100, 30)
         Me.BtnAns2.Size = New Size(100, 30)
         Me.BtnAns3.Size = New Size(100, 30)
@@ -147,9 +145,10 @@ Public Class MessageForm
         Me.Text = qTtl
         PicIco1.Image = oIco.ToBitmap()
         LblMsg1.Text = qMsg
-        nWid = Math.Max(LblMsg1.PreferredSize.Width + 80, qBtnA.Length * 110 + 30)
+        LblMsg1.Size = TextRenderer.MeasureText(qMsg, LblMsg1.Font, New Size(520, 0), TextFormatFlags.WordBreak)   '幅520で折り返した全行の大きさ
+        nWid = Math.Max(LblMsg1.Width + 80, qBtnA.Length * 110 + 30)
         nWid = Math.Max(nWid, 300)
-        Me.ClientSize = New Size(nWid, Math.Max(LblMsg1.PreferredSize.Height, 32) + 90)
+        Me.ClientSize = New Size(nWid, Math.Max(LblMsg1.Height, 32) + 90)
         For nBtn = 0 To 2
             With oBtnA(nBtn)
                 .Visible = nBtn < qBtnA.Length

@@ -53,6 +53,20 @@ Public Class DialogTests
     End Sub
 
     <Test>
+    Public Sub MessageShowsEveryLineOfAWrappedQuestion()
+        Dim bFit As Boolean = False
+        OnShow(Of MessageForm)(Sub(m)
+                                   Dim nHgt = TextRenderer.MeasureText(m.LblMsg1.Text, m.LblMsg1.Font, New Drawing.Size(m.LblMsg1.Width, 0), TextFormatFlags.WordBreak).Height
+                                   bFit = m.LblMsg1.Height >= nHgt AndAlso m.LblMsg1.Bottom <= m.BtnAns1.Top
+                                   m.BtnAns2.PerformClick()
+                               End Sub)
+        Using oMnu As New MainMenuForm
+            RunPrivate(oMnu, "aFst_Bak")    ' バックアップの確認：長い行が折り返し、最後に「よろしいですか？」
+        End Using
+        Assert.That(bFit, [Is].True)
+    End Sub
+
+    <Test>
     Public Sub LicenceInformationShowsTheLicenceText()
         FormUtil.o0App.qLicInf = "▼ライセンス 123"
         Dim qShown As String = ""
