@@ -14,25 +14,30 @@ set -eu
 cd "$(dirname "$0")"
 S=$PWD
 PY=/usr/bin/python3
+mkdir -p run
+exec 9> /run/lock/vendor-example-standin.lock
+flock 9
 up() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
 
 # Names
 grep -q "ftp.vendor.example" /etc/hosts ||
     echo "127.0.0.1 www.vendor.example cloud.vendor.example ftp.vendor.example smtp.vendor.example" >> /etc/hosts
 
-# Certificate (a CA of this machine and the servers' certificate for *.vendor.example)
-mkdir -p run
-if [ ! -s run/srv.crt ]; then
+# Certificate: one per machine (whichever worktree starts the servers), a CA of this machine and
+# the servers' certificate for *.vendor.example; the CA joins the system's trust store
+C=/etc/ssl/vendor-example-standin
+if [ ! -s $C/srv.crt ]; then
+    mkdir -p $C
     openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=vendor.example stand-in CA" \
-        -keyout run/ca.key -out run/ca.crt 2>/dev/null
+        -keyout $C/ca.key -out $C/ca.crt 2>/dev/null
     openssl req -newkey rsa:2048 -nodes -subj "/CN=www.vendor.example" \
-        -keyout run/srv.key -out run/srv.csr 2>/dev/null
-    printf "subjectAltName=DNS:vendor.example,DNS:*.vendor.example\n" > run/srv.ext
-    openssl x509 -req -in run/srv.csr -CA run/ca.crt -CAkey run/ca.key -CAcreateserial -days 3650 \
-        -extfile run/srv.ext -out run/srv.crt 2>/dev/null
+        -keyout $C/srv.key -out $C/srv.csr 2>/dev/null
+    printf "subjectAltName=DNS:vendor.example,DNS:*.vendor.example\n" > $C/srv.ext
+    openssl x509 -req -in $C/srv.csr -CA $C/ca.crt -CAkey $C/ca.key -CAcreateserial -days 3650 \
+        -extfile $C/srv.ext -out $C/srv.crt 2>/dev/null
 fi
-if ! cmp -s run/ca.crt /usr/local/share/ca-certificates/vendor-example-standin.crt; then
-    cp run/ca.crt /usr/local/share/ca-certificates/vendor-example-standin.crt
+if ! cmp -s $C/ca.crt /usr/local/share/ca-certificates/vendor-example-standin-ca.crt; then
+    cp $C/ca.crt /usr/local/share/ca-certificates/vendor-example-standin-ca.crt
     update-ca-certificates > /dev/null 2>&1
 fi
 
@@ -48,13 +53,16 @@ ver=$(sed -n 's/.*z1AppVer *= *"\(........\).*/\1/p' ../src/AppConfig.vb)
 
 # Servers
 up 21 || (cd ftp && nohup $PY -m pyftpdlib -i 127.0.0.1 -p 21 -w -d "$S/ftp" \
-    -u ftpuser -P "<ftp-password>" > "$S/run/ftp.log" 2>&1 &)
+    -u ftpuser -P "<ftp-password>" > "$S/run/ftp.log" 2>&1 &) 9>&-
+# (each connection's TLS handshake in its own thread, with a time limit: a stalled client blocks no other)
 up 443 || (cd $W && nohup $PY -c "import http.server as h, ssl
+h.SimpleHTTPRequestHandler.timeout = 10
 s = h.ThreadingHTTPServer(('127.0.0.1', 443), h.SimpleHTTPRequestHandler)
-c = ssl.SSLContext(ssl.PROTOCOL_TLS_SERVER); c.load_cert_chain('$S/run/srv.crt', '$S/run/srv.key')
-s.socket = c.wrap_socket(s.socket, server_side=True); s.serve_forever()" > "$S/run/www.log" 2>&1 &)
+c = ssl.SSLContext(ssl.PROTOCOL_TLS_SERVER); c.load_cert_chain('$C/srv.crt', '$C/srv.key')
+s.socket = c.wrap_socket(s.socket, server_side=True, do_handshake_on_connect=False); s.serve_forever()" \
+    > "$S/run/www.log" 2>&1 &) 9>&-
 up 587 || (nohup $PY -m aiosmtpd -n -l 127.0.0.1:587 -c aiosmtpd.handlers.Mailbox "$S/mail" \
-    > "$S/run/smtp.log" 2>&1 &)
+    > "$S/run/smtp.log" 2>&1 &) 9>&-
 
 for p in 21 443 587; do
     for i in $(seq 50); do up $p && break; sleep 0.1; done

@@ -74,7 +74,7 @@ Public Class CloudTests
         End Using
     End Sub
 
-    <Test, Ignore("until MessageForm lands")>
+    <Test>
     Public Sub MaintenanceCheckShowsTheLabelAndTheNoticeWhileANoticeIsServed()
         Ftp(AppConfig.FtpBaseUrl & "kob7mnt.dat", "定期メンテナンス中")
         Try
@@ -176,7 +176,7 @@ Public Class CloudTests
 
     ' --- the cloud edition ---
 
-    <Test, Ignore("until MessageForm lands")>
+    <Test>
     Public Sub EverEditionHoldsItsGroupWhileInUseAndBacksUpToTheCloudAtTheEnd()
         Dim oFnc = ActionHelpers.Features, oMax = ActionHelpers.o1Max
         ActionHelpers.o1Max.GroupLimit = 1
@@ -197,7 +197,7 @@ Public Class CloudTests
         End Try
     End Sub
 
-    <Test, Ignore("until FormUtil.2 and MessageForm land")>
+    <Test>
     Public Sub SkyEditionUploadsItsFilesAtTheEndAndFetchesThemAtTheStart()
         Dim oMax = ActionHelpers.o1Max, oLcl = AaxRecordLoader.LocalData
         ActionHelpers.o1Max.GroupLimit = 1
