@@ -149,6 +149,15 @@ Public Class SheetTests
         SpreadReader.aXss_SetTxt(Aab1, 2, 4, "")
         ActionHelpers.aZzc_ZipAdr(1, 2)
         Assert.That(SpreadReader.qXss_GetTxt(Aab1, 2, 4), [Is].EqualTo("100-0001"))
+        ' Several addresses: the user picks one (sel1 "zip")
+        SpreadReader.aXss_SetTxt(Aab1, 2, 4, "600-8216")
+        TestData.OnShow(Of ItemSelectDialog)(Sub(d)
+                                                 d.LstSel1.SelectedIndex = 1
+                                                 d.BtnOk1.PerformClick()
+                                             End Sub)
+        ActionHelpers.aZzc_ZipAdr(1, 1)
+        Assert.That(SpreadReader.qXss_GetTxt(Aab1, 2, 5), [Is].EqualTo(ActionHelpers.CurrentSelection.SelectionText))
+        Assert.That(ActionHelpers.CurrentSelection.ClipText.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)(1), [Is].EqualTo(ActionHelpers.CurrentSelection.SelectionText))
         File.Delete(qZip)
     End Sub
 
