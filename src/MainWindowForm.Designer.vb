@@ -54,6 +54,7 @@ Partial Class MainWindowForm
         aRbn_Add(oGrp, "prr", "一覧印刷プレビュー（範囲）", "", "aas")
         aRbn_Add(oGrp, "prb", "基本入力印刷プレビュー", "", "aab")
         aRbn_Add(oGrp, "prh", "履歴入力印刷プレビュー", "", "aah")
+        aRbn_Add(oGrp, "prv", "基本入力印刷（印刷書式）", "", "aab")
         aRbn_Add(oGrp, "clr", "背景色", "", "")
         RbnRbn1.Items.Add(oGrp)
 
@@ -90,6 +91,8 @@ Partial Class MainWindowForm
         RbnRbn1.Items.Add(oGrp)
 
         oGrp = New RibbonGroup("ツール")
+        aRbn_Add(oGrp, "hed", "項目設定", "", "aas")
+        aRbn_Add(oGrp, "mvh", "項目移動", "mvh", "aas")
         aRbn_Add(oGrp, "tmp", "一時データ消去", "", "")
         aRbn_Add(oGrp, "fol", "データフォルダーを開く", "fol", "")
         aRbn_Add(oGrp, "fos", "ソフトフォルダーを開く", "fol", "")
