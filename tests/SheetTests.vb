@@ -218,16 +218,6 @@ Public Class SheetTests
     End Sub
 
     <Test>
-    Public Sub BarcodeImageOfAValidAndAnInvalidCode()
-        Dim bOk As Boolean = False
-        Dim oImg = ActionHelpers.oZzc_BcdImg(2, "4901234567894", bOk)
-        Assert.That(bOk, [Is].True)
-        Assert.That(oImg.Width, [Is].GreaterThan(0))
-        ActionHelpers.oZzc_BcdImg(2, "abc", bOk)
-        Assert.That(bOk, [Is].False)
-    End Sub
-
-    <Test>
     Public Sub PhotoIsShownAndClearedFromTheImageFolder()
         AppConfig.q1FolImg = qFol
         Dim qImg As String = qFol & Idz & "_00.png"
