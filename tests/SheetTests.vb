@@ -12,6 +12,9 @@ Public Class SheetTests
     Private oFnc As ActionHelpers.FncStr
     Private oGrpA As FormUtil.GrpStr()
     Private qImgFol As String
+    Private oHed As AaxRecordLoader.HedStr
+    Private oIni As AaxRecordLoader.IniStr
+    Private oPrs As AaxRecordLoader.PrsStr
     Private oMsgA As New List(Of String)
     Private nAns As Integer
     Private WithEvents oTmr As New Timer With {.Interval = 100}
@@ -19,6 +22,7 @@ Public Class SheetTests
     <SetUp>
     Public Sub OpenTheSheet()
         oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oFnc = ActionHelpers.Features : oGrpA = FormUtil.o0GrpA : qImgFol = AppConfig.q1FolImg
+        oHed = AaxRecordLoader.Header : oIni = AaxRecordLoader.IniData : oPrs = AaxRecordLoader.Preset
         qFol = TestData.MakeDataFolder()
         ReDim FormUtil.o0GrpA(10) : FormUtil.o0GrpA(1).qGrp = "＜グループ1＞"
         With FormUtil.o0App
@@ -45,6 +49,7 @@ Public Class SheetTests
         AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
         AppConfig.FlowState = "" : AppConfig.AaaKind = ""
         FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : AppConfig.q1FolImg = qImgFol
+        AaxRecordLoader.Header = oHed : AaxRecordLoader.IniData = oIni : AaxRecordLoader.Preset = oPrs
         ActionHelpers.o1Row = Nothing
         Directory.Delete(qFol, True)
     End Sub
