@@ -206,6 +206,14 @@ Public Class SheetTests
         ActionHelpers.HandleSpreadCell(Aab1, 1, 2, 3)
         Assert.That(SpreadReader.qXss_GetTxt(Aab1, 2, 3), [Is].EqualTo("ゴールド"))
         Assert.That(AppConfig.IsChanged, [Is].True)
+        ' Edit: the list as the user leaves it is saved (mas)
+        TestData.OnShow(Of MasterDialog)(Sub(d)
+                                             d.TxtMas1.Text &= vbCrLf & "シルバー"
+                                             d.BtnOk1.PerformClick()
+                                         End Sub)
+        ActionHelpers.HandleSpreadCell(Aab1, 3, 2, 3)
+        AaxRecordLoader.LoadFile("mas")
+        Assert.That(AaxRecordLoader.MasterData.Clipboard, [Is].EqualTo("ゴールド" & vbCrLf & "シルバー"))
     End Sub
 
     <Test>
