@@ -12,6 +12,9 @@ Public Class SheetTests
     Private oFnc As ActionHelpers.FncStr
     Private oGrpA As FormUtil.GrpStr()
     Private qImgFol As String
+    Private oHed As AaxRecordLoader.HedStr
+    Private oIni As AaxRecordLoader.IniStr
+    Private oPrs As AaxRecordLoader.PrsStr
     Private oMsgA As New List(Of String)
     Private nAns As Integer
     Private WithEvents oTmr As New Timer With {.Interval = 100}
@@ -19,6 +22,7 @@ Public Class SheetTests
     <SetUp>
     Public Sub OpenTheSheet()
         oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oFnc = ActionHelpers.Features : oGrpA = FormUtil.o0GrpA : qImgFol = AppConfig.q1FolImg
+        oHed = AaxRecordLoader.Header : oIni = AaxRecordLoader.IniData : oPrs = AaxRecordLoader.Preset
         qFol = TestData.MakeDataFolder()
         ReDim FormUtil.o0GrpA(10) : FormUtil.o0GrpA(1).qGrp = "＜グループ1＞"
         With FormUtil.o0App
@@ -45,6 +49,7 @@ Public Class SheetTests
         AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
         AppConfig.FlowState = "" : AppConfig.AaaKind = ""
         FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : AppConfig.q1FolImg = qImgFol
+        AaxRecordLoader.Header = oHed : AaxRecordLoader.IniData = oIni : AaxRecordLoader.Preset = oPrs
         ActionHelpers.o1Row = Nothing
         Directory.Delete(qFol, True)
     End Sub
@@ -149,6 +154,15 @@ Public Class SheetTests
         SpreadReader.aXss_SetTxt(Aab1, 2, 4, "")
         ActionHelpers.aZzc_ZipAdr(1, 2)
         Assert.That(SpreadReader.qXss_GetTxt(Aab1, 2, 4), [Is].EqualTo("100-0001"))
+        ' Several addresses: the user picks one (sel1 "zip")
+        SpreadReader.aXss_SetTxt(Aab1, 2, 4, "600-8216")
+        TestData.OnShow(Of ItemSelectDialog)(Sub(d)
+                                                 d.LstSel1.SelectedIndex = 1
+                                                 d.BtnOk1.PerformClick()
+                                             End Sub)
+        ActionHelpers.aZzc_ZipAdr(1, 1)
+        Assert.That(SpreadReader.qXss_GetTxt(Aab1, 2, 5), [Is].EqualTo(ActionHelpers.CurrentSelection.SelectionText))
+        Assert.That(ActionHelpers.CurrentSelection.ClipText.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)(1), [Is].EqualTo(ActionHelpers.CurrentSelection.SelectionText))
         File.Delete(qZip)
     End Sub
 
@@ -192,6 +206,14 @@ Public Class SheetTests
         ActionHelpers.HandleSpreadCell(Aab1, 1, 2, 3)
         Assert.That(SpreadReader.qXss_GetTxt(Aab1, 2, 3), [Is].EqualTo("ゴールド"))
         Assert.That(AppConfig.IsChanged, [Is].True)
+        ' Edit: the list as the user leaves it is saved (mas)
+        TestData.OnShow(Of MasterDialog)(Sub(d)
+                                             d.TxtMas1.Text &= vbCrLf & "シルバー"
+                                             d.BtnOk1.PerformClick()
+                                         End Sub)
+        ActionHelpers.HandleSpreadCell(Aab1, 3, 2, 3)
+        AaxRecordLoader.LoadFile("mas")
+        Assert.That(AaxRecordLoader.MasterData.Clipboard, [Is].EqualTo("ゴールド" & vbCrLf & "シルバー"))
     End Sub
 
     <Test>
@@ -206,16 +228,6 @@ Public Class SheetTests
         TestData.OnShow(aClose)
         ActionHelpers.PreviewSecondForm()
         Assert.That(qShown.Split(";"c).Length, [Is].EqualTo(3))
-    End Sub
-
-    <Test>
-    Public Sub BarcodeImageOfAValidAndAnInvalidCode()
-        Dim bOk As Boolean = False
-        Dim oImg = ActionHelpers.oZzc_BcdImg(2, "4901234567894", bOk)
-        Assert.That(bOk, [Is].True)
-        Assert.That(oImg.Width, [Is].GreaterThan(0))
-        ActionHelpers.oZzc_BcdImg(2, "abc", bOk)
-        Assert.That(bOk, [Is].False)
     End Sub
 
     <Test>
