@@ -52,13 +52,22 @@ Public Class CloudTests
         Return ""
     End Function
 
-    ' Closes the message boxes a job shows (a timer ticking in their modal loop)
-    Private Function AutoClose() As System.Windows.Forms.Timer
-        Dim oTmr As New System.Windows.Forms.Timer With {.Interval = 300}
-        AddHandler oTmr.Tick, Sub() Application.OpenForms.Cast(Of Form).ToList().ForEach(Sub(f) f.Close())
+    ' Answers the modal windows a job opens (a timer ticking in their modal loop): each act on the next
+    ' one shown, the rest closed
+    Private Function Answer(ParamArray oActA() As Action(Of Form)) As System.Windows.Forms.Timer
+        Dim nNxt As Integer = 0
+        Dim oTmr As New System.Windows.Forms.Timer With {.Interval = 150}
+        AddHandler oTmr.Tick, Sub()
+                                  Dim oFrm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
+                                  If oFrm Is Nothing Then Exit Sub
+                                  nNxt += 1
+                                  If nNxt <= oActA.Length Then oActA(nNxt - 1)(oFrm) Else oFrm.Close()
+                              End Sub
         oTmr.Start()
         Return oTmr
     End Function
+
+    Private Shared ReadOnly Yes As Action(Of Form) = Sub(f) CType(f, MessageForm).BtnAns1.PerformClick()
 
     Private Sub Run(qSub As String)
         GetType(AppConfig).GetMethod(qSub, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
@@ -78,7 +87,7 @@ Public Class CloudTests
     Public Sub MaintenanceCheckShowsTheLabelAndTheNoticeWhileANoticeIsServed()
         Ftp(AppConfig.FtpBaseUrl & "kob7mnt.dat", "定期メンテナンス中")
         Try
-            Using oLbl As New Label With {.Visible = False}, oTmr As New System.Windows.Forms.Timer With {.Enabled = True}, oCls = AutoClose()
+            Using oLbl As New Label With {.Visible = False}, oTmr As New System.Windows.Forms.Timer With {.Enabled = True}, oCls = Answer()
                 ActionHelpers.CheckMaintenance(oLbl, oTmr)
                 Assert.That(oLbl.Visible And oTmr.Enabled, [Is].True)
             End Using
@@ -186,7 +195,7 @@ Public Class CloudTests
         Try
             Run("aZza_EvrFst")
             Assert.That(Ftp(Dat & "kob7x001.use"), Does.StartWith(Environment.MachineName & vbTab))
-            Using oCls = AutoClose()
+            Using oCls = Answer()
                 Run("aZza_EvrEnd")
             End Using
             Assert.Throws(Of WebException)(Sub() Ftp(Dat & "kob7x001.use"))
@@ -205,7 +214,7 @@ Public Class CloudTests
         With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 2 : .qFolDatS = qTmp : .nGrpNow = 1 : End With
         File.WriteAllText(qTmp & "kob7x001.mdb", "group 1")
         Try
-            Using oCls = AutoClose()
+            Using oCls = Answer()
                 AppConfig.aZza_SkyEnd()
                 Assert.That(File.Exists(qTmp & "kob7x001.mdx") And Not File.Exists(qTmp & "kob7x001.mdb"), [Is].True)
                 Run("aZza_SkyFst")
@@ -214,6 +223,39 @@ Public Class CloudTests
             Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x001.use"), Does.StartWith(Environment.MachineName & vbTab))
         Finally
             ActionHelpers.o1Max = oMax : AaxRecordLoader.LocalData = oLcl
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub SkyGroupChangeUploadsTheGroupLeftAndDownloadsTheGroupChosen()
+        Dim qTpl = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl/"))
+        Dim oMax = ActionHelpers.o1Max, oFnc = ActionHelpers.Features, oGrpA = FormUtil.o0GrpA
+        For Each f In Directory.GetFiles(qTpl) : File.Copy(f, qTmp & Path.GetFileName(f)) : Next
+        Run("aZza_Ini")
+        With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 2 : .qNbx = Nbx : .qFolDatS = qTmp : .qFolTmp = qTmp : .nGrpNow = 1 : End With
+        AppConfig.aZza_Set()
+        AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
+        Assert.That(CloudSync.bSky_UplFilEch(0, AppConfig.FtpSkyDataUrl & Nbx & "/", qTmp, "kob7x002.mdb", 0, ""), [Is].True)
+        Try
+            Using oAns = Answer(Yes)
+                AppForms.o1FrmAaa1 = New MainWindowForm : AppForms.o1FrmAaa1.Show() : Application.DoEvents()
+            End Using
+            File.Delete(qTmp & "kob7x002.mdb")
+            Using oAns = Answer(Sub(f)
+                                    CType(f, GroupSelectDialog).LstGrp1.SelectedIndex = 1
+                                    CType(f, GroupSelectDialog).BtnOk1.PerformClick()
+                                End Sub, Yes)
+                ActionHelpers.ChangeGroup()
+            End Using
+            Assert.That(FormUtil.o0App.nGrpNow, [Is].EqualTo(2))
+            Assert.That(File.Exists(qTmp & "kob7x002.mdb"), [Is].True)
+            Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x002.use"), Does.StartWith(Environment.MachineName & vbTab))
+            Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x.grp"), [Is].Not.Empty)
+            Assert.Throws(Of WebException)(Sub() Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x001.use"))
+        Finally
+            AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
+            AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
+            ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : AppConfig.FlowState = "" : AppConfig.IsChanged = False
         End Try
     End Sub
 
