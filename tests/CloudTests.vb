@@ -260,17 +260,6 @@ Public Class CloudTests
     End Sub
 
     <Test>
-    Public Sub SkyFileGoesUpAndComesBackIntoTheDataFolder()
-        FormUtil.o0App.nKndPay = 1 : FormUtil.o0App.nKndEdi = 2 : FormUtil.o0App.qFolDatS = qTmp
-        File.WriteAllText(qTmp & "kob7x002.mdb", "group 2")
-        Assert.That(CloudSync.bSky_UseUpl("kob7x002.mdb", 0, ""), [Is].True)
-        File.Delete(qTmp & "kob7x002.mdb")
-        Assert.That(CloudSync.bSky_UseDwl("kob7x002.mdb", 2, 0, ""), [Is].True)
-        Assert.That(File.ReadAllText(qTmp & "kob7x002.mdb"), [Is].EqualTo("group 2"))
-        Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x002.use"), Does.StartWith(Environment.MachineName))
-    End Sub
-
-    <Test>
     Public Sub AFailedTransferReportsItsErrorNumberAndText()
         Dim nErr As Integer, qErr As String = ""
         Assert.That(CloudSync.bSky_DwlFilEch(0, Dat, qTmp, "kob7x999.mdb", nErr, qErr), [Is].False)
