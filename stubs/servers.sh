@@ -15,7 +15,7 @@ cd "$(dirname "$0")"
 S=$PWD
 PY=/usr/bin/python3
 mkdir -p run
-exec 9> /run/lock/vendor-example-standin.lock
+exec 9> /tmp/vendor-example-standin.lock
 flock 9
 up() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
 
