@@ -517,7 +517,9 @@ Namespace Global.FarPoint.Win.Spread
         Public Sub SetValue(nRow As Integer, nCol As Integer, oVal As Object)
             Dim qFld As String = Nothing
             If oDatRowL IsNot Nothing AndAlso oBndD.TryGetValue(nCol, qFld) Then
-                oDatRowL(nRow)(qFld) = If(oVal, DBNull.Value)
+                ' An empty text in a column that is not text is an empty value, as the grid stores it.
+                Dim bNul As Boolean = oVal Is Nothing OrElse (TypeOf oVal Is String AndAlso CStr(oVal) = "" AndAlso oDatRowL(nRow).Table.Columns(qFld).DataType IsNot GetType(String))
+                oDatRowL(nRow)(qFld) = If(bNul, DBNull.Value, oVal)
             Else
                 Cells.Get(nRow, nCol).oVal = oVal
             End If

@@ -275,7 +275,8 @@ Public Class DataTests
         AddCustomer(1, "1000000000000001", "青木", "03-1111")
         OpenWindow()
         ActionHelpers.o1Max.nAasRowS = 2
-        Dim qClp As String = String.Join(vbTab, Enumerable.Range(1, 8).Select(Function(n) If(n = 8, "馬場", ""))) & vbTab & "" & vbTab & "" & vbTab & "" & vbTab & "０６－２２２２" & vbCrLf & "千葉" & vbCrLf
+        ' The first row reaches past the date columns into the amounts, which stay empty.
+        Dim qClp As String = String.Join(vbTab, Enumerable.Range(1, 51).Select(Function(n) If(n = 8, "馬場", If(n = 12, "０６－２２２２", "")))) & vbCrLf & "千葉" & vbCrLf
         Assert.That(AaxRecordLoader.ProcessData("imp", 0, Nothing, 0, qClp), [Is].True)
         Assert.That(Sql("kob7x001.mdb", "SELECT group_concat([qIdz] || [qStr08]) FROM TblAax"), [Is].EqualTo("1000000000000001青木,1000000000000003馬場"))
         Assert.That(AaxRecordLoader.ProcessData("tln", 12, Nothing, 0, ""), [Is].True)
