@@ -46,29 +46,11 @@ Public Class ConditionDialog
         For nIdx = 1 To 12
             Me.CboMon1.Items.Add(nIdx.ToString & "月")
         Next
-        Me.BtnOk1.Text = "指定(&O)"
-        Me.BtnOk1.Location = New Point(174, 206)
-        Me.BtnOk1.Size = New Size(100, 30)
-        Me.BtnCan1.Text = "キャンセル"
-        Me.BtnCan1.Location = New Point(280, 206)
-        Me.BtnCan1.Size = New Size(100, 30)
-        Me.BtnCan1.DialogResult = DialogResult.Cancel
         Me.Controls.Add(Me.LblHed1)
         Me.Controls.Add(Me.TxtCon1)
         Me.Controls.Add(Me.TxtCon2)
         Me.Controls.Add(Me.CboMon1)
-        Me.Controls.Add(Me.BtnOk1)
-        Me.Controls.Add(Me.BtnCan1)
-        Me.AcceptButton = Me.BtnOk1
-        Me.CancelButton = Me.BtnCan1
-        Me.ClientSize = New Size(396, 250)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Name = "ConditionDialog"
+        a_DiaSet(Me, 396, 250, Me.BtnOk1, "指定(&O)", Me.BtnCan1, "キャンセル", True)
     End Sub
 
     Private Sub ConditionDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -15,26 +15,8 @@ Public Class FindDialog
     Private Sub InitializeComponent()
         Me.CboFnd1.Location = New Point(16, 16)
         Me.CboFnd1.Size = New Size(320, 24)
-        Me.BtnOk1.Text = "検索(&F)"
-        Me.BtnOk1.Location = New Point(130, 52)
-        Me.BtnOk1.Size = New Size(100, 30)
-        Me.BtnCan1.Text = "キャンセル"
-        Me.BtnCan1.Location = New Point(236, 52)
-        Me.BtnCan1.Size = New Size(100, 30)
-        Me.BtnCan1.DialogResult = DialogResult.Cancel
         Me.Controls.Add(Me.CboFnd1)
-        Me.Controls.Add(Me.BtnOk1)
-        Me.Controls.Add(Me.BtnCan1)
-        Me.AcceptButton = Me.BtnOk1
-        Me.CancelButton = Me.BtnCan1
-        Me.ClientSize = New Size(352, 96)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Name = "FindDialog"
+        a_DiaSet(Me, 352, 96, Me.BtnOk1, "検索(&F)", Me.BtnCan1, "キャンセル", True)
     End Sub
 
     Private Sub FindDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load

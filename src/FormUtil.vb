@@ -26,6 +26,30 @@ Partial Module FormUtil
         a_ClpAry(qClp, vbCrLf, nRetRowS, qRetA)
     End Sub
 
+    Public Sub a_DiaSet(oFrm As Form, nWid As Integer, nHgt As Integer, oOk As Button, qOk As String, oCan As Button, qCan As String, bAcc As Boolean)
+        'ダイアログの共通設定：右下のボタン行（oOk・oCan、100×30）、ClientSize、フォント、固定枠、画面中央、Name（クラス名）
+        'oCan は右端のキャンセル・閉じる（oOk が Nothing なら ＯＫ 扱いの 1つだけ）、bAcc: Enter で確定（oOk、1つだけなら oCan）
+        If oOk IsNot Nothing Then
+            oOk.Text = qOk
+            oOk.SetBounds(nWid - 222, nHgt - 44, 100, 30)
+            oFrm.Controls.Add(oOk)
+        End If
+        oCan.Text = qCan
+        oCan.SetBounds(nWid - 116, nHgt - 44, 100, 30)
+        oCan.DialogResult = If(oOk Is Nothing, DialogResult.OK, DialogResult.Cancel)
+        oFrm.Controls.Add(oCan)
+        If bAcc Then oFrm.AcceptButton = If(oOk, oCan)
+        oFrm.CancelButton = oCan
+        oFrm.ClientSize = New Size(nWid, nHgt)
+        oFrm.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        oFrm.FormBorderStyle = FormBorderStyle.FixedDialog
+        oFrm.MaximizeBox = False
+        oFrm.MinimizeBox = False
+        oFrm.ShowInTaskbar = False
+        oFrm.StartPosition = FormStartPosition.CenterScreen
+        oFrm.Name = oFrm.GetType().Name
+    End Sub
+
     Public Sub a_FrmCtr(oFrm As Form, bPar As Boolean)
         'フォーム・センタリング（bPar: 親フォームの中央、それ以外は画面の中央）
         Dim oRct As Rectangle

@@ -15,26 +15,8 @@ Public Class GroupSelectDialog
     Private Sub InitializeComponent()
         Me.LstGrp1.Location = New Point(16, 16)
         Me.LstGrp1.Size = New Size(320, 260)
-        Me.BtnOk1.Text = "選択(&O)"
-        Me.BtnOk1.Location = New Point(130, 286)
-        Me.BtnOk1.Size = New Size(100, 30)
-        Me.BtnCan1.Text = "キャンセル"
-        Me.BtnCan1.Location = New Point(236, 286)
-        Me.BtnCan1.Size = New Size(100, 30)
-        Me.BtnCan1.DialogResult = DialogResult.Cancel
         Me.Controls.Add(Me.LstGrp1)
-        Me.Controls.Add(Me.BtnOk1)
-        Me.Controls.Add(Me.BtnCan1)
-        Me.AcceptButton = Me.BtnOk1
-        Me.CancelButton = Me.BtnCan1
-        Me.ClientSize = New Size(352, 330)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Name = "GroupSelectDialog"
+        a_DiaSet(Me, 352, 330, Me.BtnOk1, "選択(&O)", Me.BtnCan1, "キャンセル", True)
     End Sub
 
     Private Sub GroupSelectDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load

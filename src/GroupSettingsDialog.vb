@@ -23,25 +23,8 @@ Public Class GroupSettingsDialog
         Me.DgvGrp1.Columns(0).ReadOnly = True
         Me.DgvGrp1.Columns(0).Width = 60
         Me.DgvGrp1.Columns(1).Width = 320
-        Me.BtnSve1.Text = "保存(&S)"
-        Me.BtnSve1.Location = New Point(210, 326)
-        Me.BtnSve1.Size = New Size(100, 30)
-        Me.BtnClo1.Text = "閉じる"
-        Me.BtnClo1.Location = New Point(316, 326)
-        Me.BtnClo1.Size = New Size(100, 30)
-        Me.BtnClo1.DialogResult = DialogResult.Cancel
         Me.Controls.Add(Me.DgvGrp1)
-        Me.Controls.Add(Me.BtnSve1)
-        Me.Controls.Add(Me.BtnClo1)
-        Me.CancelButton = Me.BtnClo1
-        Me.ClientSize = New Size(432, 370)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Name = "GroupSettingsDialog"
+        a_DiaSet(Me, 432, 370, Me.BtnSve1, "保存(&S)", Me.BtnClo1, "閉じる", False)
     End Sub
 
     Private Sub GroupSettingsDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -15,26 +15,8 @@ Public Class LinkSelectDialog
     Private Sub InitializeComponent()
         Me.LstLnk1.Location = New Point(16, 16)
         Me.LstLnk1.Size = New Size(260, 250)
-        Me.BtnOk1.Text = "紐付け(&O)"
-        Me.BtnOk1.Location = New Point(70, 276)
-        Me.BtnOk1.Size = New Size(100, 30)
-        Me.BtnCan1.Text = "キャンセル"
-        Me.BtnCan1.Location = New Point(176, 276)
-        Me.BtnCan1.Size = New Size(100, 30)
-        Me.BtnCan1.DialogResult = DialogResult.Cancel
         Me.Controls.Add(Me.LstLnk1)
-        Me.Controls.Add(Me.BtnOk1)
-        Me.Controls.Add(Me.BtnCan1)
-        Me.AcceptButton = Me.BtnOk1
-        Me.CancelButton = Me.BtnCan1
-        Me.ClientSize = New Size(292, 320)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Name = "LinkSelectDialog"
+        a_DiaSet(Me, 292, 320, Me.BtnOk1, "紐付け(&O)", Me.BtnCan1, "キャンセル", True)
     End Sub
 
     Private Sub LinkSelectDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load

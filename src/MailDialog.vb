@@ -23,27 +23,10 @@ Public Class MailDialog
         Me.TxtBdy1.Size = New Size(460, 240)
         Me.TxtBdy1.Multiline = True
         Me.TxtBdy1.ScrollBars = ScrollBars.Vertical
-        Me.BtnSnd1.Text = "メーラーへ(&S)"
-        Me.BtnSnd1.Location = New Point(270, 330)
-        Me.BtnSnd1.Size = New Size(100, 30)
-        Me.BtnClo1.Text = "閉じる"
-        Me.BtnClo1.Location = New Point(376, 330)
-        Me.BtnClo1.Size = New Size(100, 30)
-        Me.BtnClo1.DialogResult = DialogResult.Cancel
         Me.Controls.Add(Me.TxtTo1)
         Me.Controls.Add(Me.TxtSub1)
         Me.Controls.Add(Me.TxtBdy1)
-        Me.Controls.Add(Me.BtnSnd1)
-        Me.Controls.Add(Me.BtnClo1)
-        Me.CancelButton = Me.BtnClo1
-        Me.ClientSize = New Size(492, 374)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Name = "MailDialog"
+        a_DiaSet(Me, 492, 374, Me.BtnSnd1, "メーラーへ(&S)", Me.BtnClo1, "閉じる", False)
     End Sub
 
     Private Sub MailDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -21,25 +21,9 @@ Public Class MasterDialog
         Me.TxtMas1.Size = New Size(400, 300)
         Me.TxtMas1.Multiline = True
         Me.TxtMas1.ScrollBars = ScrollBars.Vertical
-        Me.BtnOk1.Location = New Point(210, 326)
-        Me.BtnOk1.Size = New Size(100, 30)
-        Me.BtnCan1.Text = "キャンセル"
-        Me.BtnCan1.Location = New Point(316, 326)
-        Me.BtnCan1.Size = New Size(100, 30)
-        Me.BtnCan1.DialogResult = DialogResult.Cancel
         Me.Controls.Add(Me.LstMas1)
         Me.Controls.Add(Me.TxtMas1)
-        Me.Controls.Add(Me.BtnOk1)
-        Me.Controls.Add(Me.BtnCan1)
-        Me.CancelButton = Me.BtnCan1
-        Me.ClientSize = New Size(432, 370)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Name = "MasterDialog"
+        a_DiaSet(Me, 432, 370, Me.BtnOk1, "", Me.BtnCan1, "キャンセル", False)
     End Sub
 
     Private Sub MasterDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -20,29 +20,11 @@ Public Class PasswordDialog
         Me.TxtPwd1.Size = New Size(280, 24)
         Me.TxtPwd1.PasswordChar = "*"c
         Me.TxtPwd1.ImeMode = ImeMode.Disable
-        Me.BtnOk1.Text = "ＯＫ"
-        Me.BtnOk1.Location = New Point(90, 80)
-        Me.BtnOk1.Size = New Size(100, 30)
         Me.BtnOk1.DialogResult = DialogResult.OK
-        Me.BtnCan1.Text = "キャンセル"
-        Me.BtnCan1.Location = New Point(196, 80)
-        Me.BtnCan1.Size = New Size(100, 30)
-        Me.BtnCan1.DialogResult = DialogResult.Cancel
         Me.Controls.Add(Me.LblMsg1)
         Me.Controls.Add(Me.TxtPwd1)
-        Me.Controls.Add(Me.BtnOk1)
-        Me.Controls.Add(Me.BtnCan1)
-        Me.AcceptButton = Me.BtnOk1
-        Me.CancelButton = Me.BtnCan1
-        Me.ClientSize = New Size(312, 124)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
         Me.BackColor = BackgroundColor
-        Me.Name = "PasswordDialog"
+        a_DiaSet(Me, 312, 124, Me.BtnOk1, "ＯＫ", Me.BtnCan1, "キャンセル", True)
     End Sub
 
     '---------------------------------------------------------------------------

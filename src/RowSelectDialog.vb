@@ -20,26 +20,9 @@ Public Class RowSelectDialog
         Me.BtnAll1.Text = "全選択(&A)"
         Me.BtnAll1.Location = New Point(16, 366)
         Me.BtnAll1.Size = New Size(100, 30)
-        Me.BtnOk1.Text = "ＯＫ"
-        Me.BtnOk1.Location = New Point(330, 366)
-        Me.BtnOk1.Size = New Size(100, 30)
-        Me.BtnCan1.Text = "キャンセル"
-        Me.BtnCan1.Location = New Point(436, 366)
-        Me.BtnCan1.Size = New Size(100, 30)
-        Me.BtnCan1.DialogResult = DialogResult.Cancel
         Me.Controls.Add(Me.LstRow1)
         Me.Controls.Add(Me.BtnAll1)
-        Me.Controls.Add(Me.BtnOk1)
-        Me.Controls.Add(Me.BtnCan1)
-        Me.CancelButton = Me.BtnCan1
-        Me.ClientSize = New Size(552, 410)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Name = "RowSelectDialog"
+        a_DiaSet(Me, 552, 410, Me.BtnOk1, "ＯＫ", Me.BtnCan1, "キャンセル", False)
     End Sub
 
     Private Sub RowSelectDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load

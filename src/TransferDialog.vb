@@ -52,23 +52,8 @@ Public Class TransferDialog
         Me.LblRow1.AutoSize = True
         Me.NumEnd1.Location = New Point(180, 120)
         Me.NumEnd1.Size = New Size(100, 24)
-        Me.BtnOk1.Text = "実行(&O)"
-        Me.BtnOk1.Location = New Point(276, 160)
-        Me.BtnOk1.Size = New Size(100, 30)
-        Me.BtnCan1.Text = "キャンセル"
-        Me.BtnCan1.Location = New Point(382, 160)
-        Me.BtnCan1.Size = New Size(100, 30)
-        Me.BtnCan1.DialogResult = DialogResult.Cancel
-        Me.Controls.AddRange({Me.TxtFil1, Me.BtnRef1, Me.CboFld1, Me.CboDat1, Me.ChkHed1, Me.ChkHst1, Me.ChkUpd1, Me.NumStt1, Me.LblRow1, Me.NumEnd1, Me.BtnOk1, Me.BtnCan1})
-        Me.CancelButton = Me.BtnCan1
-        Me.ClientSize = New Size(498, 204)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
-        Me.Name = "TransferDialog"
+        Me.Controls.AddRange({Me.TxtFil1, Me.BtnRef1, Me.CboFld1, Me.CboDat1, Me.ChkHed1, Me.ChkHst1, Me.ChkUpd1, Me.NumStt1, Me.LblRow1, Me.NumEnd1})
+        a_DiaSet(Me, 498, 204, Me.BtnOk1, "実行(&O)", Me.BtnCan1, "キャンセル", False)
     End Sub
 
     Private ReadOnly Property bExp As Boolean
