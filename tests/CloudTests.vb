@@ -226,21 +226,34 @@ Public Class CloudTests
         End Try
     End Sub
 
-    <Test>
-    Public Sub SkyGroupChangeUploadsTheGroupLeftAndDownloadsTheGroupChosen()
+    ' The Sky edition's main window on a data folder made from the template (set by the test's own
+    ' call), the server holding an empty group 2 that the local folder lacks; gives what it changed
+    Private Function OpenSkyWindow() As Object()
         Dim qTpl = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl/"))
-        Dim oMax = ActionHelpers.o1Max, oFnc = ActionHelpers.Features, oGrpA = FormUtil.o0GrpA
+        Dim oSav As Object() = {ActionHelpers.o1Max, ActionHelpers.Features, FormUtil.o0GrpA}
         For Each f In Directory.GetFiles(qTpl) : File.Copy(f, qTmp & Path.GetFileName(f)) : Next
         Run("aZza_Ini")
         With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 2 : .qNbx = Nbx : .qFolDatS = qTmp : .qFolTmp = qTmp : .nGrpNow = 1 : End With
         AppConfig.aZza_Set()
         AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
         Assert.That(CloudSync.bSky_UplFilEch(0, AppConfig.FtpSkyDataUrl & Nbx & "/", qTmp, "kob7x002.mdb", 0, ""), [Is].True)
+        Using oAns = Answer(Yes)
+            AppForms.o1FrmAaa1 = New MainWindowForm : AppForms.o1FrmAaa1.Show() : Application.DoEvents()
+        End Using
+        File.Delete(qTmp & "kob7x002.mdb")
+        Return oSav
+    End Function
+
+    Private Sub CloseSkyWindow(oSav As Object())
+        AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
+        AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
+        ActionHelpers.o1Max = oSav(0) : ActionHelpers.Features = oSav(1) : FormUtil.o0GrpA = oSav(2) : AppConfig.FlowState = "" : AppConfig.IsChanged = False
+    End Sub
+
+    <Test>
+    Public Sub SkyGroupChangeUploadsTheGroupLeftAndDownloadsTheGroupChosen()
+        Dim oSav = OpenSkyWindow()
         Try
-            Using oAns = Answer(Yes)
-                AppForms.o1FrmAaa1 = New MainWindowForm : AppForms.o1FrmAaa1.Show() : Application.DoEvents()
-            End Using
-            File.Delete(qTmp & "kob7x002.mdb")
             Using oAns = Answer(Sub(f)
                                     CType(f, GroupSelectDialog).LstGrp1.SelectedIndex = 1
                                     CType(f, GroupSelectDialog).BtnOk1.PerformClick()
@@ -253,9 +266,29 @@ Public Class CloudTests
             Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x.grp"), [Is].Not.Empty)
             Assert.Throws(Of WebException)(Sub() Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x001.use"))
         Finally
-            AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
-            AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
-            ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : AppConfig.FlowState = "" : AppConfig.IsChanged = False
+            CloseSkyWindow(oSav)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub SkyCopyToAnotherGroupFetchesThatGroupAndUploadsItWithTheCopy()
+        Dim oSav = OpenSkyWindow()
+        Try
+            Using oAns = Answer(Sub(f)
+                                    CType(f, GroupSelectDialog).LstGrp1.SelectedIndex = 1
+                                    CType(f, GroupSelectDialog).BtnOk1.PerformClick()
+                                End Sub, Yes, Yes, Yes)
+                ActionHelpers.CopyCustomerFile()
+            End Using
+            Using oWeb As New WebClient With {.Credentials = New NetworkCredential(AppConfig.FtpLogin, AppConfig.FtpPassword)}
+                oWeb.DownloadFile(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x002.mdb", qTmp & "srv002.mdb")
+            End Using
+            Using oCon As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & qTmp & "srv002.mdb"), oCmd = oCon.CreateCommand()
+                oCon.Open() : oCmd.CommandText = "SELECT COUNT(*) FROM TblAax"
+                Assert.That(CInt(oCmd.ExecuteScalar()), [Is].EqualTo(1))
+            End Using
+        Finally
+            CloseSkyWindow(oSav)
         End Try
     End Sub
 
