@@ -27,7 +27,7 @@ Partial Module FormUtil
     End Sub
 
     Public Sub a_DiaSet(oFrm As Form, nWid As Integer, nHgt As Integer, oOk As Button, qOk As String, oCan As Button, qCan As String, bAcc As Boolean)
-        'ダイアログの共通設定：右下のボタン行（oOk・oCan、100×30）、ClientSize、フォント、固定枠、画面中央、Name（クラス名）
+        'ダイアログの共通設定：右下のボタン行（oOk・oCan、100×30）、ClientSize と a_DiaFrm
         'oCan は右端のキャンセル・閉じる（oOk が Nothing なら ＯＫ 扱いの 1つだけ）、bAcc: Enter で確定（oOk、1つだけなら oCan）
         If oOk IsNot Nothing Then
             oOk.Text = qOk
@@ -41,6 +41,11 @@ Partial Module FormUtil
         If bAcc Then oFrm.AcceptButton = If(oOk, oCan)
         oFrm.CancelButton = oCan
         oFrm.ClientSize = New Size(nWid, nHgt)
+        a_DiaFrm(oFrm)
+    End Sub
+
+    Public Sub a_DiaFrm(oFrm As Form)
+        'ダイアログの共通のフォント・固定枠・画面中央・Name（クラス名）
         oFrm.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         oFrm.FormBorderStyle = FormBorderStyle.FixedDialog
         oFrm.MaximizeBox = False

@@ -32,14 +32,8 @@ Public Class MessageForm
         Me.Controls.Add(Me.BtnAns1)
         Me.Controls.Add(Me.BtnAns2)
         Me.Controls.Add(Me.BtnAns3)
-        Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
         Me.BackColor = BackgroundColor
-        Me.Name = "MessageForm"
+        a_DiaFrm(Me)
     End Sub
 
     '---------------------------------------------------------------------------
