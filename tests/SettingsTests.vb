@@ -1,88 +1,35 @@
 Imports System.Reflection
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports Mono.Data.Sqlite
 
 ' The main window's remaining jobs: header settings and item move, colours, data folder, local data,
 ' other programs, title and status, ribbon gates. Each runs on a data folder made from the template.
 <TestFixture>
 Public Class SettingsTests
 
-    Private Shared ReadOnly qTpl As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl")) & "/"
-    Private qFol As String
-    Private oApp As FormUtil.AppStr
-    Private oMax As ActionHelpers.MaxStr
-    Private oFnc As ActionHelpers.FncStr
-    Private oGrpA As FormUtil.GrpStr()
+    Inherits TestBase
     Private oClr As Color
-    Private oTmr As Timer
-    Private qMsgL As New List(Of String)
 
     <SetUp>
     Public Sub MakeDataFolder()
-        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oFnc = ActionHelpers.Features : oGrpA = FormUtil.o0GrpA
         oClr = AppConfig.BackgroundColor
         ReDim FormUtil.o0GrpA(1000)
-        qFol = Path.Combine(Path.GetTempPath(), "kob7s-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(qFol & "tmp")
-        For Each f In Directory.GetFiles(qTpl)
-            File.Copy(f, qFol & Path.GetFileName(f))
-        Next
+        NewDataFolder()
         With FormUtil.o0App
             .nKndPay = 0 : .nKndEdi = 1 : .qFolDatF = qFol : .qFolDatE = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
         End With
         ActionHelpers.o1Max.GroupLimit = 1 : ActionHelpers.o1Max.nAasRowS = 10 : ActionHelpers.o1Max.nAahRowS = 10
         Sql("kob7x001.mdb", "INSERT INTO TblAax([qIdz],[qStr01],[qStr02],[qClpStr]) VALUES ('1000000000000001','法人','A01','法人' || char(13,10) || 'A01')")
         AaxRecordLoader.LoadFile("hed") : AaxRecordLoader.LoadFile("ini")
-        qMsgL.Clear()
     End Sub
 
     <TearDown>
     Public Sub DropDataFolder()
-        If oTmr IsNot Nothing Then oTmr.Dispose() : oTmr = Nothing
         If AppForms.o1FrmAaa1 IsNot Nothing Then
             AppConfig.FlowState = "abt" : AppForms.o1FrmAaa1.Dispose() : AppForms.o1FrmAaa1 = Nothing
         End If
-        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA
         AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
         AppConfig.BackgroundColor = oClr : AppConfig.FlowState = "" : AppConfig.AaaKind = "" : AppConfig.IsChanged = False
-        Directory.Delete(qFol, True)
-    End Sub
-
-    Private Function Sql(qFil As String, qSql As String) As Object
-        Using cn As New SqliteConnection("Data Source=" & qFol & qFil & ";FailIfMissing=True")
-            cn.Open()
-            Using cm As New SqliteCommand(qSql, cn)
-                Return cm.ExecuteScalar()
-            End Using
-        End Using
-    End Function
-
-    ' Answers every message box shown from now on with button nBtn (1 yes/OK, 2 no) and keeps its text.
-    Private Sub Answer(nBtn As Integer)
-        If oTmr IsNot Nothing Then oTmr.Dispose()
-        oTmr = New Timer With {.Interval = 50}
-        AddHandler oTmr.Tick, Sub()
-                                  For Each m In Application.OpenForms.OfType(Of MessageForm)().Where(Function(f) f.Visible).ToList()
-                                      qMsgL.Add(m.LblMsg1.Text)
-                                      If nBtn = 1 OrElse Not m.BtnAns2.Visible Then m.BtnAns1.PerformClick() Else m.BtnAns2.PerformClick()
-                                  Next
-                              End Sub
-        oTmr.Start()
-    End Sub
-
-    ' Runs act on the first shown form of type T once the modal loop of the code under test is running.
-    Private Shared Sub OnShow(Of T As Form)(act As Action(Of T))
-        Dim tmr As New Timer With {.Interval = 50}
-        Dim nTck As Integer = 0
-        AddHandler tmr.Tick, Sub()
-                                 nTck += 1
-                                 Dim oFrm = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
-                                 If oFrm Is Nothing AndAlso nTck < 100 Then Exit Sub
-                                 tmr.Stop() : tmr.Dispose()
-                                 If oFrm IsNot Nothing Then act(oFrm)
-                             End Sub
-        tmr.Start()
     End Sub
 
     ' The main window as the program shows it, on the list screen.

@@ -42,3 +42,59 @@ Public Module TestData
     End Sub
 
 End Module
+
+' What every fixture puts back after each test (FormUtil.o0App, the limits and features, the groups,
+' the cloud table), its data folder (NewDataFolder) and the message boxes answered by Answer.
+Public MustInherit Class TestBase
+
+    Protected qFol As String
+    Protected ReadOnly qMsgL As New List(Of String)
+    Protected nAns As Integer
+    Private oApp As FormUtil.AppStr
+    Private oMax As ActionHelpers.MaxStr
+    Private oFnc As ActionHelpers.FncStr
+    Private oGrpA As FormUtil.GrpStr()
+    Private oSksA As CloudSync.SksStr()
+    Private oTmr As Timer
+
+    <SetUp>
+    Public Sub SaveState()
+        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oFnc = ActionHelpers.Features : oGrpA = FormUtil.o0GrpA : oSksA = CloudSync.o0SksA
+        qMsgL.Clear()
+    End Sub
+
+    <TearDown>
+    Public Sub RestoreState()
+        If oTmr IsNot Nothing Then oTmr.Dispose() : oTmr = Nothing
+        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : CloudSync.o0SksA = oSksA
+        If qFol IsNot Nothing Then Directory.Delete(qFol, True) : qFol = Nothing
+    End Sub
+
+    Protected Sub NewDataFolder()
+        qFol = MakeDataFolder()
+    End Sub
+
+    ' Runs SQL on the folder's data file qFil (or group nGrp's) and returns the first value.
+    Protected Function Sql(qFil As String, qSql As String) As Object
+        Return TestData.Sql(qFol & qFil, qSql)
+    End Function
+
+    Protected Function Sql(qSql As String, Optional nGrp As Integer = 1) As Object
+        Return Sql("kob7x" & nGrp.ToString("000") & ".mdb", qSql)
+    End Function
+
+    ' Answers every message box shown from now on with button nBtn (1 yes/OK, 2 no) and keeps its text.
+    Protected Sub Answer(nBtn As Integer)
+        nAns = nBtn
+        If oTmr IsNot Nothing Then Exit Sub
+        oTmr = New Timer With {.Interval = 50}
+        AddHandler oTmr.Tick, Sub()
+                                  For Each m In Application.OpenForms.OfType(Of MessageForm)().Where(Function(f) f.Visible).ToList()
+                                      qMsgL.Add(m.LblMsg1.Text)
+                                      If nAns = 1 OrElse Not m.BtnAns2.Visible Then m.BtnAns1.PerformClick() Else m.BtnAns2.PerformClick()
+                                  Next
+                              End Sub
+        oTmr.Start()
+    End Sub
+
+End Class
