@@ -5,23 +5,12 @@ Imports System.Windows.Forms
 ' program's template (src/bin/.../tpl, built from src/tpl/*.sql).
 <TestFixture>
 Public Class DataTests
-
-    Private Shared ReadOnly qTpl As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl")) & "/"
-    Private qFol As String
-    Private oApp As FormUtil.AppStr
-    Private oMax As ActionHelpers.MaxStr
-    Private oGrpA As FormUtil.GrpStr()
-    Private oFnc As ActionHelpers.FncStr
+    Inherits TestBase
 
     <SetUp>
     Public Sub MakeDataFolder()
-        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oGrpA = FormUtil.o0GrpA : oFnc = ActionHelpers.Features
         ReDim FormUtil.o0GrpA(1000)
-        qFol = Path.Combine(Path.GetTempPath(), "kob7x-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(qFol & "tmp")
-        For Each f In Directory.GetFiles(qTpl)
-            File.Copy(f, qFol & Path.GetFileName(f))
-        Next
+        NewDataFolder()
         With FormUtil.o0App
             .nKndPay = 0 : .qFolDatF = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
         End With
@@ -32,34 +21,7 @@ Public Class DataTests
     <TearDown>
     Public Sub DropDataFolder()
         CloseWindow()
-        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : FormUtil.o0GrpA = oGrpA : ActionHelpers.Features = oFnc
-        If oTmr IsNot Nothing Then oTmr.Dispose() : oTmr = Nothing
-        Directory.Delete(qFol, True)
     End Sub
-
-    ' Runs SQL on a data file of the folder and returns the first value.
-    ' Answers every message box the job shows with button nBtn (1 OK/retry, 2 cancel) and keeps their texts.
-    Private oTmr As Timer
-    Private qMsgA As New List(Of String)
-    Private Sub Answer(nBtn As Integer)
-        oTmr = New Timer With {.Interval = 50}
-        AddHandler oTmr.Tick, Sub()
-                                  For Each m In Application.OpenForms.OfType(Of MessageForm).Where(Function(f) f.Visible).ToList()
-                                      qMsgA.Add(m.LblMsg1.Text)
-                                      If nBtn = 1 Then m.BtnAns1.PerformClick() Else m.BtnAns2.PerformClick()
-                                  Next
-                              End Sub
-        oTmr.Start()
-    End Sub
-
-    Private Function Sql(qFil As String, qSql As String) As Object
-        Using cn As New SqliteConnection("Data Source=" & qFol & qFil & ";FailIfMissing=True")
-            cn.Open()
-            Using cm As New SqliteCommand(qSql, cn)
-                Return cm.ExecuteScalar()
-            End Using
-        End Using
-    End Function
 
     Private Sub AddCustomer(nGrp As Integer, qIdz As String, qName As String, Optional qTel As String = "")
         ' The sheet shows a record from its clip text, qStr01..36 joined by line breaks.
@@ -293,7 +255,7 @@ Public Class DataTests
         SpreadReader.aXss_SetTxt(AppForms.o1FrmAab1.XssAab1, 2, 8, "青木")
         Answer(1)
         Assert.That(AaxRecordLoader.bZzf_Not(), [Is].False)
-        Assert.That(qMsgA.Single(), Does.Contain("重複データ： 青木"))
+        Assert.That(qMsgL.Single(), Does.Contain("重複データ： 青木"))
     End Sub
 
     <Test>

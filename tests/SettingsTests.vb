@@ -6,7 +6,6 @@ Imports System.Windows.Forms
 ' other programs, title and status, ribbon gates. Each runs on a data folder made from the template.
 <TestFixture>
 Public Class SettingsTests
-
     Inherits TestBase
     Private oClr As Color
 
