@@ -4,26 +4,19 @@ Imports System.Windows.Forms
 ' data folder made from the template with one customer (group 1).
 <TestFixture>
 Public Class SheetTests
+    Inherits TestBase
 
     Const Idz = "1000000000000001"
-    Private qFol As String
-    Private oApp As FormUtil.AppStr
-    Private oMax As ActionHelpers.MaxStr
-    Private oFnc As ActionHelpers.FncStr
-    Private oGrpA As FormUtil.GrpStr()
     Private qImgFol As String
     Private oHed As AaxRecordLoader.HedStr
     Private oIni As AaxRecordLoader.IniStr
     Private oPrs As AaxRecordLoader.PrsStr
-    Private oMsgA As New List(Of String)
-    Private nAns As Integer
-    Private WithEvents oTmr As New Timer With {.Interval = 100}
 
     <SetUp>
     Public Sub OpenTheSheet()
-        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oFnc = ActionHelpers.Features : oGrpA = FormUtil.o0GrpA : qImgFol = AppConfig.q1FolImg
+        qImgFol = AppConfig.q1FolImg
         oHed = AaxRecordLoader.Header : oIni = AaxRecordLoader.IniData : oPrs = AaxRecordLoader.Preset
-        qFol = TestData.MakeDataFolder()
+        NewDataFolder()
         ReDim FormUtil.o0GrpA(10) : FormUtil.o0GrpA(1).qGrp = "＜グループ1＞"
         With FormUtil.o0App
             .nKndPay = 0 : .nKndEdi = 0 : .qEdi = "" : .qPay = "" : .nGrpNow = 1
@@ -33,38 +26,24 @@ Public Class SheetTests
         ActionHelpers.o1Row = Nothing
         Sql("INSERT INTO TblAax([qIdz],[qStr01],[qStr04],[qClpStr]) VALUES ('" & Idz & "','得意先','100-0001','得意先'||char(13,10,13,10,13,10)||'100-0001')")
         AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed") : AaxRecordLoader.LoadFile("prs")
-        nAns = 1 : oMsgA.Clear() : oTmr.Start()
+        Answer(1)
         AppForms.o1FrmAaa1 = New MainWindowForm
         AppForms.o1FrmAaa1.Show()
         Application.DoEvents()
         AppForms.o1FrmAaa1.aAaa_Aaa("aab")
-        oMsgA.Clear()
+        qMsgL.Clear()
     End Sub
 
     <TearDown>
     Public Sub CloseTheSheet()
         AppConfig.IsChanged = False : AppConfig.FlowState = "end"
         AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
-        oTmr.Stop()
         AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
         AppConfig.FlowState = "" : AppConfig.AaaKind = ""
-        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : AppConfig.q1FolImg = qImgFol
+        AppConfig.q1FolImg = qImgFol
         AaxRecordLoader.Header = oHed : AaxRecordLoader.IniData = oIni : AaxRecordLoader.Preset = oPrs
         ActionHelpers.o1Row = Nothing
-        Directory.Delete(qFol, True)
     End Sub
-
-    ' Answers each message box with button nAns (1 yes/OK, 2 no) and keeps its text.
-    Private Sub oTmr_Tick(sender As Object, e As EventArgs) Handles oTmr.Tick
-        For Each oFrm In Application.OpenForms.OfType(Of MessageForm)().Where(Function(f) f.Visible).ToList()
-            oMsgA.Add(oFrm.LblMsg1.Text)
-            If nAns = 1 Then oFrm.BtnAns1.PerformClick() Else oFrm.BtnAns2.PerformClick()
-        Next
-    End Sub
-
-    Private Function Sql(qSql As String, Optional nGrp As Integer = 1) As Object
-        Return TestData.Sql(qFol & "kob7x" & nGrp.ToString("000") & ".mdb", qSql)
-    End Function
 
     ' A paid edition's features and limits, as a registered start would set them.
     Private Sub Paid()
@@ -92,7 +71,7 @@ Public Class SheetTests
         SpreadReader.aXss_SetTxt(Aab1, 2, 2, "C-001")
         AppConfig.IsChanged = True
         AppForms.o1FrmAaa1.aAaa_Aaa("aas")
-        Assert.That(oMsgA.Single(), Does.StartWith("現在編集した 顧客のデータが保存されていません。"))
+        Assert.That(qMsgL.Single(), Does.StartWith("現在編集した 顧客のデータが保存されていません。"))
         Assert.That(AppConfig.AaaKind, [Is].EqualTo("aas"))
         Assert.That(Sql("SELECT [qStr02] FROM TblAax WHERE [qIdz]='" & Idz & "'"), [Is].EqualTo("C-001"))
         Assert.That(SpreadReader.qXss_GetTxt(AppForms.o1FrmAas1.XssAas1, 3, 1), [Is].EqualTo("C-001"))
@@ -117,7 +96,7 @@ Public Class SheetTests
     Public Sub UnlinkOnAnItemThatIsNotLinkedOnlyTellsSo()
         AaxRecordLoader.Header.HeaderName1 = 8
         ActionHelpers.UnlinkItem(1, 0, "－")
-        Assert.That(oMsgA.Single(), [Is].EqualTo("項目が紐付けされていません。"))
+        Assert.That(qMsgL.Single(), [Is].EqualTo("項目が紐付けされていません。"))
         Assert.That(AaxRecordLoader.Header.HeaderName1, [Is].EqualTo(8))
     End Sub
 
@@ -173,8 +152,8 @@ Public Class SheetTests
             .nHedUrl = 16 : .HeaderAddressZip1 = 5 : .HeaderMail = 15
         End With
         ActionHelpers.LaunchBrowser()
-        Assert.That(oMsgA.Single(), Does.Contain("URL"))
-        oMsgA.Clear()
+        Assert.That(qMsgL.Single(), Does.Contain("URL"))
+        qMsgL.Clear()
         SpreadReader.aXss_SetTxt(Aab1, 2, 16, "example.invalid/")
         ActionHelpers.LaunchBrowser()
         SpreadReader.aXss_SetTxt(Aab1, 2, 5, "東京都千代田区")
@@ -182,9 +161,9 @@ Public Class SheetTests
         SpreadReader.aXss_SetTxt(Aab1, 2, 15, "a@example.invalid")
         ActionHelpers.OpenMailer()
         ' Here no browser or mail program is installed: each hand-over tells its failure.
-        Assert.That(oMsgA(0), Does.StartWith("URL： example.invalid/"))
-        Assert.That(oMsgA.Where(Function(q) q.Contains("起動中にエラーがありました。")).Count, [Is].EqualTo(3))
-        Assert.That(oMsgA(oMsgA.Count - 2), Does.StartWith("「a@example.invalid」を宛先にして"))
+        Assert.That(qMsgL(0), Does.StartWith("URL： example.invalid/"))
+        Assert.That(qMsgL.Where(Function(q) q.Contains("起動中にエラーがありました。")).Count, [Is].EqualTo(3))
+        Assert.That(qMsgL(qMsgL.Count - 2), Does.StartWith("「a@example.invalid」を宛先にして"))
         Dim qTo As String = ""
         TestData.OnShow(Of MailDialog)(Sub(d)
                                            qTo = d.TxtTo1.Text
@@ -283,7 +262,7 @@ Public Class SheetTests
     Public Sub PasteNeedsACopiedRow()
         History("False" & vbTab & "2024/01/01" & vbTab & "a")
         ActionHelpers.aZzc_AahRowPst()
-        Assert.That(oMsgA.Single(), Does.StartWith("行クリップボードに 行データがありません。"))
+        Assert.That(qMsgL.Single(), Does.StartWith("行クリップボードに 行データがありません。"))
         ActionHelpers.CopyHistoryRow()
         Assert.That(ActionHelpers.o1Row.nClpRowS, [Is].EqualTo(1))
         ActionHelpers.aZzc_AahRowPst()
@@ -314,7 +293,7 @@ Public Class SheetTests
         nAns = 2
         SpreadReader.aXss_CelMve(Aah1, 3, 1, True, False, False)
         ActionHelpers.aZzc_AahRowIns()
-        Assert.That(oMsgA.Single(), Does.StartWith("履歴行が最大数（10）に達していますので"))
+        Assert.That(qMsgL.Single(), Does.StartWith("履歴行が最大数（10）に達していますので"))
         Assert.That(SpreadReader.qXss_GetTxt(Aah1, 3, 10), [Is].EqualTo("r10"))
         nAns = 1
         ActionHelpers.aZzc_AahRowIns()
