@@ -1,6 +1,5 @@
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports Mono.Data.Sqlite
 
 ' The list screen's jobs on the main window as the program makes it (New MainWindowForm, shown: its
 ' Shown formats the grids and loads the list), each through ActionHelpers' own entry point, on a data
@@ -8,89 +7,30 @@ Imports Mono.Data.Sqlite
 ' (AppConfig's aZza_Ini then aZza_Set with nKndPay 0).
 <TestFixture>
 Public Class MainWindowTests
-
-    Private Shared ReadOnly qTpl As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl")) & "/"
-    Private qFol As String
-    Private oApp As FormUtil.AppStr
-    Private oMax As ActionHelpers.MaxStr
-    Private oFnc As ActionHelpers.FncStr
-    Private oGrpA As FormUtil.GrpStr()
-    Private oSksA As CloudSync.SksStr()
-    Private ReadOnly oTmrL As New List(Of Timer)
+    Inherits TestBase
 
     <SetUp>
     Public Sub MakeDataFolder()
-        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oFnc = ActionHelpers.Features : oGrpA = FormUtil.o0GrpA : oSksA = CloudSync.o0SksA
-        qFol = Path.Combine(Path.GetTempPath(), "kob7w-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(qFol & "tmp")
-        For Each f In Directory.GetFiles(qTpl)
-            File.Copy(f, qFol & Path.GetFileName(f))
-        Next
-        GetType(AppConfig).GetMethod("aZza_Ini", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+        NewDataFolder()
+        Run("aZza_Ini")
         With FormUtil.o0App
             .nKndPay = 0 : .qEdi = "" : .nKndEdi = 1 : .qFolDatF = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
         End With
         AppConfig.aZza_Set()
         AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
-        ' The cloud module as AppConfig.Main configures it (the exclusive-use files of every edition)
-        CloudSync.aSky_SetBas(AppConfig.FtpBaseUrl, AppConfig.FtpEvrAcoUrl, AppConfig.z1Ftpkob7EvrLog, AppConfig.FtpSkyAcoUrl, AppConfig.z1Ftpkob7SkyLog, AppConfig.FtpLogin, AppConfig.FtpPassword,
-                              AppConfig.z1UrlKob7Rot, AppConfig.z1UrlKob7EvrAco, AppConfig.z1UrlKob7SkyAco, AppConfig.HeaderFileName, qFol)
-        CloudSync.aSky_SetApp(False, AppConfig.HeaderFileName, 30, 1, AppConfig.z1AppNme, AppConfig.z1AppVer, AppConfig.DatabasePassword,
-                              Environment.MachineName, "00-11-22-33-44-55", 1, AppConfig.z1AdrFrom, AppConfig.z1NmeFrom, AppConfig.SmtpServer, AppConfig.SmtpPort, AppConfig.CredentialUser, AppConfig.CredentialPassword)
-        ReDim CloudSync.o0SksA(FormUtil.o0App.nSvrS + 1)
-        CloudSync.aSky_SetEch(1, AppConfig.FtpEvrDataUrl, AppConfig.FtpEvrBackupUrl, AppConfig.FtpSkyDataUrl, AppConfig.FtpLogin2, AppConfig.FtpPassword2)
+        SetUpCloud(qFol)
         AppConfig.FlowState = "" : AppConfig.IsChanged = False
     End Sub
 
     <TearDown>
     Public Sub DropDataFolder()
-        For Each oTmr In oTmrL : oTmr.Stop() : oTmr.Dispose() : Next
         If AppForms.o1FrmAaa1 IsNot Nothing Then
             AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
         End If
         AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
-        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : CloudSync.o0SksA = oSksA
         AppConfig.FlowState = "" : AppConfig.AaaKind = "" : AppConfig.IsChanged = False
         ActionHelpers.ResetSearchState() : ActionHelpers.ResetScheduleState()
-        Directory.Delete(qFol, True)
     End Sub
-
-    ' Answers the modal windows the code under test opens, in turn: each act runs on the next one shown.
-    Private Sub Answer(ParamArray oActA() As Action(Of Form))
-        Dim nNxt As Integer = 0, nTck As Integer = 0
-        Dim oTmr As New Timer With {.Interval = 40}
-        AddHandler oTmr.Tick, Sub()
-                                  nTck += 1
-                                  If nNxt >= oActA.Length OrElse nTck > 400 Then oTmr.Stop() : Exit Sub
-                                  Dim oFrm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
-                                  If oFrm Is Nothing Then Exit Sub
-                                  nNxt += 1
-                                  oActA(nNxt - 1)(oFrm)
-                              End Sub
-        oTmrL.Add(oTmr)
-        oTmr.Start()
-    End Sub
-
-    ' Sets what oSet sets on the window, then presses its button qBtn.
-    Private Shared Function Press(qBtn As String, Optional oSet As Action(Of Form) = Nothing) As Action(Of Form)
-        Return Sub(f)
-                   If oSet IsNot Nothing Then oSet(f)
-                   CType(f.GetType().GetProperty(qBtn, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), Button).PerformClick()
-               End Sub
-    End Function
-
-    Private Shared ReadOnly Yes As Action(Of Form) = Press("BtnAns1")
-    Private Shared ReadOnly No As Action(Of Form) = Press("BtnAns2")
-    Private Shared ReadOnly Cancel As Action(Of Form) = Sub(f) f.Close()
-
-    Private Function Sql(qSql As String) As Object
-        Using cn As New SqliteConnection("Data Source=" & qFol & "kob7x001.mdb;FailIfMissing=True")
-            cn.Open()
-            Using cm As New SqliteCommand(qSql, cn)
-                Return cm.ExecuteScalar()
-            End Using
-        End Using
-    End Function
 
     ' Customers "100000000000000n" with their name (text item 8) and phone (text item 12), in the
     ' list's columns and in the sheet's clip text.

@@ -1,4 +1,5 @@
 Imports Mono.Data.Sqlite
+Imports System.Reflection
 Imports System.Windows.Forms
 
 ' Setup shared by the test files: a data folder made from the program's template, SQL on its
@@ -41,6 +42,21 @@ Public Module TestData
         tmr.Start()
     End Sub
 
+    ' The cloud module as AppConfig.Main configures it (the exclusive-use files of every edition).
+    Public Sub SetUpCloud(qFol As String)
+        CloudSync.aSky_SetBas(AppConfig.FtpBaseUrl, AppConfig.FtpEvrAcoUrl, AppConfig.z1Ftpkob7EvrLog, AppConfig.FtpSkyAcoUrl, AppConfig.z1Ftpkob7SkyLog, AppConfig.FtpLogin, AppConfig.FtpPassword,
+                              AppConfig.z1UrlKob7Rot, AppConfig.z1UrlKob7EvrAco, AppConfig.z1UrlKob7SkyAco, AppConfig.HeaderFileName, qFol)
+        CloudSync.aSky_SetApp(False, AppConfig.HeaderFileName, 30, 1, AppConfig.z1AppNme, AppConfig.z1AppVer, AppConfig.DatabasePassword,
+                              Environment.MachineName, "00-11-22-33-44-55", 1, AppConfig.z1AdrFrom, AppConfig.z1NmeFrom, AppConfig.SmtpServer, AppConfig.SmtpPort, AppConfig.CredentialUser, AppConfig.CredentialPassword)
+        ReDim CloudSync.o0SksA(FormUtil.o0App.nSvrS + 1)
+        CloudSync.aSky_SetEch(1, AppConfig.FtpEvrDataUrl, AppConfig.FtpEvrBackupUrl, AppConfig.FtpSkyDataUrl, AppConfig.FtpLogin2, AppConfig.FtpPassword2)
+    End Sub
+
+    ' Runs AppConfig's (private) sub qSub.
+    Public Sub Run(qSub As String)
+        GetType(AppConfig).GetMethod(qSub, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static).Invoke(Nothing, Nothing)
+    End Sub
+
 End Module
 
 ' What every fixture puts back after each test (FormUtil.o0App, the limits and features, the groups,
@@ -56,6 +72,8 @@ Public MustInherit Class TestBase
     Private oGrpA As FormUtil.GrpStr()
     Private oSksA As CloudSync.SksStr()
     Private oTmr As Timer
+    Private ReadOnly oTmrL As New List(Of Timer)
+    Protected nModMs As Integer = 40, bModCls As Boolean
 
     <SetUp>
     Public Sub SaveState()
@@ -66,6 +84,8 @@ Public MustInherit Class TestBase
     <TearDown>
     Public Sub RestoreState()
         If oTmr IsNot Nothing Then oTmr.Dispose() : oTmr = Nothing
+        For Each t In oTmrL : t.Stop() : t.Dispose() : Next
+        oTmrL.Clear()
         FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : CloudSync.o0SksA = oSksA
         If qFol IsNot Nothing Then Directory.Delete(qFol, True) : qFol = Nothing
     End Sub
@@ -96,5 +116,35 @@ Public MustInherit Class TestBase
                               End Sub
         oTmr.Start()
     End Sub
+
+    ' Answers the modal windows the code under test opens, in turn (a timer ticking in their modal
+    ' loop): each act runs on the next one shown; after them bModCls closes the rest, else it stops.
+    Protected Function Answer(ParamArray oActA() As Action(Of Form)) As Timer
+        Dim nNxt As Integer = 0, nTck As Integer = 0
+        Dim oTmr As New Timer With {.Interval = nModMs}
+        AddHandler oTmr.Tick, Sub()
+                                  nTck += 1
+                                  If Not bModCls AndAlso (nNxt >= oActA.Length OrElse nTck > 400) Then oTmr.Stop() : Exit Sub
+                                  Dim oFrm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
+                                  If oFrm Is Nothing Then Exit Sub
+                                  nNxt += 1
+                                  If nNxt <= oActA.Length Then oActA(nNxt - 1)(oFrm) Else oFrm.Close()
+                              End Sub
+        oTmrL.Add(oTmr)
+        oTmr.Start()
+        Return oTmr
+    End Function
+
+    ' Sets what oSet sets on the window, then presses its button qBtn.
+    Protected Shared Function Press(qBtn As String, Optional oSet As Action(Of Form) = Nothing) As Action(Of Form)
+        Return Sub(f)
+                   If oSet IsNot Nothing Then oSet(f)
+                   CType(f.GetType().GetProperty(qBtn, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f), Button).PerformClick()
+               End Sub
+    End Function
+
+    Protected Shared ReadOnly Yes As Action(Of Form) = Press("BtnAns1")
+    Protected Shared ReadOnly No As Action(Of Form) = Press("BtnAns2")
+    Protected Shared ReadOnly Cancel As Action(Of Form) = Sub(f) f.Close()
 
 End Class
