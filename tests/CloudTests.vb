@@ -4,35 +4,27 @@ Imports System.Windows.Forms
 ' The cloud jobs against the stand-in servers that stubs/servers.sh starts (tests/run starts it).
 <TestFixture>
 Public Class CloudTests
+    Inherits TestBase
 
     Const Nbx = "cloudtest"
     Const Dat = AppConfig.FtpEvrDataUrl & Nbx & "/"
-    Private oApp As FormUtil.AppStr
-    Private oSksA As CloudSync.SksStr()
     Private qTmp As String
 
     <SetUp>
     Public Sub SetUp()
-        oApp = FormUtil.o0App : oSksA = CloudSync.o0SksA
+        nModMs = 150 : bModCls = True
         qTmp = Path.Combine(Path.GetTempPath(), "cloudtest" & Guid.NewGuid.ToString("N")) & "/"
         Directory.CreateDirectory(qTmp)
         With FormUtil.o0App
             .nKndPay = 0 : .nKndEdi = 0 : .nSvrNbr = 0 : .nSvrS = 0 : .qNbx = Nbx : .qUsrMal = "" : .qFolDatF = qTmp
         End With
-        ' As AppConfig.Main configures the module
-        CloudSync.aSky_SetBas(AppConfig.FtpBaseUrl, AppConfig.FtpEvrAcoUrl, AppConfig.z1Ftpkob7EvrLog, AppConfig.FtpSkyAcoUrl, AppConfig.z1Ftpkob7SkyLog, AppConfig.FtpLogin, AppConfig.FtpPassword,
-                              AppConfig.z1UrlKob7Rot, AppConfig.z1UrlKob7EvrAco, AppConfig.z1UrlKob7SkyAco, AppConfig.HeaderFileName, qTmp)
-        CloudSync.aSky_SetApp(False, AppConfig.HeaderFileName, 30, 1, AppConfig.z1AppNme, AppConfig.z1AppVer, AppConfig.DatabasePassword,
-                              Environment.MachineName, "00-11-22-33-44-55", 1, AppConfig.z1AdrFrom, AppConfig.z1NmeFrom, AppConfig.SmtpServer, AppConfig.SmtpPort, AppConfig.CredentialUser, AppConfig.CredentialPassword)
-        ReDim CloudSync.o0SksA(FormUtil.o0App.nSvrS + 1)
+        SetUpCloud(qTmp)
         Try : Ftp(Dat, , WebRequestMethods.Ftp.MakeDirectory) : Catch ex As WebException : End Try
-        CloudSync.aSky_SetEch(1, AppConfig.FtpEvrDataUrl, AppConfig.FtpEvrBackupUrl, AppConfig.FtpSkyDataUrl, AppConfig.FtpLogin2, AppConfig.FtpPassword2)
     End Sub
 
     <TearDown>
     Public Sub TearDown()
         CloudSync.bSky_UseCls(Nbx, "", 0, "")
-        FormUtil.o0App = oApp : CloudSync.o0SksA = oSksA
         Directory.Delete(qTmp, True)
     End Sub
 
@@ -51,27 +43,6 @@ Public Class CloudTests
         End Using
         Return ""
     End Function
-
-    ' Answers the modal windows a job opens (a timer ticking in their modal loop): each act on the next
-    ' one shown, the rest closed
-    Private Function Answer(ParamArray oActA() As Action(Of Form)) As System.Windows.Forms.Timer
-        Dim nNxt As Integer = 0
-        Dim oTmr As New System.Windows.Forms.Timer With {.Interval = 150}
-        AddHandler oTmr.Tick, Sub()
-                                  Dim oFrm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
-                                  If oFrm Is Nothing Then Exit Sub
-                                  nNxt += 1
-                                  If nNxt <= oActA.Length Then oActA(nNxt - 1)(oFrm) Else oFrm.Close()
-                              End Sub
-        oTmr.Start()
-        Return oTmr
-    End Function
-
-    Private Shared ReadOnly Yes As Action(Of Form) = Sub(f) CType(f, MessageForm).BtnAns1.PerformClick()
-
-    Private Sub Run(qSub As String)
-        GetType(AppConfig).GetMethod(qSub, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
-    End Sub
 
     ' --- the start ---
 
