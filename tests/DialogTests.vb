@@ -1,26 +1,12 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 
 <TestFixture>
 Public Class DialogTests
-
-    Private oApp As FormUtil.AppStr
-    Private oGrpA As FormUtil.GrpStr()
-    Private oMax As ActionHelpers.MaxStr
-
-    <SetUp>
-    Public Sub SaveState()
-        oApp = FormUtil.o0App : oGrpA = FormUtil.o0GrpA : oMax = ActionHelpers.o1Max
-    End Sub
+    Inherits TestBase
 
     <TearDown>
-    Public Sub RestoreState()
-        FormUtil.o0App = oApp : FormUtil.o0GrpA = oGrpA : ActionHelpers.o1Max = oMax
+    Public Sub ForgetTheList()
         AppForms.o1FrmAas1 = Nothing
-    End Sub
-
-    Private Shared Sub RunPrivate(oObj As Object, qNme As String)
-        oObj.GetType().GetMethod(qNme, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oObj, Nothing)
     End Sub
 
     <Test>
@@ -55,19 +41,11 @@ Public Class DialogTests
     <Test>
     Public Sub LicenceInformationShowsTheLicenceText()
         FormUtil.o0App.qLicInf = "▼ライセンス 123"
-        Dim qShown As String = ""
-        OnShow(Of MessageForm)(Sub(m)
-                                   qShown = m.LblMsg1.Text
-                                   m.BtnAns1.PerformClick()
-                               End Sub)
+        Answer(1)
         Using oMnu As New MainMenuForm
             RunPrivate(oMnu, "BtnInf1_Click", New Object() {Nothing, EventArgs.Empty})
         End Using
-        Assert.That(qShown, [Is].EqualTo("▼ライセンス 123"))
-    End Sub
-
-    Private Shared Sub RunPrivate(oObj As Object, qNme As String, oArgA As Object())
-        oObj.GetType().GetMethod(qNme, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oObj, oArgA)
+        Assert.That(qMsgL.Single(), [Is].EqualTo("▼ライセンス 123"))
     End Sub
 
     <Test>
@@ -173,20 +151,16 @@ Public Class DialogTests
     <Test>
     Public Sub WrongPasswordIsRefusedWithItsMessage()
         FormUtil.o0App.qPwd = "right"
-        Dim qShown As String = ""
         OnShow(Of PasswordDialog)(Sub(d)
                                       Assert.That(d.TxtPwd1.PasswordChar, [Is].EqualTo("*"c))
                                       d.TxtPwd1.Text = "wrong"
                                       d.BtnOk1.PerformClick()
                                   End Sub)
-        OnShow(Of MessageForm)(Sub(m)
-                                   qShown = m.LblMsg1.Text
-                                   m.BtnAns1.PerformClick()
-                               End Sub)
+        Answer(1)
         Using oMnu As New MainMenuForm
             RunPrivate(oMnu, "aFst_Pwd")
         End Using
-        Assert.That(qShown, [Is].EqualTo("パスワードが異なります。"))
+        Assert.That(qMsgL.Single(), [Is].EqualTo("パスワードが異なります。"))
         ' Cancelled: "" and nothing else happens.
         Dim bChk As Boolean = True
         OnShow(Of PasswordDialog)(Sub(d) d.BtnCan1.PerformClick())
@@ -196,26 +170,22 @@ Public Class DialogTests
 
     <Test>
     Public Sub GroupSettingsSaveTheNamesToTheGroupFile()
-        Dim qTmp As String = Path.Combine(Path.GetTempPath(), "dlg" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(qTmp)
+        qFol = Path.Combine(Path.GetTempPath(), "dlg" & Guid.NewGuid().ToString("N")) & "/"
+        Directory.CreateDirectory(qFol)
         ReDim FormUtil.o0GrpA(1000)
         ActionHelpers.o1Max.GroupLimit = 2
-        With FormUtil.o0App : .nKndPay = 0 : .nKndEdi = 1 : .qFolDatF = qTmp : .nGrpNow = 1 : End With
-        Try
-            OnShow(Of GroupSettingsDialog)(Sub(d)
-                                               d.DgvGrp1.Rows(1).Cells(1).Value = "得意先"
-                                               d.BtnSve1.PerformClick()
-                                           End Sub)
-            OnShow(Of MessageForm)(Sub(m) m.BtnAns1.PerformClick())
-            Using oMnu As New MainMenuForm
-                RunPrivate(oMnu, "BtnGrx1_Click", New Object() {Nothing, EventArgs.Empty})
-            End Using
-            FormUtil.o0GrpA(2).qGrp = ""
-            Assert.That(FormUtil.b_GrpLod(qTmp & "kob7x.grp", False, 0, ""), [Is].True)
-            Assert.That(FormUtil.o0GrpA(2).qGrp, [Is].EqualTo("得意先"))
-        Finally
-            Directory.Delete(qTmp, True)
-        End Try
+        With FormUtil.o0App : .nKndPay = 0 : .nKndEdi = 1 : .qFolDatF = qFol : .nGrpNow = 1 : End With
+        OnShow(Of GroupSettingsDialog)(Sub(d)
+                                           d.DgvGrp1.Rows(1).Cells(1).Value = "得意先"
+                                           d.BtnSve1.PerformClick()
+                                       End Sub)
+        OnShow(Of MessageForm)(Sub(m) m.BtnAns1.PerformClick())
+        Using oMnu As New MainMenuForm
+            RunPrivate(oMnu, "BtnGrx1_Click", New Object() {Nothing, EventArgs.Empty})
+        End Using
+        FormUtil.o0GrpA(2).qGrp = ""
+        Assert.That(FormUtil.b_GrpLod(qFol & "kob7x.grp", False, 0, ""), [Is].True)
+        Assert.That(FormUtil.o0GrpA(2).qGrp, [Is].EqualTo("得意先"))
     End Sub
 
     <Test>

@@ -52,6 +52,11 @@ Public Module TestData
         CloudSync.aSky_SetEch(1, AppConfig.FtpEvrDataUrl, AppConfig.FtpEvrBackupUrl, AppConfig.FtpSkyDataUrl, AppConfig.FtpLogin2, AppConfig.FtpPassword2)
     End Sub
 
+    ' Runs oObj's private method qNme.
+    Public Sub RunPrivate(oObj As Object, qNme As String, ParamArray oArgA() As Object)
+        oObj.GetType().GetMethod(qNme, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oObj, oArgA)
+    End Sub
+
     ' Runs AppConfig's (private) sub qSub.
     Public Sub Run(qSub As String)
         GetType(AppConfig).GetMethod(qSub, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static).Invoke(Nothing, Nothing)
