@@ -20,7 +20,7 @@ Public Class DataTests
 
     <TearDown>
     Public Sub DropDataFolder()
-        CloseWindow()
+        CloseMainWindow()
     End Sub
 
     Private Sub AddCustomer(nGrp As Integer, qIdz As String, qName As String, Optional qTel As String = "")
@@ -158,23 +158,9 @@ Public Class DataTests
     '--- 一覧・顧客票の仕事（メイン画面を プログラムと同じく開き、その表で）-------------------------------
 
     Private Sub OpenWindow()
-        GetType(AppConfig).GetMethod("aZza_Ini", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
-        With FormUtil.o0App
-            .nKndPay = 0 : .nKndEdi = 1 : .qFolDatF = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
-        End With
-        AppConfig.aZza_Set()
+        StartFree()
         ActionHelpers.o1Max.nAasRowS = 100
-        AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
-        AppForms.o1FrmAaa1 = New MainWindowForm
-        AppForms.o1FrmAaa1.Show()
-        Application.DoEvents()
-    End Sub
-
-    Private Sub CloseWindow()
-        If AppForms.o1FrmAaa1 Is Nothing Then Exit Sub
-        AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
-        AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
-        AppConfig.FlowState = "" : AppConfig.IsChanged = False
+        ShowMainWindow()
     End Sub
 
     Private ReadOnly Property Aas As FarPoint.Win.Spread.FpSpread

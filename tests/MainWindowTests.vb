@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 
 ' The list screen's jobs on the main window as the program makes it (New MainWindowForm, shown: its
@@ -12,23 +11,14 @@ Public Class MainWindowTests
     <SetUp>
     Public Sub MakeDataFolder()
         NewDataFolder()
-        Run("aZza_Ini")
-        With FormUtil.o0App
-            .nKndPay = 0 : .qEdi = "" : .nKndEdi = 1 : .qFolDatF = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
-        End With
-        AppConfig.aZza_Set()
-        AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
+        StartFree()
         SetUpCloud(qFol)
         AppConfig.FlowState = "" : AppConfig.IsChanged = False
     End Sub
 
     <TearDown>
     Public Sub DropDataFolder()
-        If AppForms.o1FrmAaa1 IsNot Nothing Then
-            AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
-        End If
-        AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
-        AppConfig.FlowState = "" : AppConfig.AaaKind = "" : AppConfig.IsChanged = False
+        CloseMainWindow()
         ActionHelpers.ResetSearchState() : ActionHelpers.ResetScheduleState()
     End Sub
 
@@ -44,9 +34,7 @@ Public Class MainWindowTests
 
     Private Sub OpenWindow(ParamArray oAnsA() As Action(Of Form))
         Answer(oAnsA)
-        AppForms.o1FrmAaa1 = New MainWindowForm
-        AppForms.o1FrmAaa1.Show()
-        Application.DoEvents()
+        ShowMainWindow()
     End Sub
 
     Private ReadOnly Property List As FarPoint.Win.Spread.SheetView

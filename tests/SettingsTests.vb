@@ -34,9 +34,7 @@ Public Class SettingsTests
     ' The main window as the program shows it, on the list screen.
     Private Function oMain() As MainWindowForm
         Answer(1)
-        AppForms.o1FrmAaa1 = New MainWindowForm
-        AppForms.o1FrmAaa1.Show()
-        Application.DoEvents()
+        ShowMainWindow()
         Return AppForms.o1FrmAaa1
     End Function
 

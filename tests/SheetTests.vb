@@ -27,19 +27,14 @@ Public Class SheetTests
         Sql("INSERT INTO TblAax([qIdz],[qStr01],[qStr04],[qClpStr]) VALUES ('" & Idz & "','得意先','100-0001','得意先'||char(13,10,13,10,13,10)||'100-0001')")
         AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed") : AaxRecordLoader.LoadFile("prs")
         Answer(1)
-        AppForms.o1FrmAaa1 = New MainWindowForm
-        AppForms.o1FrmAaa1.Show()
-        Application.DoEvents()
+        ShowMainWindow()
         AppForms.o1FrmAaa1.aAaa_Aaa("aab")
         qMsgL.Clear()
     End Sub
 
     <TearDown>
     Public Sub CloseTheSheet()
-        AppConfig.IsChanged = False : AppConfig.FlowState = "end"
-        AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
-        AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
-        AppConfig.FlowState = "" : AppConfig.AaaKind = ""
+        CloseMainWindow()
         AppConfig.q1FolImg = qImgFol
         AaxRecordLoader.Header = oHed : AaxRecordLoader.IniData = oIni : AaxRecordLoader.Preset = oPrs
         ActionHelpers.o1Row = Nothing

@@ -52,6 +52,22 @@ Public Module TestData
         CloudSync.aSky_SetEch(1, AppConfig.FtpEvrDataUrl, AppConfig.FtpEvrBackupUrl, AppConfig.FtpSkyDataUrl, AppConfig.FtpLogin2, AppConfig.FtpPassword2)
     End Sub
 
+    ' Shows the main window as the program does (its Shown formats the grids and loads the list).
+    Public Sub ShowMainWindow()
+        AppForms.o1FrmAaa1 = New MainWindowForm
+        AppForms.o1FrmAaa1.Show()
+        Application.DoEvents()
+    End Sub
+
+    ' Closes the main window a test opened as the end closes it, and forgets its screens.
+    Public Sub CloseMainWindow()
+        If AppForms.o1FrmAaa1 IsNot Nothing Then
+            AppConfig.IsChanged = False : AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
+        End If
+        AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
+        AppConfig.FlowState = "" : AppConfig.AaaKind = "" : AppConfig.IsChanged = False
+    End Sub
+
     ' Runs oObj's private method qNme.
     Public Sub RunPrivate(oObj As Object, qNme As String, ParamArray oArgA() As Object)
         oObj.GetType().GetMethod(qNme, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oObj, oArgA)
@@ -97,6 +113,16 @@ Public MustInherit Class TestBase
 
     Protected Sub NewDataFolder()
         qFol = MakeDataFolder()
+    End Sub
+
+    ' The free edition's start on the data folder (AppConfig's aZza_Ini, then aZza_Set with nKndPay 0).
+    Protected Sub StartFree()
+        Run("aZza_Ini")
+        With FormUtil.o0App
+            .nKndPay = 0 : .nKndEdi = 1 : .qFolDatF = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
+        End With
+        AppConfig.aZza_Set()
+        AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
     End Sub
 
     ' Runs SQL on the folder's data file qFil (or group nGrp's) and returns the first value.
