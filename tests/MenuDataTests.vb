@@ -1,24 +1,19 @@
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports Mono.Data.Sqlite
 
 ' The initial menu's data jobs (backup, restore, conversion, data fill, optimisation), each started
 ' by its button's handler on MainMenuForm with the dialogs answered by a timer while they are open.
 <TestFixture>
 Public Class MenuDataTests
+    Inherits TestBase
 
-    Private Shared ReadOnly qTpl As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl")) & "/"
     Private qRoot, qDat, qCwd As String
-    Private oApp As FormUtil.AppStr
-    Private oMax As ActionHelpers.MaxStr
-    Private oGrpA As FormUtil.GrpStr()
     Private oAnsQ As Queue(Of String)
-    Private qMsgA As List(Of String)
     Private oTmr As Timer
 
     <SetUp>
     Public Sub MakeDataFolder()
-        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oGrpA = FormUtil.o0GrpA : qCwd = Environment.CurrentDirectory
+        qCwd = Environment.CurrentDirectory
         ReDim FormUtil.o0GrpA(1000)
         qRoot = Path.Combine(Path.GetTempPath(), "kob7m-" & Guid.NewGuid().ToString("N")) & "/"
         qDat = qRoot & "datf/"
@@ -37,16 +32,15 @@ Public Class MenuDataTests
     <TearDown>
     Public Sub DropDataFolder()
         If oTmr IsNot Nothing Then oTmr.Dispose()
-        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : FormUtil.o0GrpA = oGrpA
         Environment.CurrentDirectory = qCwd
         Directory.Delete(qRoot, True)
     End Sub
 
     ' Queues the answers to the dialogs the job opens, in order: "1"/"2" press a message's first or
     ' second button, a path is chosen in the folder dialog, "cancel" cancels it. Messages are kept
-    ' in qMsgA.
-    Private Sub Answer(ParamArray qAnsA() As String)
-        oAnsQ = New Queue(Of String)(qAnsA) : qMsgA = New List(Of String)
+    ' in qMsgL.
+    Private Shadows Sub Answer(ParamArray qAnsA() As String)
+        oAnsQ = New Queue(Of String)(qAnsA) : qMsgL.Clear()
         If oTmr IsNot Nothing Then oTmr.Dispose()
         oTmr = New Timer With {.Interval = 100}
         AddHandler oTmr.Tick, AddressOf AnswerOpenDialog
@@ -58,7 +52,7 @@ Public Class MenuDataTests
             Dim q As String = If(oAnsQ.Count > 0, oAnsQ.Dequeue(), "cancel")
             If TypeOf oFrm Is MessageForm Then
                 Dim oMsg = DirectCast(oFrm, MessageForm)
-                qMsgA.Add(oMsg.LblMsg1.Text)
+                qMsgL.Add(oMsg.LblMsg1.Text)
                 If q = "1" Then oMsg.BtnAns1.PerformClick() Else oMsg.BtnAns2.PerformClick()
                 Exit Sub
             ElseIf oFrm.Text = "Browse For Folder" Then   ' Mono's FolderBrowserDialog
@@ -84,29 +78,17 @@ Public Class MenuDataTests
     ' Presses a menu button (its Click handler) on a new initial menu.
     Private Shared Sub Click(qBtn As String)
         Using oMnu As New MainMenuForm
-            GetType(MainMenuForm).GetMethod(qBtn & "_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oMnu, {Nothing, EventArgs.Empty})
+            RunPrivate(oMnu, qBtn & "_Click", Nothing, EventArgs.Empty)
         End Using
     End Sub
 
     Private Function Customers(qPth As String) As Long
-        Return CLng(Scalar(qPth, "SELECT COUNT(*) FROM TblAax"))
+        Return CLng(TestData.Sql(qPth, "SELECT COUNT(*) FROM TblAax"))
     End Function
 
-    Private Shared Sub Sql(qPth As String, ParamArray qSqlA() As String)
-        Using oCon As New SqliteConnection("Data Source=" & qPth)
-            oCon.Open()
-            For Each q In qSqlA
-                Using oCmd As New SqliteCommand(q, oCon) : oCmd.ExecuteNonQuery() : End Using
-            Next
-        End Using
+    Private Shadows Sub Sql(qPth As String, ParamArray qSqlA() As String)
+        For Each q In qSqlA : TestData.Sql(qPth, q) : Next
     End Sub
-
-    Private Shared Function Scalar(qPth As String, qSql As String) As Object
-        Using oCon As New SqliteConnection("Data Source=" & qPth)
-            oCon.Open()
-            Using oCmd As New SqliteCommand(qSql, oCon) : Return oCmd.ExecuteScalar() : End Using
-        End Using
-    End Function
 
     '--- バックアップ・リストア ----------------------------------------------------------------------
 
@@ -119,12 +101,12 @@ Public Class MenuDataTests
         Dim qSet As String = Directory.GetDirectories(qBak).Single()
         Assert.That(Directory.GetFiles(qSet).Select(Function(q) Path.GetFileName(q)).OrderBy(Function(q) q, StringComparer.Ordinal),
                     [Is].EqualTo({"kob7x.grp.zip", "kob7x000.mdb.zip", "kob7x001.mdb.zip", "kob7xtpl.mdb.zip"}))
-        Assert.That(qMsgA.Last(), Does.StartWith("バックアップを完了いたしました。"))
+        Assert.That(qMsgL.Last(), Does.StartWith("バックアップを完了いたしました。"))
 
         Sql(qDat & "kob7x001.mdb", "INSERT INTO TblAax (qIdz, qStr08) VALUES ('1000000000000001', '変更')")
         Answer("1", qSet, "1")
         Click("BtnRes1")
-        Assert.That(qMsgA.Last(), Does.StartWith("リストアを完了いたしました。"))
+        Assert.That(qMsgL.Last(), Does.StartWith("リストアを完了いたしました。"))
         Assert.That(Customers(qDat & "kob7x001.mdb"), [Is].EqualTo(0))
     End Sub
 
@@ -134,12 +116,12 @@ Public Class MenuDataTests
         Directory.CreateDirectory(qEmp)
         Answer("1", "cancel")
         Click("BtnBak1")
-        Assert.That(qMsgA.Count, [Is].EqualTo(1))
+        Assert.That(qMsgL.Count, [Is].EqualTo(1))
         Assert.That(Directory.GetFiles(qRoot & "tmp"), [Is].Empty)
 
         Answer("1", qEmp, "2")
         Click("BtnRes1")
-        Assert.That(qMsgA.Last(), Does.StartWith("バックアップ元に 必要なファイルがないようです。"))
+        Assert.That(qMsgL.Last(), Does.StartWith("バックアップ元に 必要なファイルがないようです。"))
         Assert.That(Directory.GetFiles(qDat).Length, [Is].EqualTo(4))
     End Sub
 
@@ -155,7 +137,7 @@ Public Class MenuDataTests
             Run("dd", "if=/dev/zero of=" & qUsb & "/full bs=1k")
             Answer("1", qUsb, "1")
             Click("BtnBak1")
-            Assert.That(qMsgA.Last(), Does.StartWith("バックアップ先の空き容量が、不足しています。"))
+            Assert.That(qMsgL.Last(), Does.StartWith("バックアップ先の空き容量が、不足しています。"))
             Assert.That(Directory.GetDirectories(qUsb).Where(Function(q) Not q.EndsWith("lost+found")), [Is].Empty)
         Finally
             Run("umount", qUsb)
@@ -191,8 +173,8 @@ Public Class MenuDataTests
 
         Answer("1", qOld, "1", "1", "1")
         Click("ConvertButton")
-        Assert.That(qMsgA(2), Does.Contain("成功数： 4").And.Contain("失敗数： 0"))
-        Assert.That(qMsgA(3), Does.StartWith("コンバージョンを終了しました。"))
+        Assert.That(qMsgL(2), Does.Contain("成功数： 4").And.Contain("失敗数： 0"))
+        Assert.That(qMsgL(3), Does.StartWith("コンバージョンを終了しました。"))
         Assert.That(Customers(qDat & "kob7x001.mdb"), [Is].EqualTo(2))
         Assert.That(File.ReadAllText(qDat & "kob7x.grp"), Does.StartWith("0" & vbTab & vbTab & "旧"))
     End Sub
@@ -201,7 +183,7 @@ Public Class MenuDataTests
     Public Sub ConversionRefusesAFolderWithoutOldFiles()
         Answer("1", qTpl, "2")
         Click("ConvertButton")
-        Assert.That(qMsgA.Last(), Does.Contain("旧『顧客番』のファイルが存在しません。"))
+        Assert.That(qMsgL.Last(), Does.Contain("旧『顧客番』のファイルが存在しません。"))
     End Sub
 
     '--- データ補充（エバー）・データベース最適化 ------------------------------------------------------
@@ -215,9 +197,9 @@ Public Class MenuDataTests
         Sql(qDat & "kob7x000.mdb", "UPDATE TblHed SET qUpd='残す'")
         Answer("1", "1")
         Click("BtnDatF")
-        Assert.That(qMsgA.Last(), Does.StartWith("データ補充を完了しました。"))
+        Assert.That(qMsgL.Last(), Does.StartWith("データ補充を完了しました。"))
         Assert.That(File.Exists(qDat & "kob7x001.mdb"), [Is].True)
-        Assert.That(Scalar(qDat & "kob7x000.mdb", "SELECT qUpd FROM TblHed"), [Is].EqualTo("残す"))
+        Assert.That(TestData.Sql(qDat & "kob7x000.mdb", "SELECT qUpd FROM TblHed"), [Is].EqualTo("残す"))
     End Sub
 
     <Test>
@@ -228,11 +210,11 @@ Public Class MenuDataTests
         Dim nLen As Long = New FileInfo(qFil).Length
         Answer("1", "1")
         Click("BtnPak1")
-        Assert.That(qMsgA.Last(), Does.StartWith("データベース最適化を終了しました。"))
+        Assert.That(qMsgL.Last(), Does.StartWith("データベース最適化を終了しました。"))
         Assert.That(New FileInfo(qFil).Length, [Is].LessThan(nLen \ 10))
         Dim oCon As Object = Nothing
         Assert.That(AccessDatabase.bMdb_Open(oCon, qFil, "", 0, "") And AccessDatabase.bMdb_Close(oCon, 0, ""), [Is].True)
-        Assert.That(Scalar(qFil, "SELECT qIdz FROM TblAax"), [Is].EqualTo("1000000000002000"))
+        Assert.That(TestData.Sql(qFil, "SELECT qIdz FROM TblAax"), [Is].EqualTo("1000000000002000"))
     End Sub
 
 End Class
