@@ -158,7 +158,6 @@ Public Class CloudTests
 
     <Test>
     Public Sub EverEditionHoldsItsGroupWhileInUseAndBacksUpToTheCloudAtTheEnd()
-        Dim oFnc = ActionHelpers.Features, oMax = ActionHelpers.o1Max
         ActionHelpers.o1Max.GroupLimit = 1
         With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 1 : .qFolDatE = qTmp : .nGrpNow = 1 : .qCldBak = "" : End With
         ActionHelpers.Features.CalendarBackup = True
@@ -173,13 +172,13 @@ Public Class CloudTests
             Assert.That(Ftp(AppConfig.FtpEvrBackupUrl & Nbx & "/kob7x001.mdb"), [Is].EqualTo("group 1"))
             Assert.That(FormUtil.b0CldBak And FormUtil.o0App.qCldBak <> "", [Is].True)
         Finally
-            ActionHelpers.Features = oFnc : ActionHelpers.o1Max = oMax : FormUtil.b0CldBak = False
+            FormUtil.b0CldBak = False
         End Try
     End Sub
 
     <Test>
     Public Sub SkyEditionUploadsItsFilesAtTheEndAndFetchesThemAtTheStart()
-        Dim oMax = ActionHelpers.o1Max, oLcl = AaxRecordLoader.LocalData
+        Dim oLcl = AaxRecordLoader.LocalData
         ActionHelpers.o1Max.GroupLimit = 1
         AaxRecordLoader.LocalData.CheckSkyMdb = False : AaxRecordLoader.LocalData.CheckSkyTemplate = False
         With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 2 : .qFolDatS = qTmp : .nGrpNow = 1 : End With
@@ -193,14 +192,12 @@ Public Class CloudTests
             Assert.That(File.ReadAllText(qTmp & "kob7x001.mdb"), [Is].EqualTo("group 1"))
             Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x001.use"), Does.StartWith(Environment.MachineName & vbTab))
         Finally
-            ActionHelpers.o1Max = oMax : AaxRecordLoader.LocalData = oLcl
+            AaxRecordLoader.LocalData = oLcl
         End Try
     End Sub
 
     <Test>
     Public Sub SkyGroupChangeUploadsTheGroupLeftAndDownloadsTheGroupChosen()
-        Dim qTpl = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl/"))
-        Dim oMax = ActionHelpers.o1Max, oFnc = ActionHelpers.Features, oGrpA = FormUtil.o0GrpA
         For Each f In Directory.GetFiles(qTpl) : File.Copy(f, qTmp & Path.GetFileName(f)) : Next
         Run("aZza_Ini")
         With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 2 : .qNbx = Nbx : .qFolDatS = qTmp : .qFolTmp = qTmp : .nGrpNow = 1 : End With
@@ -209,7 +206,7 @@ Public Class CloudTests
         Assert.That(CloudSync.bSky_UplFilEch(0, AppConfig.FtpSkyDataUrl & Nbx & "/", qTmp, "kob7x002.mdb", 0, ""), [Is].True)
         Try
             Using oAns = Answer(Yes)
-                AppForms.o1FrmAaa1 = New MainWindowForm : AppForms.o1FrmAaa1.Show() : Application.DoEvents()
+                ShowMainWindow()
             End Using
             File.Delete(qTmp & "kob7x002.mdb")
             Using oAns = Answer(Sub(f)
@@ -224,9 +221,7 @@ Public Class CloudTests
             Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x.grp"), [Is].Not.Empty)
             Assert.Throws(Of WebException)(Sub() Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x001.use"))
         Finally
-            AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
-            AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
-            ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : AppConfig.FlowState = "" : AppConfig.IsChanged = False
+            CloseMainWindow()
         End Try
     End Sub
 
