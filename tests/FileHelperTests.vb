@@ -4,15 +4,12 @@ Imports System.Text
 ' Folders are joined with "\" as the program joins them.
 <TestFixture>
 Public Class FileHelperTests
+    Inherits TestBase
 
     Private qDir As String
-    Private oApp As FormUtil.AppStr
-    Private oMax As ActionHelpers.MaxStr
-    Private oGrpA As FormUtil.GrpStr()
 
     <SetUp>
     Public Sub SetUp()
-        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oGrpA = FormUtil.o0GrpA
         qDir = Path.Combine(Path.GetTempPath(), "kob7ft" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(qDir, "datf"))
         FormUtil.o0App.nKndPay = 0
@@ -25,7 +22,6 @@ Public Class FileHelperTests
 
     <TearDown>
     Public Sub TearDown()
-        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : FormUtil.o0GrpA = oGrpA
         Directory.Delete(qDir, True)
     End Sub
 
