@@ -23,12 +23,6 @@ Public Class DataTests
         CloseMainWindow()
     End Sub
 
-    Private Sub AddCustomer(nGrp As Integer, qIdz As String, qName As String, Optional qTel As String = "")
-        ' The sheet shows a record from its clip text, qStr01..36 joined by line breaks.
-        Dim qClp As String = String.Join(vbCrLf, Enumerable.Range(1, 12).Select(Function(n) If(n = 8, qName, If(n = 12, qTel, ""))))
-        Sql("kob7x" & nGrp.ToString("000") & ".mdb", "INSERT INTO TblAax([qIdz],[qStr08],[qStr12],[qClpStr]) VALUES ('" & qIdz & "','" & qName & "','" & qTel & "','" & qClp & "')")
-    End Sub
-
     '--- 設定（kob7x000.mdb）・ローカル -------------------------------------------------------------
 
     <Test>

@@ -26,9 +26,7 @@ Public Class MainWindowTests
     ' list's columns and in the sheet's clip text.
     Private Sub AddCustomers(ParamArray qNmeA() As String)
         For n = 1 To qNmeA.Length
-            Dim qNme As String = qNmeA(n - 1), qTel As String = "03-1234-000" & n
-            Sql("INSERT INTO TblAax([qIdz],[qStr08],[qStr12],[qClpStr]) VALUES ('" & (1000000000000000L + n).ToString & "','" & qNme & "','" & qTel &
-                "','" & String.Join(vbCrLf, Enumerable.Range(1, 12).Select(Function(i) If(i = 8, qNme, If(i = 12, qTel, "")))) & "')")
+            AddCustomer(1, (1000000000000000L + n).ToString, qNmeA(n - 1), "03-1234-000" & n)
         Next
     End Sub
 

@@ -134,6 +134,13 @@ Public MustInherit Class TestBase
         Return Sql("kob7x" & nGrp.ToString("000") & ".mdb", qSql)
     End Function
 
+    ' A customer of group nGrp with its name (text item 8) and phone (text item 12), in the list's
+    ' columns and in the clip text the sheet shows a record from (qStr01..36 joined by line breaks).
+    Protected Sub AddCustomer(nGrp As Integer, qIdz As String, qName As String, Optional qTel As String = "")
+        Dim qClp As String = String.Join(vbCrLf, Enumerable.Range(1, 12).Select(Function(n) If(n = 8, qName, If(n = 12, qTel, ""))))
+        Sql("INSERT INTO TblAax([qIdz],[qStr08],[qStr12],[qClpStr]) VALUES ('" & qIdz & "','" & qName & "','" & qTel & "','" & qClp & "')", nGrp)
+    End Sub
+
     ' Answers every message box shown from now on with button nBtn (1 yes/OK, 2 no) and keeps its text.
     Protected Sub Answer(nBtn As Integer)
         nAns = nBtn
