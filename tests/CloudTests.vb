@@ -4,35 +4,27 @@ Imports System.Windows.Forms
 ' The cloud jobs against the stand-in servers that stubs/servers.sh starts (tests/run starts it).
 <TestFixture>
 Public Class CloudTests
+    Inherits TestBase
 
     Const Nbx = "cloudtest"
     Const Dat = AppConfig.FtpEvrDataUrl & Nbx & "/"
-    Private oApp As FormUtil.AppStr
-    Private oSksA As CloudSync.SksStr()
     Private qTmp As String
 
     <SetUp>
     Public Sub SetUp()
-        oApp = FormUtil.o0App : oSksA = CloudSync.o0SksA
+        nModMs = 150 : bModCls = True
         qTmp = Path.Combine(Path.GetTempPath(), "cloudtest" & Guid.NewGuid.ToString("N")) & "/"
         Directory.CreateDirectory(qTmp)
         With FormUtil.o0App
             .nKndPay = 0 : .nKndEdi = 0 : .nSvrNbr = 0 : .nSvrS = 0 : .qNbx = Nbx : .qUsrMal = "" : .qFolDatF = qTmp
         End With
-        ' As AppConfig.Main configures the module
-        CloudSync.aSky_SetBas(AppConfig.FtpBaseUrl, AppConfig.FtpEvrAcoUrl, AppConfig.z1Ftpkob7EvrLog, AppConfig.FtpSkyAcoUrl, AppConfig.z1Ftpkob7SkyLog, AppConfig.FtpLogin, AppConfig.FtpPassword,
-                              AppConfig.z1UrlKob7Rot, AppConfig.z1UrlKob7EvrAco, AppConfig.z1UrlKob7SkyAco, AppConfig.HeaderFileName, qTmp)
-        CloudSync.aSky_SetApp(False, AppConfig.HeaderFileName, 30, 1, AppConfig.z1AppNme, AppConfig.z1AppVer, AppConfig.DatabasePassword,
-                              Environment.MachineName, "00-11-22-33-44-55", 1, AppConfig.z1AdrFrom, AppConfig.z1NmeFrom, AppConfig.SmtpServer, AppConfig.SmtpPort, AppConfig.CredentialUser, AppConfig.CredentialPassword)
-        ReDim CloudSync.o0SksA(FormUtil.o0App.nSvrS + 1)
+        SetUpCloud(qTmp)
         Try : Ftp(Dat, , WebRequestMethods.Ftp.MakeDirectory) : Catch ex As WebException : End Try
-        CloudSync.aSky_SetEch(1, AppConfig.FtpEvrDataUrl, AppConfig.FtpEvrBackupUrl, AppConfig.FtpSkyDataUrl, AppConfig.FtpLogin2, AppConfig.FtpPassword2)
     End Sub
 
     <TearDown>
     Public Sub TearDown()
         CloudSync.bSky_UseCls(Nbx, "", 0, "")
-        FormUtil.o0App = oApp : CloudSync.o0SksA = oSksA
         Directory.Delete(qTmp, True)
     End Sub
 
@@ -51,27 +43,6 @@ Public Class CloudTests
         End Using
         Return ""
     End Function
-
-    ' Answers the modal windows a job opens (a timer ticking in their modal loop): each act on the next
-    ' one shown, the rest closed
-    Private Function Answer(ParamArray oActA() As Action(Of Form)) As System.Windows.Forms.Timer
-        Dim nNxt As Integer = 0
-        Dim oTmr As New System.Windows.Forms.Timer With {.Interval = 150}
-        AddHandler oTmr.Tick, Sub()
-                                  Dim oFrm = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
-                                  If oFrm Is Nothing Then Exit Sub
-                                  nNxt += 1
-                                  If nNxt <= oActA.Length Then oActA(nNxt - 1)(oFrm) Else oFrm.Close()
-                              End Sub
-        oTmr.Start()
-        Return oTmr
-    End Function
-
-    Private Shared ReadOnly Yes As Action(Of Form) = Sub(f) CType(f, MessageForm).BtnAns1.PerformClick()
-
-    Private Sub Run(qSub As String)
-        GetType(AppConfig).GetMethod(qSub, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
-    End Sub
 
     ' --- the start ---
 
@@ -187,7 +158,6 @@ Public Class CloudTests
 
     <Test>
     Public Sub EverEditionHoldsItsGroupWhileInUseAndBacksUpToTheCloudAtTheEnd()
-        Dim oFnc = ActionHelpers.Features, oMax = ActionHelpers.o1Max
         ActionHelpers.o1Max.GroupLimit = 1
         With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 1 : .qFolDatE = qTmp : .nGrpNow = 1 : .qCldBak = "" : End With
         ActionHelpers.Features.CalendarBackup = True
@@ -202,13 +172,13 @@ Public Class CloudTests
             Assert.That(Ftp(AppConfig.FtpEvrBackupUrl & Nbx & "/kob7x001.mdb"), [Is].EqualTo("group 1"))
             Assert.That(FormUtil.b0CldBak And FormUtil.o0App.qCldBak <> "", [Is].True)
         Finally
-            ActionHelpers.Features = oFnc : ActionHelpers.o1Max = oMax : FormUtil.b0CldBak = False
+            FormUtil.b0CldBak = False
         End Try
     End Sub
 
     <Test>
     Public Sub SkyEditionUploadsItsFilesAtTheEndAndFetchesThemAtTheStart()
-        Dim oMax = ActionHelpers.o1Max, oLcl = AaxRecordLoader.LocalData
+        Dim oLcl = AaxRecordLoader.LocalData
         ActionHelpers.o1Max.GroupLimit = 1
         AaxRecordLoader.LocalData.CheckSkyMdb = False : AaxRecordLoader.LocalData.CheckSkyTemplate = False
         With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 2 : .qFolDatS = qTmp : .nGrpNow = 1 : End With
@@ -222,15 +192,13 @@ Public Class CloudTests
             Assert.That(File.ReadAllText(qTmp & "kob7x001.mdb"), [Is].EqualTo("group 1"))
             Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x001.use"), Does.StartWith(Environment.MachineName & vbTab))
         Finally
-            ActionHelpers.o1Max = oMax : AaxRecordLoader.LocalData = oLcl
+            AaxRecordLoader.LocalData = oLcl
         End Try
     End Sub
 
-    ' The Sky edition's main window on a data folder made from the template (set by the test's own
-    ' call), the server holding an empty group 2 that the local folder lacks; gives what it changed
-    Private Function OpenSkyWindow() As Object()
-        Dim qTpl = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl/"))
-        Dim oSav As Object() = {ActionHelpers.o1Max, ActionHelpers.Features, FormUtil.o0GrpA}
+    ' The Sky edition's main window (set by the test's own call) on a data folder made from the
+    ' template, the server holding an empty group 2 that the local folder lacks
+    Private Sub OpenSkyWindow()
         For Each f In Directory.GetFiles(qTpl) : File.Copy(f, qTmp & Path.GetFileName(f)) : Next
         Run("aZza_Ini")
         With FormUtil.o0App : .nKndPay = 1 : .nKndEdi = 2 : .qNbx = Nbx : .qFolDatS = qTmp : .qFolTmp = qTmp : .nGrpNow = 1 : End With
@@ -238,42 +206,15 @@ Public Class CloudTests
         AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
         Assert.That(CloudSync.bSky_UplFilEch(0, AppConfig.FtpSkyDataUrl & Nbx & "/", qTmp, "kob7x002.mdb", 0, ""), [Is].True)
         Using oAns = Answer(Yes)
-            AppForms.o1FrmAaa1 = New MainWindowForm : AppForms.o1FrmAaa1.Show() : Application.DoEvents()
+            ShowMainWindow()
         End Using
         File.Delete(qTmp & "kob7x002.mdb")
-        Return oSav
-    End Function
-
-    Private Sub CloseSkyWindow(oSav As Object())
-        AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
-        AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
-        ActionHelpers.o1Max = oSav(0) : ActionHelpers.Features = oSav(1) : FormUtil.o0GrpA = oSav(2) : AppConfig.FlowState = "" : AppConfig.IsChanged = False
-    End Sub
-
-    <Test>
-    Public Sub SkyGroupChangeUploadsTheGroupLeftAndDownloadsTheGroupChosen()
-        Dim oSav = OpenSkyWindow()
-        Try
-            Using oAns = Answer(Sub(f)
-                                    CType(f, GroupSelectDialog).LstGrp1.SelectedIndex = 1
-                                    CType(f, GroupSelectDialog).BtnOk1.PerformClick()
-                                End Sub, Yes)
-                ActionHelpers.ChangeGroup()
-            End Using
-            Assert.That(FormUtil.o0App.nGrpNow, [Is].EqualTo(2))
-            Assert.That(File.Exists(qTmp & "kob7x002.mdb"), [Is].True)
-            Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x002.use"), Does.StartWith(Environment.MachineName & vbTab))
-            Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x.grp"), [Is].Not.Empty)
-            Assert.Throws(Of WebException)(Sub() Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x001.use"))
-        Finally
-            CloseSkyWindow(oSav)
-        End Try
     End Sub
 
     <Test>
     Public Sub SkyCopyToAnotherGroupFetchesThatGroupAndUploadsItWithTheCopy()
-        Dim oSav = OpenSkyWindow()
         Try
+            OpenSkyWindow()
             Using oAns = Answer(Sub(f)
                                     CType(f, GroupSelectDialog).LstGrp1.SelectedIndex = 1
                                     CType(f, GroupSelectDialog).BtnOk1.PerformClick()
@@ -288,7 +229,27 @@ Public Class CloudTests
                 Assert.That(CInt(oCmd.ExecuteScalar()), [Is].EqualTo(1))
             End Using
         Finally
-            CloseSkyWindow(oSav)
+            CloseMainWindow()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub SkyGroupChangeUploadsTheGroupLeftAndDownloadsTheGroupChosen()
+        Try
+            OpenSkyWindow()
+            Using oAns = Answer(Sub(f)
+                                    CType(f, GroupSelectDialog).LstGrp1.SelectedIndex = 1
+                                    CType(f, GroupSelectDialog).BtnOk1.PerformClick()
+                                End Sub, Yes)
+                ActionHelpers.ChangeGroup()
+            End Using
+            Assert.That(FormUtil.o0App.nGrpNow, [Is].EqualTo(2))
+            Assert.That(File.Exists(qTmp & "kob7x002.mdb"), [Is].True)
+            Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x002.use"), Does.StartWith(Environment.MachineName & vbTab))
+            Assert.That(Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x.grp"), [Is].Not.Empty)
+            Assert.Throws(Of WebException)(Sub() Ftp(AppConfig.FtpSkyDataUrl & Nbx & "/kob7x001.use"))
+        Finally
+            CloseMainWindow()
         End Try
     End Sub
 

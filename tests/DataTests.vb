@@ -5,23 +5,12 @@ Imports System.Windows.Forms
 ' program's template (src/bin/.../tpl, built from src/tpl/*.sql).
 <TestFixture>
 Public Class DataTests
-
-    Private Shared ReadOnly qTpl As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../src/bin/Debug/net48/tpl")) & "/"
-    Private qFol As String
-    Private oApp As FormUtil.AppStr
-    Private oMax As ActionHelpers.MaxStr
-    Private oGrpA As FormUtil.GrpStr()
-    Private oFnc As ActionHelpers.FncStr
+    Inherits TestBase
 
     <SetUp>
     Public Sub MakeDataFolder()
-        oApp = FormUtil.o0App : oMax = ActionHelpers.o1Max : oGrpA = FormUtil.o0GrpA : oFnc = ActionHelpers.Features
         ReDim FormUtil.o0GrpA(1000)
-        qFol = Path.Combine(Path.GetTempPath(), "kob7x-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(qFol & "tmp")
-        For Each f In Directory.GetFiles(qTpl)
-            File.Copy(f, qFol & Path.GetFileName(f))
-        Next
+        NewDataFolder()
         With FormUtil.o0App
             .nKndPay = 0 : .qFolDatF = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
         End With
@@ -31,40 +20,7 @@ Public Class DataTests
 
     <TearDown>
     Public Sub DropDataFolder()
-        CloseWindow()
-        FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : FormUtil.o0GrpA = oGrpA : ActionHelpers.Features = oFnc
-        If oTmr IsNot Nothing Then oTmr.Dispose() : oTmr = Nothing
-        Directory.Delete(qFol, True)
-    End Sub
-
-    ' Runs SQL on a data file of the folder and returns the first value.
-    ' Answers every message box the job shows with button nBtn (1 OK/retry, 2 cancel) and keeps their texts.
-    Private oTmr As Timer
-    Private qMsgA As New List(Of String)
-    Private Sub Answer(nBtn As Integer)
-        oTmr = New Timer With {.Interval = 50}
-        AddHandler oTmr.Tick, Sub()
-                                  For Each m In Application.OpenForms.OfType(Of MessageForm).Where(Function(f) f.Visible).ToList()
-                                      qMsgA.Add(m.LblMsg1.Text)
-                                      If nBtn = 1 Then m.BtnAns1.PerformClick() Else m.BtnAns2.PerformClick()
-                                  Next
-                              End Sub
-        oTmr.Start()
-    End Sub
-
-    Private Function Sql(qFil As String, qSql As String) As Object
-        Using cn As New SqliteConnection("Data Source=" & qFol & qFil & ";FailIfMissing=True")
-            cn.Open()
-            Using cm As New SqliteCommand(qSql, cn)
-                Return cm.ExecuteScalar()
-            End Using
-        End Using
-    End Function
-
-    Private Sub AddCustomer(nGrp As Integer, qIdz As String, qName As String, Optional qTel As String = "")
-        ' The sheet shows a record from its clip text, qStr01..36 joined by line breaks.
-        Dim qClp As String = String.Join(vbCrLf, Enumerable.Range(1, 12).Select(Function(n) If(n = 8, qName, If(n = 12, qTel, ""))))
-        Sql("kob7x" & nGrp.ToString("000") & ".mdb", "INSERT INTO TblAax([qIdz],[qStr08],[qStr12],[qClpStr]) VALUES ('" & qIdz & "','" & qName & "','" & qTel & "','" & qClp & "')")
+        CloseMainWindow()
     End Sub
 
     '--- 設定（kob7x000.mdb）・ローカル -------------------------------------------------------------
@@ -196,23 +152,9 @@ Public Class DataTests
     '--- 一覧・顧客票の仕事（メイン画面を プログラムと同じく開き、その表で）-------------------------------
 
     Private Sub OpenWindow()
-        GetType(AppConfig).GetMethod("aZza_Ini", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
-        With FormUtil.o0App
-            .nKndPay = 0 : .nKndEdi = 1 : .qFolDatF = qFol : .qFolTmp = qFol & "tmp/" : .nGrpNow = 1
-        End With
-        AppConfig.aZza_Set()
+        StartFree()
         ActionHelpers.o1Max.nAasRowS = 100
-        AaxRecordLoader.LoadFile("ini") : AaxRecordLoader.LoadFile("hed")
-        AppForms.o1FrmAaa1 = New MainWindowForm
-        AppForms.o1FrmAaa1.Show()
-        Application.DoEvents()
-    End Sub
-
-    Private Sub CloseWindow()
-        If AppForms.o1FrmAaa1 Is Nothing Then Exit Sub
-        AppConfig.FlowState = "end" : AppForms.o1FrmAaa1.Close() : AppForms.o1FrmAaa1.Dispose()
-        AppForms.o1FrmAaa1 = Nothing : AppForms.o1FrmAas1 = Nothing : AppForms.o1FrmAab1 = Nothing : AppForms.o1FrmAah1 = Nothing
-        AppConfig.FlowState = "" : AppConfig.IsChanged = False
+        ShowMainWindow()
     End Sub
 
     Private ReadOnly Property Aas As FarPoint.Win.Spread.FpSpread
@@ -293,7 +235,7 @@ Public Class DataTests
         SpreadReader.aXss_SetTxt(AppForms.o1FrmAab1.XssAab1, 2, 8, "青木")
         Answer(1)
         Assert.That(AaxRecordLoader.bZzf_Not(), [Is].False)
-        Assert.That(qMsgA.Single(), Does.Contain("重複データ： 青木"))
+        Assert.That(qMsgL.Single(), Does.Contain("重複データ： 青木"))
     End Sub
 
     <Test>
