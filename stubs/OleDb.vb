@@ -13,6 +13,9 @@ Namespace Global.System.Data.OleDb
 
         Public Property ConnectionString As String = ""
         Friend oSql As SqliteConnection
+        ' Readers still open on it: closed (with their commands) before the connection, so that no
+        ' SQLite statement is left for the finalizer to release after its connection is gone.
+        Friend ReadOnly oRdrL As New List(Of OleDbDataReader)
 
         Public Sub New()
         End Sub
@@ -39,6 +42,7 @@ Namespace Global.System.Data.OleDb
         End Sub
 
         Public Sub Close()
+            For Each oRdr In oRdrL.ToArray() : oRdr.Close() : Next
             If oSql IsNot Nothing Then oSql.Dispose()
             oSql = Nothing
         End Sub
@@ -127,7 +131,8 @@ Namespace Global.System.Data.OleDb
         End Function
 
         Public Function ExecuteReader() As OleDbDataReader
-            Return New OleDbDataReader(o_Cmd().ExecuteReader())
+            Dim c = o_Cmd()
+            Return New OleDbDataReader(c, c.ExecuteReader(), Connection)
         End Function
 
         Public Function ExecuteNonQuery() As Integer
@@ -150,9 +155,12 @@ Namespace Global.System.Data.OleDb
         Implements IDisposable
 
         Private oSql As SqliteDataReader
+        Private oCmd As SqliteCommand
+        Private oCon As OleDbConnection
 
-        Friend Sub New(oRdr As SqliteDataReader)
-            oSql = oRdr
+        Friend Sub New(c As SqliteCommand, oRdr As SqliteDataReader, oCn As OleDbConnection)
+            oCmd = c : oSql = oRdr : oCon = oCn
+            oCon.oRdrL.Add(Me)
         End Sub
 
         ' A column the query lacks throws, as with Jet.
@@ -168,6 +176,8 @@ Namespace Global.System.Data.OleDb
 
         Public Sub Close()
             oSql.Close()
+            oCmd.Dispose()
+            oCon.oRdrL.Remove(Me)
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
