@@ -127,7 +127,8 @@ Namespace Global.System.Data.OleDb
         End Function
 
         Public Function ExecuteReader() As OleDbDataReader
-            Return New OleDbDataReader(o_Cmd().ExecuteReader())
+            Dim c = o_Cmd()
+            Return New OleDbDataReader(c.ExecuteReader(), c)
         End Function
 
         Public Function ExecuteNonQuery() As Integer
@@ -150,9 +151,10 @@ Namespace Global.System.Data.OleDb
         Implements IDisposable
 
         Private oSql As SqliteDataReader
+        Private oCmd As SqliteCommand
 
-        Friend Sub New(oRdr As SqliteDataReader)
-            oSql = oRdr
+        Friend Sub New(oRdr As SqliteDataReader, oCm As SqliteCommand)
+            oSql = oRdr : oCmd = oCm
         End Sub
 
         ' A column the query lacks throws, as with Jet.
@@ -168,6 +170,7 @@ Namespace Global.System.Data.OleDb
 
         Public Sub Close()
             oSql.Close()
+            oCmd.Dispose()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
