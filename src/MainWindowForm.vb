@@ -96,7 +96,8 @@ Public Class MainWindowForm
         ActionHelpers.aZzc_AasFixCol(AppForms.o1FrmAas1.XssAas1)
         CboFix1.SelectedIndex = Math.Min(Math.Max(AaxRecordLoader.IniData.nAasFixColS, 0), CboFix1.Items.Count - 1)
 
-        ' 基本入力・履歴入力の列幅（一覧の列幅は LoadAasSheet が合わせる）
+        ' 一覧・基本入力・履歴入力の列幅（一覧の列幅は以後 LoadAasSheet が読込ごとに取得・設定する）
+        SpreadReader.aXss_ColWidFil(AppForms.o1FrmAas1.XssAas1, 1, z1ColAasIdz, AaxRecordLoader.LocalData.ClipboardAasWidth)
         SpreadReader.aXss_ColWidFil(AppForms.o1FrmAab1.XssAab1, 1, z1ColAabLnx2, AaxRecordLoader.LocalData.ClipboardAabWidth)
         SpreadReader.aXss_ColWidFil(AppForms.o1FrmAah1.XssAah1, 1, z1ColAahSum, AaxRecordLoader.LocalData.ClipboardAahWidth)
 
@@ -105,6 +106,11 @@ Public Class MainWindowForm
         ActionHelpers.FormatHeaders(0)
         If AppConfig.FlowState = "abt" Then Exit Sub
         ActionHelpers.aZzc_LnkSet()
+        ' 履歴入力の上の一行（一覧の文字 1-36 列の写し）の見出しも一覧と同じに
+        For nCol As Integer = 1 To 36
+            AppForms.o1FrmAah1.XssTop1.ActiveSheet.ColumnHeader.Cells(0, nCol - 1).Text =
+                AppForms.o1FrmAas1.XssAas1.ActiveSheet.ColumnHeader.Cells(0, nCol).Text
+        Next
 
         aAaa_Aaa("aas")
         ActionHelpers.aZzc_NavDsp()
@@ -244,6 +250,7 @@ Public Class MainWindowForm
                 End With
             Case "prb" : ActionHelpers.PreviewFirstForm()
             Case "prh" : ActionHelpers.PreviewSecondForm()
+            Case "prv" : AppForms.aZzb_Aaa("prv1")
             Case "clr"
                 Using oDia As New ColorDialog
                     oDia.Color = AppConfig.BackgroundColor
@@ -287,9 +294,18 @@ Public Class MainWindowForm
                 End With
 
             '■ツール・ヘルプ
+            Case "hed" : AppForms.aZzb_Aaa("hed1")
+            Case "mvh" : AppForms.aZzb_Aaa("mvh1")
             Case "tmp" : ActionHelpers.ClearLocalData()
-            Case "fol" : ActionHelpers.OpenFolderInExplorer(Me, 2)
-            Case "fos" : ActionHelpers.OpenFolderInExplorer(Me, 1)
+            Case "fol", "fos"
+                ' エクスプローラーは別のプログラム：起動できないときは知らせて続ける
+                Try
+                    ActionHelpers.OpenFolderInExplorer(Me, If(qKey = "fol", 2, 1))
+                Catch ex As Exception
+                    FormUtil.q0Msg = "フォルダーを開けませんでした。" & vbCrLf & vbCrLf & "エラー内容： " & ex.Message
+                    FormUtil.q0Ttl = "■ フォルダーを開く ■"
+                    FormUtil.n0Dmy = MessageForm.n_MsgBox(4, FormUtil.q0Msg, FormUtil.q0Ttl, 30, True)
+                End Try
             Case "hlp" : ActionHelpers.ShowHelp(Me, AppConfig.AaaKind & "1")
             Case "wqa" : ActionHelpers.OpenWebSite(True, AppConfig.QuestionUrl)
             Case "wup" : ActionHelpers.OpenWebSite(True, AppConfig.z1UrlUpd)

@@ -172,6 +172,8 @@ Namespace Global.FarPoint.Win.Spread
         End Sub
 
         Friend Shared Function FormatText(oVal As Object, oTyp As CellType.ICellType) As String
+            ' 値のないボタンのセルは その表示文字（紐付けの項目名など）
+            If oVal Is Nothing AndAlso TypeOf oTyp Is CellType.ButtonCellType Then Return CType(oTyp, CellType.ButtonCellType).Text
             If oVal Is Nothing OrElse TypeOf oVal Is DBNull OrElse TypeOf oVal Is Image Then Return ""
             Dim oNum = TryCast(oTyp, CellType.NumberCellType)
             If oNum IsNot Nothing AndAlso IsNumeric(oVal) Then
@@ -378,7 +380,16 @@ Namespace Global.FarPoint.Win.Spread
         Public ReadOnly Property DefaultStyle As New StyleInfo
         Public Property SheetName As String
         Public Property ReferenceStyle As Model.ReferenceStyle
+        Private oGryClr As Color
+        ''' <summary>セルの外の背景色（変えると すぐ表示に出す）</summary>
         Public Property GrayAreaBackColor As Color
+            Get
+                Return oGryClr
+            End Get
+            Set(value As Color)
+                oGryClr = value : Touch(True)
+            End Set
+        End Property
         Public Property GridLineColor As Color
         Public Property SelectionBackColor As Color
         Private nColCnt As Integer
@@ -445,7 +456,8 @@ Namespace Global.FarPoint.Win.Spread
         End Property
 
         Public Sub SetActiveCell(nRow As Integer, nCol As Integer)
-            nActRow = nRow
+            ' The active cell stays inside the sheet: a row past the last one makes the last row active.
+            nActRow = If(RowCount > 0, Math.Min(nRow, RowCount - 1), nRow)
             nActCol = nCol
             If oSpd IsNot Nothing Then oSpd.ShowActiveCell()
         End Sub

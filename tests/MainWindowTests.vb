@@ -133,6 +133,16 @@ Public Class MainWindowTests
     End Sub
 
     <Test>
+    Public Sub ListColumnWidthsOutlastAReload()
+        AddCustomers("Aoki")
+        OpenWindow()
+        List.Columns(3).Width = 150
+        ActionHelpers.LoadAasSheet(0)
+        Assert.That(List.Columns(3).Width, [Is].EqualTo(150))
+        Assert.That(AaxRecordLoader.LocalData.ClipboardAasWidth.Split(CChar(vbTab))(3), [Is].EqualTo("150"))
+    End Sub
+
+    <Test>
     Public Sub FreeEditionStopsNewCustomersAtTenRows()
         AddCustomers("1", "2", "3", "4", "5", "6", "7", "8", "9", "10")
         OpenWindow()
@@ -189,10 +199,12 @@ Public Class MainWindowTests
         Answer(Yes, Yes)
         ActionHelpers.MoveCustomerFile()
         Assert.That({ListName(1), ListName(2), ListName(3)}, [Is].EqualTo({"Baba", "Aoki", "Aoki"}))
+        SpreadReader.aXss_SelFoc(AppForms.o1FrmAas1.XssAas1, 2, 3)
         Answer(Yes, Yes)
         ActionHelpers.aZzc_FilDel()
         Assert.That(Sql("SELECT COUNT(*) FROM TblAax"), [Is].EqualTo(2))
         Assert.That(List.RowCount, [Is].EqualTo(2))
+        Assert.That(AppForms.o1FrmAaa1.LblNav1.Text, [Is].EqualTo("2/2"))
     End Sub
 
     <Test>
@@ -305,6 +317,20 @@ Public Class MainWindowTests
         Assert.That(AppForms.o1FrmAas1.BtnFlt1.Enabled, [Is].False)
     End Sub
 
+    <Test>
+    Public Sub BarcodeImageOfEachKindAndNoneForJapanesePostal()
+        AddCustomers("Aoki")
+        OpenWindow()
+        Dim bOk As Boolean
+        For Each oKnd In {New Object() {2, "4901234567894"}, New Object() {3, "ABC-123"}, New Object() {7, "顧客 1"}}
+            bOk = False
+            Assert.That(ActionHelpers.oZzc_BcdImg(oKnd(0), oKnd(1), bOk), [Is].Not.Null)
+            Assert.That(bOk, [Is].True)
+        Next
+        Assert.That(ActionHelpers.oZzc_BcdImg(8, "1000001", bOk), [Is].Null)
+        Assert.That(bOk, [Is].False)
+    End Sub
+
     '--- 列固定・印刷・電話番号・入出力 -----------------------------------------------------------------
 
     <Test>
@@ -328,15 +354,20 @@ Public Class MainWindowTests
         Assert.That(List.PrintInfo.RowEnd, [Is].EqualTo(2))
     End Sub
 
+    ' The ribbon command is off in the free edition and on where the edition has it (Pro: aZza_SetPro).
     <Test>
     Public Sub PhoneNumbersBecomeDigitsWhereTheEditionAllowsIt()
         AddCustomers("Aoki")
         OpenWindow()
-        Assert.That(AppForms.o1FrmAaa1.RbnRbn1.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(g) g.DropDownItems.OfType(Of ToolStripItem)()).
-                    First(Function(b) CStr(b.Tag) = "tln").Enabled, [Is].False)
+        Dim oTln As ToolStripItem = AppForms.o1FrmAaa1.RbnRbn1.Items.OfType(Of ToolStripMenuItem)().
+            SelectMany(Function(g) g.DropDownItems.OfType(Of ToolStripItem)()).First(Function(b) CStr(b.Tag) = "tln")
+        Assert.That(oTln.Enabled, [Is].False)
+        ActionHelpers.Features.TelephoneLine = True
+        AppForms.o1FrmAaa1.aAaa_Aaa("aas")
+        Assert.That(oTln.Enabled, [Is].True)
         AaxRecordLoader.Header.HeaderPhone = 12
         Answer(Yes, Yes)
-        ActionHelpers.ConvertPhoneToNumbers()
+        oTln.PerformClick()
         Assert.That(Sql("SELECT [qStr12] FROM TblAax"), [Is].EqualTo("0312340001"))
     End Sub
 
