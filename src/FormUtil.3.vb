@@ -121,16 +121,16 @@ ExitFunction:
         n_ZipAdrUpd = nRet
     End Function
 
-    '通信エラーの番号・内容（FTP・HTTP は応答コードとその説明、ほかは Err.Number とメッセージ）
+    '通信エラーの番号・内容（FTP・HTTP の応答に説明があれば応答コードとその説明、ほかは Err.Number とメッセージ）
     Friend Sub a_NetErr(ex As Exception, ByRef nRetErr As Integer, ByRef qRetErr As String)
         nRetErr = Err.Number
         qRetErr = ex.Message
         If TypeOf ex Is WebException Then
             Dim oRes As WebResponse = CType(ex, WebException).Response
-            If TypeOf oRes Is FtpWebResponse Then
+            If TypeOf oRes Is FtpWebResponse AndAlso CType(oRes, FtpWebResponse).StatusDescription IsNot Nothing Then
                 nRetErr = CType(oRes, FtpWebResponse).StatusCode
                 qRetErr = CType(oRes, FtpWebResponse).StatusDescription.Trim
-            ElseIf TypeOf oRes Is HttpWebResponse Then
+            ElseIf TypeOf oRes Is HttpWebResponse AndAlso CType(oRes, HttpWebResponse).StatusDescription IsNot Nothing Then
                 nRetErr = CType(oRes, HttpWebResponse).StatusCode
                 qRetErr = CType(oRes, HttpWebResponse).StatusDescription.Trim
             End If

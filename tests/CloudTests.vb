@@ -259,6 +259,9 @@ Public Class CloudTests
         Assert.That(CloudSync.bSky_DwlFilEch(0, Dat, qTmp, "kob7x999.mdb", nErr, qErr), [Is].False)
         Assert.That(nErr, [Is].EqualTo(550))
         Assert.That(qErr, Does.StartWith("550"))
+        ' 応答のないサーバー：例外の番号と説明のまま（プログラムは続く）
+        Assert.That(CloudSync.bSky_DwlFilEch(0, "ftp://127.0.0.1:1/", qTmp, "kob7x999.mdb", nErr, qErr), [Is].False)
+        Assert.That(qErr, [Is].Not.Empty)
     End Sub
 
 End Class
