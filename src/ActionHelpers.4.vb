@@ -135,6 +135,11 @@ Partial Friend Module ActionHelpers
         Select Case nKnd
             Case 0, 3
                 Call UpdateHeaderCheckCount(0)
+                ' 上の一行（一覧の文字 1-36 列の写し）の見出しも一覧と同じに
+                For nCol As Integer = 1 To 36
+                    AppForms.o1FrmAah1.XssTop1.ActiveSheet.ColumnHeader.Cells(0, nCol - 1).Text =
+                        AppForms.o1FrmAas1.XssAas1.ActiveSheet.ColumnHeader.Cells(0, nCol).Text
+                Next
                 With AppForms.o1FrmAah1.XssAah1.ActiveSheet.ColumnHeader
                     .Columns(0).Visible = AaxRecordLoader.Header.bUseAahChk	'項目表示
                     .Columns(1).Visible = AaxRecordLoader.Header.bUseAahDte

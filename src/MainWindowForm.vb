@@ -106,11 +106,6 @@ Public Class MainWindowForm
         ActionHelpers.FormatHeaders(0)
         If AppConfig.FlowState = "abt" Then Exit Sub
         ActionHelpers.aZzc_LnkSet()
-        ' 履歴入力の上の一行（一覧の文字 1-36 列の写し）の見出しも一覧と同じに
-        For nCol As Integer = 1 To 36
-            AppForms.o1FrmAah1.XssTop1.ActiveSheet.ColumnHeader.Cells(0, nCol - 1).Text =
-                AppForms.o1FrmAas1.XssAas1.ActiveSheet.ColumnHeader.Cells(0, nCol).Text
-        Next
 
         aAaa_Aaa("aas")
         ActionHelpers.aZzc_NavDsp()
@@ -126,7 +121,9 @@ Public Class MainWindowForm
     Private Sub MainWindowForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' エラーでの強制終了（"abt"/"end"）は聞かずに閉じる
         If AppConfig.FlowState = "abt" OrElse AppConfig.FlowState = "end" Then Exit Sub
-        If Not ActionHelpers.ConfirmSaveChanges() Then e.Cancel = True
+        If Not ActionHelpers.ConfirmSaveChanges() Then e.Cancel = True : Exit Sub
+        ' 画面で変えた Ini（列固定・簡易検索の項目）を終了時に保存
+        FormUtil.b0Dmy = AaxRecordLoader.SaveFile("ini", Nothing, False, Nothing)
     End Sub
 
     '---------------------------------------------------------------------------

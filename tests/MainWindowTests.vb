@@ -263,9 +263,12 @@ Public Class MainWindowTests
     Public Sub FreezeColumnsFromTheRibbon()
         AddCustomers("Aoki")
         OpenWindow()
-        AppForms.o1FrmAaa1.CboFix1.SelectedIndex = 3
-        Assert.That(AaxRecordLoader.IniData.nAasFixColS, [Is].EqualTo(3))
-        Assert.That(List.FrozenColumnCount, [Is].EqualTo(4))
+        AppForms.o1FrmAaa1.CboFix1.SelectedIndex = 5
+        Assert.That(AaxRecordLoader.IniData.nAasFixColS, [Is].EqualTo(5))
+        Assert.That(List.FrozenColumnCount, [Is].EqualTo(6))
+        ' 終了で保存される
+        AppForms.o1FrmAaa1.aAaa_Cmd("end")
+        Assert.That(Sql("kob7x000.mdb", "SELECT [nAasFixColS] FROM TblIni"), [Is].EqualTo(5))
     End Sub
 
     <Test>
