@@ -630,9 +630,7 @@ Public Class ConditionSearchForm
                                 Case 204
                                     qKen(nCnt) = qHed & "<>0"
                                     '年度指定
-                                Case Else
-                                    ' Any code other than 201 to 204 lands here, so condition
-                                    ' number 0 gives nYam = -210.
+                                Case 211 To 222
                                     nYam = nCon - 210
                                     ' Picks the two digits above the last two: a value of 123456
                                     ' gives MOD 10000 = 3456, /100 = 34.56, which falls in 34 to

@@ -42,6 +42,7 @@ Public Class GridTests
         Try
             Assert.That(oFrm.ResultSpread.ActiveSheet.RowCount, [Is].EqualTo(16))
             aSetRow(oFrm, 1, "2" & vbTab & "山田" & vbTab & vbTab & "101")
+            aSetRow(oFrm, 2, "38" & vbTab & vbTab & vbTab)      ' 条件のまだない日付の行は 条件にならない
             aSetRow(oFrm, 3, "37" & vbTab & "2018/01/01" & vbTab & "2018/12/31" & vbTab & "201")
             aSetRow(oFrm, 4, "49" & vbTab & "100" & vbTab & "5000.5" & vbTab & "301")
             aSetRow(oFrm, 5, "61" & vbTab & vbTab & vbTab & "401")
