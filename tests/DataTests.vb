@@ -331,9 +331,9 @@ Public Class DataTests
             "INSERT INTO TblHed VALUES ('1000000000000000', 1, 'True', '旧名前', 'True', 'True', '旧日付', '0', 'True', 'True', 'チェック', 'True', '0', 'True');",
             "kob5x001.mdb", qAax & ");" &
             "INSERT INTO TblAax (qIdz, qStr08, qClpStr, qClpNum, qClpChk, nXpdRowS, qClpXpdStr, qClpXpdDte, qClpXpdNum, qClpXpdChk, nAahRowS, nAahChkS, nAahDteLast, dAahNum2, qClpAahChk, qClpAahDte, qClpAahStr1, qClpAahStr2, qClpAahStr3, qClpAahStr4, qClpAahNum1, qClpAahNum2, qAahX, qClpOboNor, qClpOboCld, nUpdDte, nUpdTme, nDte01, dNum01, bChk01)" &
-            " VALUES ('1000000000000001', '鈴木', '', '', '', 0, '', '', '', '', 0, 0, 0, 1500, '', '', '', '', '', '', '', '', '', '覚書', '', 20200101, 120000, 19800315, 12.5, True)")
+            " VALUES ('1000000000000001', 'O''Neil', '', '', '', 0, '', '', '', '', 0, 0, 0, 1500, '', '', '', '', '', '', '', '', '', '覚書', '', 20200101, 120000, 19800315, 12.5, True)")
         Convert(5, qOld)
-        Assert.That(Sql("kob7x001.mdb", "SELECT [qStr08] || '/' || [qClpObo1] || '/' || [nDte01] || '/' || [dNum01] || '/' || [bChk01] || '/' || [dAahSum] FROM TblAax"), [Is].EqualTo("鈴木/覚書/19800315/12.5/1/1500.0"))
+        Assert.That(Sql("kob7x001.mdb", "SELECT [qStr08] || '/' || [qClpObo1] || '/' || [nDte01] || '/' || [dNum01] || '/' || [bChk01] || '/' || [dAahSum] FROM TblAax"), [Is].EqualTo("O'Neil/覚書/19800315/12.5/1/1500.0"))
         Assert.That(Sql("kob7x000.mdb", "SELECT [qClpStrNme] FROM TblHed"), [Is].EqualTo("旧名前"))
         Dim qGrp As String() = File.ReadAllLines(qFol & "kob7x.grp", Text.Encoding.GetEncoding("shift_jis"))
         Assert.That(qGrp(0), [Is].EqualTo("0" & vbTab & vbTab & "得意先" & vbTab & "1" & vbTab))
@@ -348,10 +348,10 @@ Public Class DataTests
         File.WriteAllText(qOld & "kob6x.grp", "0" & vbTab & vbTab & "旧" & vbTab & "0" & vbTab & vbCrLf, Text.Encoding.GetEncoding("shift_jis"))
         OldFolder("kob6x000.mdb", "ALTER TABLE TblHed ADD nCla INT DEFAULT 1; ALTER TABLE TblMas ADD nCla INT; UPDATE TblHed SET qUpd='旧更新日';" &
                   "INSERT INTO TblMas (nKnd, nCla, nRowS, qClp) VALUES (1003, 1, 1, '1' || char(9) || '東京'), (1003, 2, 1, '1' || char(9) || '大阪')",
-                  "kob6x002.mdb", "INSERT INTO TblAax (qIdz, qStr08, qClpObo1, dAahSum) VALUES ('1000000000000007', '高橋', '覚書', 3), ('1000000000000008', '伊藤', '', 0)")
+                  "kob6x002.mdb", "INSERT INTO TblAax (qIdz, qStr08, qClpObo1, dAahSum) VALUES ('1000000000000007', 'O''Neil', '覚書', 3), ('1000000000000008', '伊藤', '', 0)")
         AddCustomer(2, "1000000000000001", "既存")
         Convert(6, qOld)
-        Assert.That(Sql("kob7x002.mdb", "SELECT group_concat([qIdz] || [qStr08] || [qClpObo1], ',') FROM TblAax"), [Is].EqualTo("1000000000000001既存,1000000000000003高橋覚書,1000000000000004伊藤"))
+        Assert.That(Sql("kob7x002.mdb", "SELECT group_concat([qIdz] || [qStr08] || [qClpObo1], ',') FROM TblAax"), [Is].EqualTo("1000000000000001既存,1000000000000003O'Neil覚書,1000000000000004伊藤"))
         Assert.That(Sql("kob7x000.mdb", "SELECT [qUpd] FROM TblHed"), [Is].EqualTo("旧更新日"))
         Assert.That(Sql("kob7x000.mdb", "SELECT [qClp] FROM TblMas WHERE [nKnd]=1003"), Does.Contain("東京").And.Contain("大阪"))
         Assert.That(File.ReadAllText(qFol & "kob7x.grp", Text.Encoding.GetEncoding("shift_jis")), Does.StartWith("0" & vbTab & vbTab & "旧"))
