@@ -1,5 +1,8 @@
+Imports System.Net
+Imports System.Net.Mail
+
 ''' <summary>
-''' 独自メーラー（mlx1）：表示中の顧客のメールアドレス宛に、件名・本文（設定の既定値）を付けてメールソフトへ渡す
+''' 独自メーラー（mlx1）：表示中の顧客のメールアドレス宛に、件名・本文（設定の既定値）を付けて、設定の SMTP サーバーで送る
 ''' </summary>
 Public Class MailDialog
     Inherits Form
@@ -26,7 +29,7 @@ Public Class MailDialog
         Me.Controls.Add(Me.TxtTo1)
         Me.Controls.Add(Me.TxtSub1)
         Me.Controls.Add(Me.TxtBdy1)
-        a_DiaSet(Me, 492, 374, Me.BtnSnd1, "メーラーへ(&S)", Me.BtnClo1, "閉じる", False)
+        a_DiaSet(Me, 492, 374, Me.BtnSnd1, "送信(&S)", Me.BtnClo1, "閉じる", False)
     End Sub
 
     Private Sub MailDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -52,13 +55,31 @@ Public Class MailDialog
 
     Private Sub BtnSnd1_Click(sender As Object, e As EventArgs) Handles BtnSnd1.Click
 
-        Dim qBcc As String = ""
+        Dim nErr As Integer = 0
+        Dim qErr As String = ""
 
-        With AaxRecordLoader.IniData
-            If .CheckMailBcc Then qBcc = .MailAddress
-        End With
-        MessageForm.a_MailExe(TxtTo1.Text, "", qBcc, TxtSub1.Text, TxtBdy1.Text, "")
-        Close()
+        ' 送れなければ エラーを表示して再試行を聞く
+        Do
+            Try
+                With AaxRecordLoader.IniData
+                    Using oMal As New MailMessage, oSmtp As New SmtpClient(.MailSmtpServer, CInt(.qMlxPort))
+                        oMal.From = New MailAddress(.MailAddress, .MailName)
+                        oMal.To.Add(TxtTo1.Text)
+                        If .CheckMailBcc Then oMal.Bcc.Add(.MailAddress)
+                        oMal.Subject = TxtSub1.Text
+                        oMal.SubjectEncoding = System.Text.Encoding.UTF8
+                        oMal.Body = TxtBdy1.Text
+                        oMal.BodyEncoding = System.Text.Encoding.UTF8
+                        oSmtp.Credentials = New NetworkCredential(.MailUser, .MailPassword)
+                        oSmtp.Send(oMal)
+                    End Using
+                End With
+                Close()
+                Exit Sub
+            Catch ex As Exception
+                a_NetErr(ex, nErr, qErr)
+            End Try
+        Loop While MessageForm.b_ErrRetry(nErr, "メール送信エラー", qErr)
 
     End Sub
 

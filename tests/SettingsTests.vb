@@ -57,6 +57,7 @@ Public Class SettingsTests
             Assert.That({.Columns(2).Visible, .Columns(3).Visible}, [Is].EqualTo({True, False}))
         End With
         Assert.That(SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, 1, 1), [Is].EqualTo("会員区分"))
+        Assert.That(AppForms.o1FrmAah1.XssTop1.ActiveSheet.ColumnHeader.Cells(0, 0).Text, [Is].EqualTo("会員区分 "))
         ' The work sheet goes back, hidden, to the main window.
         Assert.That({oWin.XssHed1.Parent Is oWin.PnlLft1, oWin.XssHed1.Visible}, [Is].EqualTo({True, False}))
     End Sub
@@ -246,6 +247,25 @@ Public Class SettingsTests
         Answer(1)
         oWin.aAaa_Cmd("fol")
         Assert.That(qMsgL.Last(), Does.StartWith("フォルダーを開けませんでした。"))
+    End Sub
+
+    ' 独自メーラーは設定（Ini）の SMTP サーバーで送る：stubs/servers.sh の SMTP が stubs/mail へ
+    <Test>
+    Public Sub OwnMailerSendsThroughTheMailSettings()
+        Dim oWin = oMain()
+        Dim qTo As String = "aoki-" & Guid.NewGuid.ToString("N") & "@example.com"
+        With AaxRecordLoader.IniData
+            .MailSmtpServer = "smtp.vendor.example" : .qMlxPort = "587" : .MailAddress = "shop@example.com" : .MailName = "Shop" : .CheckMailBcc = True
+        End With
+        OnShow(Of MailDialog)(Sub(d)
+                                  d.TxtTo1.Text = qTo : d.TxtSub1.Text = "Notice" : d.TxtBdy1.Text = "本文です"
+                                  d.BtnSnd1.PerformClick()
+                              End Sub)
+        AppForms.aZzb_Aaa("mlx1")
+        Dim qNew As String = Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../stubs/mail/new")
+        Dim qMal As String = Directory.GetFiles(qNew).Select(Function(f) File.ReadAllText(f)).Single(Function(m) m.Contains("To: " & qTo))
+        Assert.That(qMal, Does.Contain("From: ""Shop"" <shop@example.com>").And.Contain("X-RcptTo: " & qTo & ", shop@example.com").And.Contain("Notice"))
+        Assert.That(qMal, Does.Contain(Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes("本文です"))))
     End Sub
 
 End Class
