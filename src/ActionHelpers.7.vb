@@ -353,6 +353,7 @@ Bye:
         Dim bRet As Boolean = False
         Dim e As Exception
         Dim o As ErrObject
+        Dim nErr As Integer, qErr As String = ""
 
         If (bMsg) Then
             '問診
@@ -364,7 +365,7 @@ Bye:
         End If
 
         Try
-            System.Diagnostics.Process.Start(qUrl)
+            If Not MessageForm.b_UrlExe(qUrl, "", nErr, qErr) Then Err.Raise(nErr, , qErr)
         Catch e
             o = Err()
             q0Msg = "ブラウザ起動中にエラーがありました。" + vbCrLf + vbCrLf _

@@ -124,6 +124,7 @@ Partial Module ActionHelpers
         Dim bRet As Boolean = False
         Dim qFilFull As String = ""
         Dim qObjFil As String = ""
+        Dim nErr As Integer, qErr As String = ""
 
         With o1FrmAas1
             qObjFil = qXss_Idz(.XssAas1, 85, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
@@ -134,10 +135,10 @@ Partial Module ActionHelpers
         If b_Dir1(qFilFull, bRet, 0, "") Then
             If bRet Then
                 Try
-                    Process.Start(qFilFull)
+                    If Not MessageForm.b_UrlExe(qFilFull, "", nErr, qErr) Then Err.Raise(nErr, , qErr)
                 Catch ex As Exception
                     ' In Visual Basic a Catch block also fills Err, so Number and Description here
-                    ' describe the exception from Process.Start.
+                    ' describe the failure b_UrlExe returned.
                     With Err()
                         q0Msg = "画像表示エラーです。" & vbNewLine & vbNewLine &
                         "　＜ご不便をおかけして申し訳ございません＞" & vbNewLine & vbNewLine &

@@ -285,7 +285,7 @@ Module AppConfig
     Public Const DataFolderE = "date\"
     Public Const DataFolderF = "datf\"
     Public Const DataFolderS = "dats\"
-    Public Const z1FolImg = "img\"
+    Public Const z1FolImg = "img/"
     Public Const z1FolPdf = "pdf\"
     Public Const z1FolTmp = "tmp\"
     Public Const TemplateFolderName = "tpl\"

@@ -83,6 +83,10 @@ Public Class MessageForm
             Dim oPsi As New ProcessStartInfo(qUrl)
             If qArg <> "" Then oPsi.Arguments = qArg
             oPsi.UseShellExecute = True
+            ' Mono's shell execute on Linux finds xdg-open but never starts it: xdg-open is started here
+            If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Environment.OSVersion.Platform = PlatformID.Unix Then
+                oPsi = New ProcessStartInfo("xdg-open", """" & qUrl & """ " & qArg) With {.UseShellExecute = False}
+            End If
             Process.Start(oPsi)
         Catch ex As Exception
             nRetErr = Err.Number

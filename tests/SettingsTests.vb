@@ -234,6 +234,7 @@ Public Class SettingsTests
     <Test>
     Public Sub OtherProgramsAreStartedOnlyAfterYes()
         ' The web site: declining returns False; after yes the call is made (no browser here: a message).
+        NoOtherPrograms()
         Answer(2)
         Assert.That(ActionHelpers.OpenWebSite(True, "about:blank"), [Is].False)
         Answer(1)

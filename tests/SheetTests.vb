@@ -146,6 +146,7 @@ Public Class SheetTests
         With AaxRecordLoader.Header
             .nHedUrl = 16 : .HeaderAddressZip1 = 5 : .HeaderMail = 15
         End With
+        NoOtherPrograms()
         ActionHelpers.LaunchBrowser()
         Assert.That(qMsgL.Single(), Does.Contain("URL"))
         qMsgL.Clear()
@@ -155,7 +156,7 @@ Public Class SheetTests
         ActionHelpers.aZzc_Map()
         SpreadReader.aXss_SetTxt(Aab1, 2, 15, "a@example.invalid")
         ActionHelpers.OpenMailer()
-        ' Here no browser or mail program is installed: each hand-over tells its failure.
+        ' With no browser or mail program to start, each hand-over tells its failure.
         Assert.That(qMsgL(0), Does.StartWith("URL： example.invalid/"))
         Assert.That(qMsgL.Where(Function(q) q.Contains("起動中にエラーがありました。")).Count, [Is].EqualTo(3))
         Assert.That(qMsgL(qMsgL.Count - 2), Does.StartWith("「a@example.invalid」を宛先にして"))

@@ -95,6 +95,7 @@ Public MustInherit Class TestBase
     Private oTmr As Timer
     Private ReadOnly oTmrL As New List(Of Timer)
     Protected nModMs As Integer = 40, bModCls As Boolean
+    Private qPath As String
 
     <SetUp>
     Public Sub SaveState()
@@ -109,6 +110,13 @@ Public MustInherit Class TestBase
         oTmrL.Clear()
         FormUtil.o0App = oApp : ActionHelpers.o1Max = oMax : ActionHelpers.Features = oFnc : FormUtil.o0GrpA = oGrpA : CloudSync.o0SksA = oSksA
         If qFol IsNot Nothing Then Directory.Delete(qFol, True) : qFol = Nothing
+        If qPath IsNot Nothing Then Environment.SetEnvironmentVariable("PATH", qPath) : qPath = Nothing
+    End Sub
+
+    ' From now on no other program can be started (nothing on PATH), as on a machine without them.
+    Protected Sub NoOtherPrograms()
+        qPath = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", "/nonexistent")
     End Sub
 
     Protected Sub NewDataFolder()
