@@ -282,7 +282,7 @@ Module AppConfig
     ''' Folder constants end in a backslash. They are appended directly to q_AppPth(True) and to
     ''' file names.
     ''' </summary>
-    Public Const DataFolderE = "date\"
+    Public Const DataFolderE = "date/"
     Public Const DataFolderF = "datf\"
     Public Const DataFolderS = "dats\"
     Public Const z1FolImg = "img/"
