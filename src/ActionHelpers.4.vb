@@ -230,7 +230,12 @@ PRC_ERR:
             Case "srt1" : qRtn = "kob7srt.html"
             Case Else : Exit Sub
         End Select
-        Help.ShowHelp(oFrm, "kob7.chm", HelpNavigator.Topic, qRtn)
+        ' Mono's Help.ShowHelp does nothing: the page (a placeholder beside the program) opens as a document
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            MessageForm.b_UrlExe(q_AppPth(True) & qRtn, "", 0, "")
+        Else
+            Help.ShowHelp(oFrm, "kob7.chm", HelpNavigator.Topic, qRtn)
+        End If
     End Sub
     ''' <summary>
     ''' Fills qRetIdzA from column 85 of the aas grid for each selected row in nSelA.
