@@ -5,7 +5,8 @@
 '   a drop-down holding its buttons.
 ' - The print document holds lines of text (Body) and prints them through System.Drawing.Printing;
 '   the preview control shows its pages in a WinForms PrintPreviewControl.
-' - The barcode control hands the drawing on to ZXing.Net (NuGet); a code type ZXing lacks throws.
+' - The barcode control hands the drawing on to ZXing.Net (NuGet), and draws Japanese postal (Japan
+'   Post's customer barcode, which ZXing lacks) itself from Japan Post's published rules.
 
 Namespace Global.C1.Win.C1Ribbon
     Public Class RibbonButton
@@ -142,13 +143,14 @@ Namespace Global.C1.Win.BarCode
         Public Property CodeType As C1.BarCode.CodeType
         Public Property CheckSumEnabled As Boolean
 
-        ' The bar code of Text drawn by ZXing.Net; Japanese postal has no ZXing writer and throws.
+        ' The bar code of Text drawn by ZXing.Net, Japanese postal drawn here; text a kind cannot take throws.
         ' EAN always carries its check digit; CheckSumEnabled adds the mod-43 character to Code39.
         Public ReadOnly Property Image As Image
             Get
                 Dim qTxt As String = Text
                 Dim oFmt As ZXing.BarcodeFormat
                 Select Case CodeType
+                    Case C1.BarCode.CodeType.JapanesePostal : Return DrawBars(CustomerBars(qTxt))
                     Case C1.BarCode.CodeType.EAN_8 : oFmt = ZXing.BarcodeFormat.EAN_8
                     Case C1.BarCode.CodeType.EAN_13 : oFmt = ZXing.BarcodeFormat.EAN_13
                     Case C1.BarCode.CodeType.Code39 : oFmt = ZXing.BarcodeFormat.CODE_39
@@ -175,5 +177,48 @@ Namespace Global.C1.Win.BarCode
                 Return oWrt.Write(qTxt)
             End Get
         End Property
+
+        ' Japan Post's customer barcode (カスタマバーコード) of a 7-digit postal code and the address number
+        ' (digits, "-", A-Z; the hyphens in and after the postal code are left out) as its bars: 1 long,
+        ' 2 semi-long upper, 3 semi-long lower, 4 timing; three a character. A letter is a control code and
+        ' a digit (A-J CC1, K-T CC2, U-Z CC3 with 0-9); the address number is cut to 13 places (a letter's
+        ' control code in the 13th stays alone) or filled up with CC4; the check character makes the sum
+        ' of the check values (0-9, "-" 10, CC1-CC8 11-18) a multiple of 19; start "13", stop "31".
+        Private Shared Function CustomerBars(qTxt As String) As String
+            Dim qBarA() As String = {"144", "114", "132", "312", "123", "141", "321", "213", "231", "411",
+                                     "414", "324", "342", "234", "432", "243", "423", "441", "111"}
+            Dim oMat = System.Text.RegularExpressions.Regex.Match(qTxt, "^([0-9]{3})-?([0-9]{4})-?([0-9A-Z-]*)$")
+            If Not oMat.Success Then Throw New ArgumentException(qTxt)
+            Dim nValL As New List(Of Integer)
+            For Each c As Char In oMat.Groups(1).Value & oMat.Groups(2).Value & oMat.Groups(3).Value
+                If c = "-"c Then
+                    nValL.Add(10)
+                ElseIf c <= "9"c Then
+                    nValL.Add(AscW(c) - AscW("0"c))
+                Else
+                    nValL.Add(11 + (AscW(c) - AscW("A"c)) \ 10) : nValL.Add((AscW(c) - AscW("A"c)) Mod 10)
+                End If
+            Next
+            If nValL.Count > 20 Then nValL.RemoveRange(20, nValL.Count - 20)
+            While nValL.Count < 20 : nValL.Add(14) : End While
+            nValL.Add((19 - nValL.Sum() Mod 19) Mod 19)
+            Return "13" & String.Concat(nValL.Select(Function(n) qBarA(n))) & "31"
+        End Function
+
+        ' The bars in the published proportions (bar and space 1, long bar 6, timing bar 2) at 4 pixels
+        ' a unit, with a margin of 4 units.
+        Private Shared Function DrawBars(qBar As String) As Image
+            Const u As Integer = 4
+            Dim oBmp As New Bitmap((qBar.Length * 2 + 7) * u, 14 * u)
+            Using g As Graphics = Graphics.FromImage(oBmp)
+                g.Clear(Color.White)
+                For i = 0 To qBar.Length - 1
+                    Dim nTop As Integer = If("12".Contains(qBar(i)), 0, 2)
+                    Dim nBtm As Integer = If("13".Contains(qBar(i)), 6, 4)
+                    g.FillRectangle(Brushes.Black, (4 + i * 2) * u, (4 + nTop) * u, u, (nBtm - nTop) * u)
+                Next
+            End Using
+            Return oBmp
+        End Function
     End Class
 End Namespace

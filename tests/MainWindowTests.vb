@@ -244,7 +244,7 @@ Public Class MainWindowTests
     End Sub
 
     <Test>
-    Public Sub BarcodeImageOfEachKindAndNoneForJapanesePostal()
+    Public Sub BarcodeImageOfEachKindAndNoneForTextJapanesePostalCannotTake()
         AddCustomers("Aoki")
         OpenWindow()
         Dim bOk As Boolean
@@ -253,8 +253,29 @@ Public Class MainWindowTests
             Assert.That(ActionHelpers.oZzc_BcdImg(oKnd(0), oKnd(1), bOk), [Is].Not.Null)
             Assert.That(bOk, [Is].True)
         Next
-        Assert.That(ActionHelpers.oZzc_BcdImg(8, "1000001", bOk), [Is].Null)
+        Assert.That(ActionHelpers.oZzc_BcdImg(8, "霞が関1-3-2", bOk), [Is].Null)
         Assert.That(bOk, [Is].False)
+    End Sub
+
+    ' Japan Post's own example: 〒100-0013 霞が関1丁目3番2号 郵便プラザ503室 is 1000013 and 1-3-2-503, the
+    ' address number filled up with four CC4, check digit 9. The bars read from the image: 1 long,
+    ' 2 semi-long upper, 3 semi-long lower, 4 timing.
+    <Test>
+    Public Sub CustomerBarcodeOfJapanPostsExample()
+        AddCustomers("Aoki")
+        OpenWindow()
+        Dim bOk As Boolean
+        Dim oBmp As System.Drawing.Bitmap = ActionHelpers.oZzc_BcdImg(8, "100-0013-1-3-2-503", bOk)
+        Dim oBarL As New List(Of Integer())
+        For x = 1 To oBmp.Width - 1
+            Dim nYA = Enumerable.Range(0, oBmp.Height).Where(Function(y) oBmp.GetPixel(x, y).R < 128).ToArray()
+            If nYA.Length > 0 AndAlso oBmp.GetPixel(x - 1, nYA(0)).R >= 128 Then oBarL.Add({nYA.First, nYA.Last})
+        Next
+        Dim nTop = oBarL.Min(Function(b) b(0)), nBtm = oBarL.Max(Function(b) b(1))
+        Dim qBar = String.Concat(oBarL.Select(Function(b) If(b(0) = nTop, If(b(1) = nBtm, "1", "2"), If(b(1) = nBtm, "3", "4"))))
+        '                              start 1   0   0   0   0   1   3   1   -   3   -   2   -   5   0   3  CC4 CC4 CC4 CC4  9  stop
+        Assert.That(qBar, [Is].EqualTo("13 114 144 144 144 144 114 312 114 414 312 414 132 414 141 144 312 432 432 432 432 411 31".Replace(" ", "")))
+        Assert.That(bOk, [Is].True)
     End Sub
 
     '--- 列固定・印刷・電話番号・入出力 -----------------------------------------------------------------
