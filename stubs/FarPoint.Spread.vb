@@ -434,6 +434,7 @@ Namespace Global.FarPoint.Win.Spread
                 nRowCnt = Math.Max(0, value)
                 Cells.DropRows(nRowCnt)
                 Touch(True)
+                SetActiveCell(nActRow, nActCol)
             End Set
         End Property
 
@@ -456,7 +457,7 @@ Namespace Global.FarPoint.Win.Spread
         End Property
 
         Public Sub SetActiveCell(nRow As Integer, nCol As Integer)
-            ' The active cell stays inside the sheet: a row past the last one makes the last row active.
+            ' The active cell stays inside the sheet (also when rows go): a row past the last one makes the last row active.
             nActRow = If(RowCount > 0, Math.Min(nRow, RowCount - 1), nRow)
             nActCol = nCol
             If oSpd IsNot Nothing Then oSpd.ShowActiveCell()
@@ -547,6 +548,7 @@ Namespace Global.FarPoint.Win.Spread
             Cells.ShiftRows(nRow, nCnt)
             nRowCnt = Math.Max(0, nRowCnt + nCnt)
             Touch(True)
+            SetActiveCell(nActRow, nActCol)
         End Sub
 
         ''' <summary>見出しの文字（見出しのセルが空なら 列の Label、無ければ 列番号）</summary>

@@ -133,6 +133,23 @@ Public Class MainWindowTests
         Assert.That(AppForms.o1FrmAaa1.LblNav1.Text, [Is].EqualTo("2/2"))
     End Sub
 
+    ' A paid edition's groups (GroupLimit 3): the last customer moved into group 2 leaves the last
+    ' remaining row the current one, and the delete after it takes that customer.
+    <Test>
+    Public Sub LastCustomerMovedToAnotherGroupThenTheNewLastIsDeleted()
+        AddCustomers("Aoki", "Baba", "Chiba")
+        ActionHelpers.o1Max.GroupLimit = 3
+        OpenWindow()
+        SpreadReader.aXss_SelFoc(AppForms.o1FrmAas1.XssAas1, 2, 3)
+        Answer(Press("BtnOk1", Sub(f) CType(f, GroupSelectDialog).LstGrp1.SelectedIndex = 1), Yes, Yes)
+        ActionHelpers.MoveCustomerFile()
+        Assert.That(AppForms.o1FrmAaa1.LblNav1.Text, [Is].EqualTo("2/2"))
+        Answer(Yes, Yes)
+        ActionHelpers.aZzc_FilDel()
+        Assert.That(Sql("SELECT [qStr08] FROM TblAax"), [Is].EqualTo("Aoki"))
+        Assert.That(Sql("SELECT [qStr08] FROM TblAax", 2), [Is].EqualTo("Chiba"))
+    End Sub
+
     <Test>
     Public Sub SelectedCustomersCopyAndDelete()
         AddCustomers("Aoki", "Baba", "Chiba")
