@@ -92,7 +92,7 @@ Namespace Global.FarPoint.Win.Spread
             End Set
         End Property
 
-        ''' <summary>表示文字（数値型は その書式で）。設定は 数値型なら数値に</summary>
+        ''' <summary>表示文字（数値型は その書式で）。設定は 数値型なら数値に（数値でない文字は 受け付けず、値はそのまま）</summary>
         Public Property Text As String
             Get
                 Return FormatText(Value, CellTypeNow())
@@ -104,7 +104,7 @@ Namespace Global.FarPoint.Win.Spread
                     Me.Value = Nothing
                 ElseIf oNum IsNot Nothing AndAlso Double.TryParse(value.Replace(",", ""), dVal) Then
                     Me.Value = dVal
-                Else
+                ElseIf oNum Is Nothing Then
                     Me.Value = value
                 End If
             End Set

@@ -253,6 +253,16 @@ Public Class SheetTests
         Assert.That(AppConfig.IsChanged, [Is].True)
     End Sub
 
+    ' An amount cell refuses text that is not a number and keeps its value, so the totals still run.
+    <Test>
+    Public Sub TextInAnAmountIsRefusedAndTheTotalsRun()
+        History("False" & vbTab & "2024/01/01" & vbTab & "a" & vbTab & vbTab & vbTab & vbTab & "100",
+                "False" & vbTab & "2024/01/02" & vbTab & "b" & vbTab & vbTab & vbTab & vbTab & "50")
+        SpreadReader.aXss_SetTxt(Aah1, 7, 1, "abc")
+        ActionHelpers.aZzc_AahSum()
+        Assert.That(Aah1.ActiveSheet.GetValue(1, 7), [Is].EqualTo(150))
+    End Sub
+
     <Test>
     Public Sub PasteNeedsACopiedRow()
         History("False" & vbTab & "2024/01/01" & vbTab & "a")
