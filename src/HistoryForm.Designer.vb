@@ -16,6 +16,7 @@ Partial Class HistoryForm
             ' 1:チェック 2:日付 3-6:文字 7:金額 8:累計。行数は o1Max.nAahRowS で固定
             .ActiveSheet.ColumnCount = 8
             .ActiveSheet.RowCount = ActionHelpers.o1Max.nAahRowS
+            .ActiveSheet.Columns(0).CellType = New FarPoint.Win.Spread.CellType.CheckBoxCellType
             ' 見出しは 2 行（チェック列は 項目名と（計：n））
             .ActiveSheet.ColumnHeader.Rows.Get(0).Height = 36.0!
         End With

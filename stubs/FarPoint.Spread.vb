@@ -517,6 +517,11 @@ Namespace Global.FarPoint.Win.Spread
 
         Public Sub SetValue(nRow As Integer, nCol As Integer, oVal As Object)
             Dim qFld As String = Nothing
+            ' A check-box cell keeps True or False ("", "0", "False" are False; "True", "1" True).
+            Dim oCel = Cells.Find(nRow, nCol), bVal As Boolean
+            If oVal IsNot Nothing AndAlso TypeOf If(oCel Is Nothing, Columns(nCol).CellType, oCel.CellTypeNow()) Is CellType.CheckBoxCellType Then
+                oVal = If(Boolean.TryParse(oVal.ToString, bVal), bVal, Val(oVal.ToString) <> 0)
+            End If
             If oDatRowL IsNot Nothing AndAlso oBndD.TryGetValue(nCol, qFld) Then
                 ' An empty text in a column that is not text is an empty value, as the grid stores it.
                 Dim bNul As Boolean = oVal Is Nothing OrElse (TypeOf oVal Is String AndAlso CStr(oVal) = "" AndAlso oDatRowL(nRow).Table.Columns(qFld).DataType IsNot GetType(String))
@@ -944,6 +949,11 @@ Namespace Global.FarPoint.Win.Spread.CellType
         Implements ICellType
         Public Property DecimalPlaces As Integer
         Public Property ShowSeparator As Boolean
+    End Class
+
+    ''' <summary>チェックボックスのセル（値は True / False）</summary>
+    Public Class CheckBoxCellType
+        Implements ICellType
     End Class
 
     Public Class ButtonCellType

@@ -335,4 +335,20 @@ Public Class SheetTests
         Assert.That(Aah1.ActiveSheet.GetValue(0, 7), [Is].EqualTo(100))
     End Sub
 
+    ' Empty check fields import as unchecked, so all 4 rows are saved on leaving and come back.
+    <Test>
+    Public Sub HistoryImportWithEmptyChecksOutlastsAReload()
+        AppForms.o1FrmAaa1.aAaa_Aaa("aah")
+        Dim qFil As String = qFol & "aah.txt"
+        File.WriteAllText(qFil, String.Concat(Enumerable.Range(1, 4).Select(Function(n) vbTab & "2024/01/0" & n & vbTab & "r" & n & vbCrLf)), Text.Encoding.GetEncoding("shift_jis"))
+        TestData.OnShow(Of TransferDialog)(Sub(d)
+                                               d.TxtFil1.Text = qFil
+                                               d.BtnOk1.PerformClick()
+                                           End Sub)
+        ActionHelpers.RunImportExport(21)
+        AppForms.o1FrmAaa1.aAaa_Aaa("aas")
+        AppForms.o1FrmAaa1.aAaa_Aaa("aah")
+        Assert.That(SpreadReader.qXss_GetClp(Aah1, 3, 1, 3, 4, False), [Is].EqualTo("r1" & vbCrLf & "r2" & vbCrLf & "r3" & vbCrLf & "r4"))
+    End Sub
+
 End Class
