@@ -85,7 +85,7 @@ Namespace Global.FarPoint.Win.Spread
             End Get
             Set(value As Object)
                 If oOwn.oSht Is Nothing Then
-                    oVal = value
+                    oVal = value : Touch()
                 Else
                     oOwn.oSht.SetValue(nRow, nCol, value)
                 End If
