@@ -872,18 +872,23 @@ Namespace Global.FarPoint.Win.Spread
             Dim nRowNow = nRowS
             Using oDoc As New PrintDocument
                 With oDoc.DefaultPageSettings
-                    .Landscape = (oInf.Orientation = PrintOrientation.Landscape)
+                    ' 横向きは 用紙を横にする（Mono のプレビューは Landscape でも 縦の用紙に描く）
+                    If oInf.Orientation = PrintOrientation.Landscape Then .PaperSize = New PaperSize(.PaperSize.PaperName, .PaperSize.Height, .PaperSize.Width)
                     .Margins = New Margins(oInf.Margin.Left, oInf.Margin.Right, oInf.Margin.Top, oInf.Margin.Bottom)
                 End With
                 AddHandler oDoc.BeginPrint, Sub() nRowNow = nRowS
                 AddHandler oDoc.PrintPage,
                     Sub(sender As Object, e As PrintPageEventArgs)
                         Dim oCols = Enumerable.Range(0, oSht.ColumnCount).Where(Function(c) oSht.Columns(c).Visible).ToList
+                        ' SmartPrint: 全部の列を 用紙の幅に収める（列幅と文字を縮める）
+                        Dim sScl As Single = If(oInf.UseSmartPrint, Math.Min(1, e.MarginBounds.Width / oCols.Sum(Function(c) oSht.Columns(c).Width)), 1)
+                        ' Mono のプリンターは 文字だけを ポイントの単位で描く: 印刷は ポイントの単位を 1/100 インチ（0.72 倍）にして描く
+                        If Not oDoc.PrintController.IsPreview Then e.Graphics.PageUnit = GraphicsUnit.Point : e.Graphics.ScaleTransform(0.72, 0.72)
                         Dim y As Single = e.MarginBounds.Top
-                        Using oFnt As New Font(SystemFonts.DefaultFont.FontFamily, 8)
-                            Dim sHgt = oFnt.GetHeight(e.Graphics) + 4
+                        Using oFnt As New Font(SystemFonts.DefaultFont.FontFamily, 8 * sScl / 0.72F, GraphicsUnit.World)
+                            Dim sHgt = oFnt.Size * 1.2F + 4
                             Dim oDrw = Sub(qTxt As String, sX As Single, w As Single, oBak As Color)
-                                           Dim oRct As New RectangleF(sX, y, w, sHgt)
+                                           Dim oRct As New RectangleF(sX, y, w * sScl, sHgt)
                                            If oInf.ShowColor AndAlso oBak <> Color.Empty Then e.Graphics.FillRectangle(New SolidBrush(oBak), oRct)
                                            e.Graphics.DrawRectangle(Pens.Gray, oRct.X, oRct.Y, oRct.Width, oRct.Height)
                                            e.Graphics.DrawString(qTxt, oFnt, Brushes.Black, oRct)
@@ -891,7 +896,7 @@ Namespace Global.FarPoint.Win.Spread
                             Dim x As Single = e.MarginBounds.Left
                             For Each nCol In oCols
                                 oDrw(oSht.HeaderText(nCol), x, oSht.Columns(nCol).Width, Color.Gainsboro)
-                                x += oSht.Columns(nCol).Width
+                                x += oSht.Columns(nCol).Width * sScl
                             Next
                             y += sHgt
                             While nRowNow <= nRowE AndAlso y + sHgt <= e.MarginBounds.Bottom
@@ -900,7 +905,7 @@ Namespace Global.FarPoint.Win.Spread
                                     Dim oCel = oSht.Cells.Find(nRowNow, nCol)
                                     Dim qTxt = If(oCel Is Nothing, Cell.FormatText(oSht.GetValue(nRowNow, nCol), oSht.Columns(nCol).CellType), oCel.Text)
                                     oDrw(qTxt, x, oSht.Columns(nCol).Width, If(oCel Is Nothing, Color.Empty, oCel.BackColor))
-                                    x += oSht.Columns(nCol).Width
+                                    x += oSht.Columns(nCol).Width * sScl
                                 Next
                                 y += sHgt
                                 nRowNow += 1
