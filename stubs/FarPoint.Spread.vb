@@ -864,7 +864,7 @@ Namespace Global.FarPoint.Win.Spread
         End Sub
 
         '---- 印刷 ----
-        ''' <summary>シートのセルの文字を PrintDocument に描く。Preview なら プレビューを表示</summary>
+        ''' <summary>シートのセルの文字を PrintDocument に描く。Preview なら プレビューを表示（その印刷ボタンで印刷）</summary>
         Public Sub PrintSheet(oSht As SheetView)
             Dim oInf = If(oSht.PrintInfo, New PrintInfo)
             Dim nRowS = 0, nRowE = oSht.RowCount - 1
@@ -915,6 +915,14 @@ Namespace Global.FarPoint.Win.Spread
                     End Sub
                 If oInf.Preview Then
                     Using oDlg As New PrintPreviewDialog With {.Document = oDoc}
+                        ' 印刷ボタン（ツールバーの Tag 0）は 既定のプリンターに印刷する（Mono のボタンは "do print here" と書くだけ）
+                        For Each oBar In oDlg.Controls.OfType(Of ToolBar)()
+                            AddHandler oBar.ButtonClick, Sub(sender As Object, e As ToolBarButtonClickEventArgs)
+                                                             If Not Equals(e.Button.Tag, 0) Then Exit Sub
+                                                             oDoc.PrintController = New StandardPrintController
+                                                             oDoc.Print()
+                                                         End Sub
+                        Next
                         oDlg.ShowDialog()
                     End Using
                 Else
