@@ -1,8 +1,9 @@
 ' Stand-in for the FarPoint Spread grid control (FarPoint.Win.Spread, .CellType, .Model), a commercial
 ' control that no registry here serves. Only the members the program and its SpreadReader module call.
 ' FpSpread is a Control that shows its active SheetView in a WinForms DataGridView (read, click, type:
-' edits go back into the sheet's cells); SheetView keeps the cells, columns, headers, active cell,
-' frozen columns and a bound DataTable; PrintSheet draws the cell text on a PrintDocument.
+' edits go back into the sheet's cells; frozen columns stay on screen when it scrolls sideways); SheetView
+' keeps the cells, columns, headers, active cell, frozen columns and a bound DataTable; PrintSheet draws the
+' cell text on a PrintDocument, and its preview's print button prints it.
 ' Sheet indexes are 0-based, as with the real control.
 
 Imports System.Drawing.Printing
@@ -718,7 +719,8 @@ Namespace Global.FarPoint.Win.Spread
                             If oHed.ForeColor <> Color.Empty Then oDgc.HeaderCell.Style.ForeColor = oHed.ForeColor
                         End If
                         oDgc.MinimumWidth = 2
-                        oDgc.Width = Math.Max(2, CInt(oCol.Width * sScaX))
+                        ' 隠した列は 幅 2（Mono は 隠した列の幅も 画面に収まる列の数に入れ、クリックで横に送ってしまう）
+                        oDgc.Width = If(oCol.Visible, Math.Max(2, CInt(oCol.Width * sScaX)), 2)
                         oDgc.Visible = oCol.Visible
                         oDgc.Resizable = If(oCol.Resizable, DataGridViewTriState.True, DataGridViewTriState.False)
                         .Columns.Add(oDgc)
@@ -726,6 +728,7 @@ Namespace Global.FarPoint.Win.Spread
                     If oSht.FrozenColumnCount > 0 AndAlso oSht.FrozenColumnCount <= .Columns.Count Then
                         .Columns(oSht.FrozenColumnCount - 1).Frozen = True
                     End If
+                    ShowFrozenColumns()
                     If .ColumnCount > 0 Then .RowCount = oSht.RowCount
                     ' 一つのセルだけボタンのものは ボタンのセルに替える
                     For Each oCel In oSht.Cells.oCelD.Values.ToList
@@ -760,6 +763,32 @@ Namespace Global.FarPoint.Win.Spread
         Protected Overrides Sub OnGotFocus(e As EventArgs)
             MyBase.OnGotFocus(e)
             oDgv.Focus()
+        End Sub
+
+        ''' <summary>
+        ''' 固定の列を 画面に残す。Mono の DataGridView は Frozen を見ず、表示順 first_col_index の列から描くので、
+        ''' 横のスクロールバーの位置の割合だけ 固定でない列を送り（最後まで送ると 最後の列が 固定の列の右に収まる）、
+        ''' 送った列を 表示順の先頭に、固定の列を その後に並べて、そこから描かせる（列の番号は そのまま）
+        ''' </summary>
+        Private Sub ShowFrozenColumns() Handles oDgv.Scroll
+            Dim oFst = GetType(DataGridView).GetField("first_col_index", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim oBar = oDgv.Controls.OfType(Of HScrollBar)().FirstOrDefault
+            Dim nFrz = ActiveSheet.FrozenColumnCount
+            If oFst Is Nothing OrElse oBar Is Nothing OrElse nFrz <= 0 OrElse nFrz > oDgv.ColumnCount Then Exit Sub
+            Dim oVis = Function(n As Integer) If(oDgv.Columns(n).Visible, oDgv.Columns(n).Width, 0)
+            Dim nWid = oDgv.ClientSize.Width - oDgv.RowHeadersWidth - Enumerable.Range(0, nFrz).Sum(oVis) -
+                       oDgv.Controls.OfType(Of VScrollBar)().Where(Function(v) v.Visible).Sum(Function(v) v.Width)
+            Dim nMax = oDgv.ColumnCount
+            While nMax > nFrz AndAlso nWid >= oVis(nMax - 1)
+                nWid -= oVis(nMax - 1) : nMax -= 1
+            End While
+            Dim nEnd = oBar.Maximum - oBar.LargeChange + 1
+            Dim nFst = If(nEnd <= 0, 0, CInt(Math.Round((nMax - nFrz) * Math.Min(1, oBar.Value / nEnd))))
+            oFst.SetValue(oDgv, nFst)
+            ' 並べたい順に 表示順を最後にする（Mono は 表示順を設定のたびに 0 から振り直す）
+            For Each nCol In Enumerable.Range(0, oDgv.ColumnCount).OrderBy(Function(c) If(c < nFrz, nFst + c, If(c - nFrz < nFst, c - nFrz, c))).ToList
+                oDgv.Columns(nCol).DisplayIndex = oDgv.ColumnCount
+            Next
         End Sub
 
         '---- 表示 ← シート ----
