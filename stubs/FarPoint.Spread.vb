@@ -1,8 +1,9 @@
 ' Stand-in for the FarPoint Spread grid control (FarPoint.Win.Spread, .CellType, .Model), a commercial
 ' control that no registry here serves. Only the members the program and its SpreadReader module call.
 ' FpSpread is a Control that shows its active SheetView in a WinForms DataGridView (read, click, type:
-' edits go back into the sheet's cells); SheetView keeps the cells, columns, headers, active cell,
-' frozen columns and a bound DataTable; PrintSheet draws the cell text on a PrintDocument.
+' edits go back into the sheet's cells; frozen columns stay on screen when it scrolls sideways); SheetView
+' keeps the cells, columns, headers, active cell, frozen columns and a bound DataTable; PrintSheet draws the
+' cell text on a PrintDocument, and its preview's print button prints it.
 ' Sheet indexes are 0-based, as with the real control.
 
 Imports System.Drawing.Printing
@@ -85,14 +86,14 @@ Namespace Global.FarPoint.Win.Spread
             End Get
             Set(value As Object)
                 If oOwn.oSht Is Nothing Then
-                    oVal = value
+                    oVal = value : Touch()
                 Else
                     oOwn.oSht.SetValue(nRow, nCol, value)
                 End If
             End Set
         End Property
 
-        ''' <summary>表示文字（数値型は その書式で）。設定は 数値型なら数値に</summary>
+        ''' <summary>表示文字（数値型は その書式で）。設定は 数値型なら数値に（数値でない文字は 受け付けず、値はそのまま）</summary>
         Public Property Text As String
             Get
                 Return FormatText(Value, CellTypeNow())
@@ -104,7 +105,7 @@ Namespace Global.FarPoint.Win.Spread
                     Me.Value = Nothing
                 ElseIf oNum IsNot Nothing AndAlso Double.TryParse(value.Replace(",", ""), dVal) Then
                     Me.Value = dVal
-                Else
+                ElseIf oNum Is Nothing Then
                     Me.Value = value
                 End If
             End Set
@@ -434,6 +435,7 @@ Namespace Global.FarPoint.Win.Spread
                 nRowCnt = Math.Max(0, value)
                 Cells.DropRows(nRowCnt)
                 Touch(True)
+                SetActiveCell(nActRow, nActCol)
             End Set
         End Property
 
@@ -456,7 +458,7 @@ Namespace Global.FarPoint.Win.Spread
         End Property
 
         Public Sub SetActiveCell(nRow As Integer, nCol As Integer)
-            ' The active cell stays inside the sheet: a row past the last one makes the last row active.
+            ' The active cell stays inside the sheet (also when rows go): a row past the last one makes the last row active.
             nActRow = If(RowCount > 0, Math.Min(nRow, RowCount - 1), nRow)
             nActCol = nCol
             If oSpd IsNot Nothing Then oSpd.ShowActiveCell()
@@ -516,6 +518,11 @@ Namespace Global.FarPoint.Win.Spread
 
         Public Sub SetValue(nRow As Integer, nCol As Integer, oVal As Object)
             Dim qFld As String = Nothing
+            ' A check-box cell keeps True or False ("", "0", "False" are False; "True", "1" True).
+            Dim oCel = Cells.Find(nRow, nCol), bVal As Boolean
+            If oVal IsNot Nothing AndAlso TypeOf If(oCel Is Nothing, Columns(nCol).CellType, oCel.CellTypeNow()) Is CellType.CheckBoxCellType Then
+                oVal = If(Boolean.TryParse(oVal.ToString, bVal), bVal, Val(oVal.ToString) <> 0)
+            End If
             If oDatRowL IsNot Nothing AndAlso oBndD.TryGetValue(nCol, qFld) Then
                 ' An empty text in a column that is not text is an empty value, as the grid stores it.
                 Dim bNul As Boolean = oVal Is Nothing OrElse (TypeOf oVal Is String AndAlso CStr(oVal) = "" AndAlso oDatRowL(nRow).Table.Columns(qFld).DataType IsNot GetType(String))
@@ -547,6 +554,7 @@ Namespace Global.FarPoint.Win.Spread
             Cells.ShiftRows(nRow, nCnt)
             nRowCnt = Math.Max(0, nRowCnt + nCnt)
             Touch(True)
+            SetActiveCell(nActRow, nActCol)
         End Sub
 
         ''' <summary>見出しの文字（見出しのセルが空なら 列の Label、無ければ 列番号）</summary>
@@ -711,7 +719,8 @@ Namespace Global.FarPoint.Win.Spread
                             If oHed.ForeColor <> Color.Empty Then oDgc.HeaderCell.Style.ForeColor = oHed.ForeColor
                         End If
                         oDgc.MinimumWidth = 2
-                        oDgc.Width = Math.Max(2, CInt(oCol.Width * sScaX))
+                        ' 隠した列は 幅 2（Mono は 隠した列の幅も 画面に収まる列の数に入れ、クリックで横に送ってしまう）
+                        oDgc.Width = If(oCol.Visible, Math.Max(2, CInt(oCol.Width * sScaX)), 2)
                         oDgc.Visible = oCol.Visible
                         oDgc.Resizable = If(oCol.Resizable, DataGridViewTriState.True, DataGridViewTriState.False)
                         .Columns.Add(oDgc)
@@ -719,6 +728,7 @@ Namespace Global.FarPoint.Win.Spread
                     If oSht.FrozenColumnCount > 0 AndAlso oSht.FrozenColumnCount <= .Columns.Count Then
                         .Columns(oSht.FrozenColumnCount - 1).Frozen = True
                     End If
+                    ShowFrozenColumns()
                     If .ColumnCount > 0 Then .RowCount = oSht.RowCount
                     ' 一つのセルだけボタンのものは ボタンのセルに替える
                     For Each oCel In oSht.Cells.oCelD.Values.ToList
@@ -753,6 +763,32 @@ Namespace Global.FarPoint.Win.Spread
         Protected Overrides Sub OnGotFocus(e As EventArgs)
             MyBase.OnGotFocus(e)
             oDgv.Focus()
+        End Sub
+
+        ''' <summary>
+        ''' 固定の列を 画面に残す。Mono の DataGridView は Frozen を見ず、表示順 first_col_index の列から描くので、
+        ''' 横のスクロールバーの位置の割合だけ 固定でない列を送り（最後まで送ると 最後の列が 固定の列の右に収まる）、
+        ''' 送った列を 表示順の先頭に、固定の列を その後に並べて、そこから描かせる（列の番号は そのまま）
+        ''' </summary>
+        Private Sub ShowFrozenColumns() Handles oDgv.Scroll
+            Dim oFst = GetType(DataGridView).GetField("first_col_index", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim oBar = oDgv.Controls.OfType(Of HScrollBar)().FirstOrDefault
+            Dim nFrz = ActiveSheet.FrozenColumnCount
+            If oFst Is Nothing OrElse oBar Is Nothing OrElse nFrz <= 0 OrElse nFrz > oDgv.ColumnCount Then Exit Sub
+            Dim oVis = Function(n As Integer) If(oDgv.Columns(n).Visible, oDgv.Columns(n).Width, 0)
+            Dim nWid = oDgv.ClientSize.Width - oDgv.RowHeadersWidth - Enumerable.Range(0, nFrz).Sum(oVis) -
+                       oDgv.Controls.OfType(Of VScrollBar)().Where(Function(v) v.Visible).Sum(Function(v) v.Width)
+            Dim nMax = oDgv.ColumnCount
+            While nMax > nFrz AndAlso nWid >= oVis(nMax - 1)
+                nWid -= oVis(nMax - 1) : nMax -= 1
+            End While
+            Dim nEnd = oBar.Maximum - oBar.LargeChange + 1
+            Dim nFst = If(nEnd <= 0, 0, CInt(Math.Round((nMax - nFrz) * Math.Min(1, oBar.Value / nEnd))))
+            oFst.SetValue(oDgv, nFst)
+            ' 並べたい順に 表示順を最後にする（Mono は 表示順を設定のたびに 0 から振り直す）
+            For Each nCol In Enumerable.Range(0, oDgv.ColumnCount).OrderBy(Function(c) If(c < nFrz, nFst + c, If(c - nFrz < nFst, c - nFrz, c))).ToList
+                oDgv.Columns(nCol).DisplayIndex = oDgv.ColumnCount
+            Next
         End Sub
 
         '---- 表示 ← シート ----
@@ -857,7 +893,7 @@ Namespace Global.FarPoint.Win.Spread
         End Sub
 
         '---- 印刷 ----
-        ''' <summary>シートのセルの文字を PrintDocument に描く。Preview なら プレビューを表示</summary>
+        ''' <summary>シートのセルの文字を PrintDocument に描く。Preview なら プレビューを表示（その印刷ボタンで印刷）</summary>
         Public Sub PrintSheet(oSht As SheetView)
             Dim oInf = If(oSht.PrintInfo, New PrintInfo)
             Dim nRowS = 0, nRowE = oSht.RowCount - 1
@@ -865,18 +901,23 @@ Namespace Global.FarPoint.Win.Spread
             Dim nRowNow = nRowS
             Using oDoc As New PrintDocument
                 With oDoc.DefaultPageSettings
-                    .Landscape = (oInf.Orientation = PrintOrientation.Landscape)
+                    ' 横向きは 用紙を横にする（Mono のプレビューは Landscape でも 縦の用紙に描く）
+                    If oInf.Orientation = PrintOrientation.Landscape Then .PaperSize = New PaperSize(.PaperSize.PaperName, .PaperSize.Height, .PaperSize.Width)
                     .Margins = New Margins(oInf.Margin.Left, oInf.Margin.Right, oInf.Margin.Top, oInf.Margin.Bottom)
                 End With
                 AddHandler oDoc.BeginPrint, Sub() nRowNow = nRowS
                 AddHandler oDoc.PrintPage,
                     Sub(sender As Object, e As PrintPageEventArgs)
                         Dim oCols = Enumerable.Range(0, oSht.ColumnCount).Where(Function(c) oSht.Columns(c).Visible).ToList
+                        ' SmartPrint: 全部の列を 用紙の幅に収める（列幅と文字を縮める）
+                        Dim sScl As Single = If(oInf.UseSmartPrint, Math.Min(1, e.MarginBounds.Width / oCols.Sum(Function(c) oSht.Columns(c).Width)), 1)
+                        ' Mono のプリンターは 文字だけを ポイントの単位で描く: 印刷は ポイントの単位を 1/100 インチ（0.72 倍）にして描く
+                        If Not oDoc.PrintController.IsPreview Then e.Graphics.PageUnit = GraphicsUnit.Point : e.Graphics.ScaleTransform(0.72, 0.72)
                         Dim y As Single = e.MarginBounds.Top
-                        Using oFnt As New Font(SystemFonts.DefaultFont.FontFamily, 8)
-                            Dim sHgt = oFnt.GetHeight(e.Graphics) + 4
+                        Using oFnt As New Font(SystemFonts.DefaultFont.FontFamily, 8 * sScl / 0.72F, GraphicsUnit.World)
+                            Dim sHgt = oFnt.Size * 1.2F + 4
                             Dim oDrw = Sub(qTxt As String, sX As Single, w As Single, oBak As Color)
-                                           Dim oRct As New RectangleF(sX, y, w, sHgt)
+                                           Dim oRct As New RectangleF(sX, y, w * sScl, sHgt)
                                            If oInf.ShowColor AndAlso oBak <> Color.Empty Then e.Graphics.FillRectangle(New SolidBrush(oBak), oRct)
                                            e.Graphics.DrawRectangle(Pens.Gray, oRct.X, oRct.Y, oRct.Width, oRct.Height)
                                            e.Graphics.DrawString(qTxt, oFnt, Brushes.Black, oRct)
@@ -884,7 +925,7 @@ Namespace Global.FarPoint.Win.Spread
                             Dim x As Single = e.MarginBounds.Left
                             For Each nCol In oCols
                                 oDrw(oSht.HeaderText(nCol), x, oSht.Columns(nCol).Width, Color.Gainsboro)
-                                x += oSht.Columns(nCol).Width
+                                x += oSht.Columns(nCol).Width * sScl
                             Next
                             y += sHgt
                             While nRowNow <= nRowE AndAlso y + sHgt <= e.MarginBounds.Bottom
@@ -893,7 +934,7 @@ Namespace Global.FarPoint.Win.Spread
                                     Dim oCel = oSht.Cells.Find(nRowNow, nCol)
                                     Dim qTxt = If(oCel Is Nothing, Cell.FormatText(oSht.GetValue(nRowNow, nCol), oSht.Columns(nCol).CellType), oCel.Text)
                                     oDrw(qTxt, x, oSht.Columns(nCol).Width, If(oCel Is Nothing, Color.Empty, oCel.BackColor))
-                                    x += oSht.Columns(nCol).Width
+                                    x += oSht.Columns(nCol).Width * sScl
                                 Next
                                 y += sHgt
                                 nRowNow += 1
@@ -903,6 +944,14 @@ Namespace Global.FarPoint.Win.Spread
                     End Sub
                 If oInf.Preview Then
                     Using oDlg As New PrintPreviewDialog With {.Document = oDoc}
+                        ' 印刷ボタン（ツールバーの Tag 0）は 既定のプリンターに印刷する（Mono のボタンは "do print here" と書くだけ）
+                        For Each oBar In oDlg.Controls.OfType(Of ToolBar)()
+                            AddHandler oBar.ButtonClick, Sub(sender As Object, e As ToolBarButtonClickEventArgs)
+                                                             If Not Equals(e.Button.Tag, 0) Then Exit Sub
+                                                             oDoc.PrintController = New StandardPrintController
+                                                             oDoc.Print()
+                                                         End Sub
+                        Next
                         oDlg.ShowDialog()
                     End Using
                 Else
@@ -942,6 +991,11 @@ Namespace Global.FarPoint.Win.Spread.CellType
         Implements ICellType
         Public Property DecimalPlaces As Integer
         Public Property ShowSeparator As Boolean
+    End Class
+
+    ''' <summary>チェックボックスのセル（値は True / False）</summary>
+    Public Class CheckBoxCellType
+        Implements ICellType
     End Class
 
     Public Class ButtonCellType

@@ -254,6 +254,16 @@ Public Class SheetTests
         Assert.That(AppConfig.IsChanged, [Is].True)
     End Sub
 
+    ' An amount cell refuses text that is not a number and keeps its value, so the totals still run.
+    <Test>
+    Public Sub TextInAnAmountIsRefusedAndTheTotalsRun()
+        History("False" & vbTab & "2024/01/01" & vbTab & "a" & vbTab & vbTab & vbTab & vbTab & "100",
+                "False" & vbTab & "2024/01/02" & vbTab & "b" & vbTab & vbTab & vbTab & vbTab & "50")
+        SpreadReader.aXss_SetTxt(Aah1, 7, 1, "abc")
+        ActionHelpers.aZzc_AahSum()
+        Assert.That(Aah1.ActiveSheet.GetValue(1, 7), [Is].EqualTo(150))
+    End Sub
+
     <Test>
     Public Sub PasteNeedsACopiedRow()
         History("False" & vbTab & "2024/01/01" & vbTab & "a")
@@ -324,6 +334,22 @@ Public Class SheetTests
         Assert.That(File.ReadAllText(qFil, Text.Encoding.GetEncoding("shift_jis")), Does.Contain("2024/01/01"))
         Assert.That(SpreadReader.qXss_GetTxt(Aah1, 3, 1), [Is].EqualTo("a"))
         Assert.That(Aah1.ActiveSheet.GetValue(0, 7), [Is].EqualTo(100))
+    End Sub
+
+    ' Empty check fields import as unchecked, so all 4 rows are saved on leaving and come back.
+    <Test>
+    Public Sub HistoryImportWithEmptyChecksOutlastsAReload()
+        AppForms.o1FrmAaa1.aAaa_Aaa("aah")
+        Dim qFil As String = qFol & "aah.txt"
+        File.WriteAllText(qFil, String.Concat(Enumerable.Range(1, 4).Select(Function(n) vbTab & "2024/01/0" & n & vbTab & "r" & n & vbCrLf)), Text.Encoding.GetEncoding("shift_jis"))
+        TestData.OnShow(Of TransferDialog)(Sub(d)
+                                               d.TxtFil1.Text = qFil
+                                               d.BtnOk1.PerformClick()
+                                           End Sub)
+        ActionHelpers.RunImportExport(21)
+        AppForms.o1FrmAaa1.aAaa_Aaa("aas")
+        AppForms.o1FrmAaa1.aAaa_Aaa("aah")
+        Assert.That(SpreadReader.qXss_GetClp(Aah1, 3, 1, 3, 4, False), [Is].EqualTo("r1" & vbCrLf & "r2" & vbCrLf & "r3" & vbCrLf & "r4"))
     End Sub
 
 End Class
