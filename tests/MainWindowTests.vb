@@ -20,6 +20,8 @@ Public Class MainWindowTests
     Public Sub DropDataFolder()
         CloseMainWindow()
         ActionHelpers.ResetSearchState() : ActionHelpers.ResetScheduleState()
+        ' the exclusive-use marks a group change or move took, released as the program's end releases them
+        CloudSync.bSky_UseSttEnd(2, FormUtil.o0App.qNbx, 0, 0, "", 0, "")
     End Sub
 
     ' Customers "100000000000000n" with their name (text item 8) and phone (text item 12), in the
