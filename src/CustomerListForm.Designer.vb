@@ -34,6 +34,10 @@ Partial Class CustomerListForm
             .Dock = DockStyle.Fill
             ' 0:外部0 1-36:文字 37-48:日付 49-60:数値 61-72:チェック 73-76:履歴 77-83:外部・更新日 84:ID
             .ActiveSheet.ColumnCount = 85
+            ' 外部・ID の列は 見せない（値は残る：ID は 処理が読む）
+            For Each nCol In {77, 78, 79, 81, 82, 83, 84}
+                .ActiveSheet.Columns(nCol).Visible = False
+            Next
             .ActiveSheet.RowCount = 0
         End With
         Me.Controls.Add(XssAas1)
