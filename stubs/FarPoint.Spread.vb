@@ -708,6 +708,8 @@ Namespace Global.FarPoint.Win.Spread
                         Dim oDgc As DataGridViewColumn
                         If TypeOf oCol.CellType Is CellType.ButtonCellType Then
                             oDgc = New DataGridViewButtonColumn
+                        ElseIf TypeOf oCol.CellType Is CellType.CheckBoxCellType Then
+                            oDgc = New DataGridViewCheckBoxColumn
                         Else
                             oDgc = New DataGridViewTextBoxColumn
                         End If
@@ -798,6 +800,8 @@ Namespace Global.FarPoint.Win.Spread
             Dim oTyp = If(oCel Is Nothing, oSht.Columns(e.ColumnIndex).CellType, oCel.CellTypeNow())
             If TypeOf oTyp Is CellType.ButtonCellType Then
                 e.Value = DirectCast(oTyp, CellType.ButtonCellType).Text
+            ElseIf TypeOf oTyp Is CellType.CheckBoxCellType Then
+                e.Value = Equals(oSht.GetValue(e.RowIndex, e.ColumnIndex), True)
             ElseIf oCel Is Nothing Then
                 e.Value = Cell.FormatText(oSht.GetValue(e.RowIndex, e.ColumnIndex), oTyp)
             Else
@@ -853,6 +857,14 @@ Namespace Global.FarPoint.Win.Spread
             Catch ex As Exception
                 ' 連結した表の型に合わない入力は 取り込まない
             End Try
+        End Sub
+
+        ''' <summary>チェックボックスのセル: クリックで切り替えたら すぐに シートへ（入力と同じ CellValuePushed）、表示は シートの値から</summary>
+        Private Sub oDgv_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles oDgv.CellContentClick
+            Dim oChk = TryCast(If(e.RowIndex < 0 OrElse e.ColumnIndex < 0, Nothing, oDgv(e.ColumnIndex, e.RowIndex)), DataGridViewCheckBoxCell)
+            If oChk Is Nothing OrElse Not oChk.IsInEditMode Then Exit Sub
+            oDgv.EndEdit()
+            oChk.EditingCellValueChanged = False
         End Sub
 
         Private Sub oDgv_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles oDgv.DataError
