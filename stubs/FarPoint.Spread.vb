@@ -457,6 +457,12 @@ Namespace Global.FarPoint.Win.Spread
             End Set
         End Property
 
+        ''' <summary>セルの型（セルに無ければ 列の型）</summary>
+        Friend Function CellTypeAt(nRow As Integer, nCol As Integer) As CellType.ICellType
+            Dim oCel = Cells.Find(nRow, nCol)
+            Return If(oCel Is Nothing, Columns(nCol).CellType, oCel.CellTypeNow())
+        End Function
+
         Public Sub SetActiveCell(nRow As Integer, nCol As Integer)
             ' The active cell stays inside the sheet (also when rows go): a row past the last one makes the last row active.
             nActRow = If(RowCount > 0, Math.Min(nRow, RowCount - 1), nRow)
@@ -519,8 +525,8 @@ Namespace Global.FarPoint.Win.Spread
         Public Sub SetValue(nRow As Integer, nCol As Integer, oVal As Object)
             Dim qFld As String = Nothing
             ' A check-box cell keeps True or False ("", "0", "False" are False; "True", "1" True).
-            Dim oCel = Cells.Find(nRow, nCol), bVal As Boolean
-            If oVal IsNot Nothing AndAlso TypeOf If(oCel Is Nothing, Columns(nCol).CellType, oCel.CellTypeNow()) Is CellType.CheckBoxCellType Then
+            Dim bVal As Boolean
+            If oVal IsNot Nothing AndAlso TypeOf CellTypeAt(nRow, nCol) Is CellType.CheckBoxCellType Then
                 oVal = If(Boolean.TryParse(oVal.ToString, bVal), bVal, Val(oVal.ToString) <> 0)
             End If
             If oDatRowL IsNot Nothing AndAlso oBndD.TryGetValue(nCol, qFld) Then
@@ -797,7 +803,7 @@ Namespace Global.FarPoint.Win.Spread
         Private Sub oDgv_CellValueNeeded(sender As Object, e As DataGridViewCellValueEventArgs) Handles oDgv.CellValueNeeded
             Dim oSht = ActiveSheet
             Dim oCel = oSht.Cells.Find(e.RowIndex, e.ColumnIndex)
-            Dim oTyp = If(oCel Is Nothing, oSht.Columns(e.ColumnIndex).CellType, oCel.CellTypeNow())
+            Dim oTyp = oSht.CellTypeAt(e.RowIndex, e.ColumnIndex)
             If TypeOf oTyp Is CellType.ButtonCellType Then
                 e.Value = DirectCast(oTyp, CellType.ButtonCellType).Text
             ElseIf TypeOf oTyp Is CellType.CheckBoxCellType Then
@@ -846,7 +852,7 @@ Namespace Global.FarPoint.Win.Spread
         Private Sub oDgv_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles oDgv.CellBeginEdit
             Dim oSht = ActiveSheet
             Dim oCel = oSht.Cells.Find(e.RowIndex, e.ColumnIndex)
-            Dim oTyp = If(oCel Is Nothing, oSht.Columns(e.ColumnIndex).CellType, oCel.CellTypeNow())
+            Dim oTyp = oSht.CellTypeAt(e.RowIndex, e.ColumnIndex)
             If TypeOf oTyp Is CellType.ButtonCellType OrElse Not oSht.Columns(e.ColumnIndex).CanFocus _
                 OrElse oSht.Columns(e.ColumnIndex).Locked OrElse (oCel IsNot Nothing AndAlso oCel.Locked) Then e.Cancel = True
         End Sub
@@ -861,7 +867,8 @@ Namespace Global.FarPoint.Win.Spread
 
         ''' <summary>チェックボックスのセル: クリックで切り替えたら すぐに シートへ（入力と同じ CellValuePushed）、表示は シートの値から</summary>
         Private Sub oDgv_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles oDgv.CellContentClick
-            Dim oChk = TryCast(If(e.RowIndex < 0 OrElse e.ColumnIndex < 0, Nothing, oDgv(e.ColumnIndex, e.RowIndex)), DataGridViewCheckBoxCell)
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
+            Dim oChk = TryCast(oDgv(e.ColumnIndex, e.RowIndex), DataGridViewCheckBoxCell)
             If oChk Is Nothing OrElse Not oChk.IsInEditMode Then Exit Sub
             oDgv.EndEdit()
             oChk.EditingCellValueChanged = False
@@ -888,10 +895,7 @@ Namespace Global.FarPoint.Win.Spread
         ''' <summary>ボタンのセル: そのセルを作業中にしてから ButtonClicked</summary>
         Private Sub oDgv_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles oDgv.CellClick
             If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
-            Dim oSht = ActiveSheet
-            Dim oCel = oSht.Cells.Find(e.RowIndex, e.ColumnIndex)
-            Dim oTyp = If(oCel Is Nothing, oSht.Columns(e.ColumnIndex).CellType, oCel.CellTypeNow())
-            If Not TypeOf oTyp Is CellType.ButtonCellType Then Exit Sub
+            If Not TypeOf ActiveSheet.CellTypeAt(e.RowIndex, e.ColumnIndex) Is CellType.ButtonCellType Then Exit Sub
             ClickButton(e.RowIndex, e.ColumnIndex)
         End Sub
 
