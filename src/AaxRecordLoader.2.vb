@@ -2,144 +2,144 @@ Imports System.Data.OleDb
 
 Partial Friend Module AaxRecordLoader
 
-    Private Sub BuildCopyFieldList(ByVal oRdr As OleDbDataReader, ByVal qIdz As String, ByVal qUpd As String, ByRef qRetSqlFld As String, ByRef qRetSqlVal As String)
+    Private Sub BuildCopyFieldList(ByVal oRdr As OleDbDataReader, ByVal qIdz As String, ByVal qUpd As String, ByRef qRetSqlFld As String, ByRef qRetSqlVal As String, ByVal oPrm As OleDbParameterCollection)
         '================================================================================================================
         'Build Insert Fields & Values
         '================================================================================================================
-        qRetSqlFld = "[qIdz]" : qRetSqlVal = "'" & qIdz & "'"
+        qRetSqlFld = "[qIdz]" : qRetSqlVal = "'" & qIdz & "'" : oPrm.Clear()
 
-        qRetSqlFld = qRetSqlFld & ",[qStr01]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr01").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr02]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr02").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr03]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr03").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr04]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr04").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr05]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr05").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr06]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr06").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr07]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr07").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr08]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr08").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr09]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr09").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr10]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr10").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr11]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr11").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr12]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr12").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr13]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr13").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr14]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr14").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr15]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr15").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr16]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr16").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr17]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr17").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr18]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr18").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr19]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr19").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr20]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr20").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr21]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr21").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr22]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr22").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr23]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr23").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr24]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr24").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr25]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr25").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr26]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr26").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr27]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr27").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr28]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr28").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr29]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr29").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr30]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr30").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr31]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr31").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr32]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr32").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr33]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr33").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr34]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr34").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr35]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr35").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStr36]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStr36").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpStr]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpStr").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qStrX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qStrX").ToString & "'"
+        qRetSqlFld = qRetSqlFld & ",[qStr01]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr01", oRdr("qStr01"))
+        qRetSqlFld = qRetSqlFld & ",[qStr02]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr02", oRdr("qStr02"))
+        qRetSqlFld = qRetSqlFld & ",[qStr03]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr03", oRdr("qStr03"))
+        qRetSqlFld = qRetSqlFld & ",[qStr04]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr04", oRdr("qStr04"))
+        qRetSqlFld = qRetSqlFld & ",[qStr05]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr05", oRdr("qStr05"))
+        qRetSqlFld = qRetSqlFld & ",[qStr06]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr06", oRdr("qStr06"))
+        qRetSqlFld = qRetSqlFld & ",[qStr07]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr07", oRdr("qStr07"))
+        qRetSqlFld = qRetSqlFld & ",[qStr08]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr08", oRdr("qStr08"))
+        qRetSqlFld = qRetSqlFld & ",[qStr09]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr09", oRdr("qStr09"))
+        qRetSqlFld = qRetSqlFld & ",[qStr10]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr10", oRdr("qStr10"))
+        qRetSqlFld = qRetSqlFld & ",[qStr11]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr11", oRdr("qStr11"))
+        qRetSqlFld = qRetSqlFld & ",[qStr12]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr12", oRdr("qStr12"))
+        qRetSqlFld = qRetSqlFld & ",[qStr13]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr13", oRdr("qStr13"))
+        qRetSqlFld = qRetSqlFld & ",[qStr14]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr14", oRdr("qStr14"))
+        qRetSqlFld = qRetSqlFld & ",[qStr15]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr15", oRdr("qStr15"))
+        qRetSqlFld = qRetSqlFld & ",[qStr16]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr16", oRdr("qStr16"))
+        qRetSqlFld = qRetSqlFld & ",[qStr17]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr17", oRdr("qStr17"))
+        qRetSqlFld = qRetSqlFld & ",[qStr18]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr18", oRdr("qStr18"))
+        qRetSqlFld = qRetSqlFld & ",[qStr19]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr19", oRdr("qStr19"))
+        qRetSqlFld = qRetSqlFld & ",[qStr20]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr20", oRdr("qStr20"))
+        qRetSqlFld = qRetSqlFld & ",[qStr21]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr21", oRdr("qStr21"))
+        qRetSqlFld = qRetSqlFld & ",[qStr22]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr22", oRdr("qStr22"))
+        qRetSqlFld = qRetSqlFld & ",[qStr23]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr23", oRdr("qStr23"))
+        qRetSqlFld = qRetSqlFld & ",[qStr24]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr24", oRdr("qStr24"))
+        qRetSqlFld = qRetSqlFld & ",[qStr25]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr25", oRdr("qStr25"))
+        qRetSqlFld = qRetSqlFld & ",[qStr26]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr26", oRdr("qStr26"))
+        qRetSqlFld = qRetSqlFld & ",[qStr27]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr27", oRdr("qStr27"))
+        qRetSqlFld = qRetSqlFld & ",[qStr28]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr28", oRdr("qStr28"))
+        qRetSqlFld = qRetSqlFld & ",[qStr29]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr29", oRdr("qStr29"))
+        qRetSqlFld = qRetSqlFld & ",[qStr30]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr30", oRdr("qStr30"))
+        qRetSqlFld = qRetSqlFld & ",[qStr31]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr31", oRdr("qStr31"))
+        qRetSqlFld = qRetSqlFld & ",[qStr32]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr32", oRdr("qStr32"))
+        qRetSqlFld = qRetSqlFld & ",[qStr33]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr33", oRdr("qStr33"))
+        qRetSqlFld = qRetSqlFld & ",[qStr34]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr34", oRdr("qStr34"))
+        qRetSqlFld = qRetSqlFld & ",[qStr35]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr35", oRdr("qStr35"))
+        qRetSqlFld = qRetSqlFld & ",[qStr36]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStr36", oRdr("qStr36"))
+        qRetSqlFld = qRetSqlFld & ",[qClpStr]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpStr", oRdr("qClpStr"))
+        qRetSqlFld = qRetSqlFld & ",[qStrX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qStrX", oRdr("qStrX"))
 
-        qRetSqlFld = qRetSqlFld & ",[nDte01]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte01").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte02]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte02").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte03]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte03").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte04]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte04").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte05]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte05").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte06]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte06").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte07]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte07").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte08]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte08").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte09]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte09").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte10]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte10").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte11]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte11").ToString
-        qRetSqlFld = qRetSqlFld & ",[nDte12]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nDte12").ToString
+        qRetSqlFld = qRetSqlFld & ",[nDte01]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte01", oRdr("nDte01"))
+        qRetSqlFld = qRetSqlFld & ",[nDte02]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte02", oRdr("nDte02"))
+        qRetSqlFld = qRetSqlFld & ",[nDte03]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte03", oRdr("nDte03"))
+        qRetSqlFld = qRetSqlFld & ",[nDte04]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte04", oRdr("nDte04"))
+        qRetSqlFld = qRetSqlFld & ",[nDte05]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte05", oRdr("nDte05"))
+        qRetSqlFld = qRetSqlFld & ",[nDte06]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte06", oRdr("nDte06"))
+        qRetSqlFld = qRetSqlFld & ",[nDte07]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte07", oRdr("nDte07"))
+        qRetSqlFld = qRetSqlFld & ",[nDte08]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte08", oRdr("nDte08"))
+        qRetSqlFld = qRetSqlFld & ",[nDte09]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte09", oRdr("nDte09"))
+        qRetSqlFld = qRetSqlFld & ",[nDte10]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte10", oRdr("nDte10"))
+        qRetSqlFld = qRetSqlFld & ",[nDte11]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte11", oRdr("nDte11"))
+        qRetSqlFld = qRetSqlFld & ",[nDte12]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nDte12", oRdr("nDte12"))
 
-        qRetSqlFld = qRetSqlFld & ",[qDte01]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte01").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte02]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte02").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte03]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte03").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte04]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte04").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte05]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte05").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte06]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte06").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte07]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte07").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte08]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte08").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte09]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte09").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte10]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte10").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte11]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte11").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDte12]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDte12").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpDte]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpDte").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qDteX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qDteX").ToString & "'"
+        qRetSqlFld = qRetSqlFld & ",[qDte01]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte01", oRdr("qDte01"))
+        qRetSqlFld = qRetSqlFld & ",[qDte02]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte02", oRdr("qDte02"))
+        qRetSqlFld = qRetSqlFld & ",[qDte03]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte03", oRdr("qDte03"))
+        qRetSqlFld = qRetSqlFld & ",[qDte04]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte04", oRdr("qDte04"))
+        qRetSqlFld = qRetSqlFld & ",[qDte05]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte05", oRdr("qDte05"))
+        qRetSqlFld = qRetSqlFld & ",[qDte06]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte06", oRdr("qDte06"))
+        qRetSqlFld = qRetSqlFld & ",[qDte07]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte07", oRdr("qDte07"))
+        qRetSqlFld = qRetSqlFld & ",[qDte08]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte08", oRdr("qDte08"))
+        qRetSqlFld = qRetSqlFld & ",[qDte09]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte09", oRdr("qDte09"))
+        qRetSqlFld = qRetSqlFld & ",[qDte10]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte10", oRdr("qDte10"))
+        qRetSqlFld = qRetSqlFld & ",[qDte11]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte11", oRdr("qDte11"))
+        qRetSqlFld = qRetSqlFld & ",[qDte12]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDte12", oRdr("qDte12"))
+        qRetSqlFld = qRetSqlFld & ",[qClpDte]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpDte", oRdr("qClpDte"))
+        qRetSqlFld = qRetSqlFld & ",[qDteX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qDteX", oRdr("qDteX"))
 
-        qRetSqlFld = qRetSqlFld & ",[dNum01]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum01").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum02]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum02").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum03]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum03").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum04]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum04").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum05]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum05").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum06]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum06").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum07]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum07").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum08]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum08").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum09]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum09").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum10]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum10").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum11]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum11").ToString
-        qRetSqlFld = qRetSqlFld & ",[dNum12]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dNum12").ToString
-        qRetSqlFld = qRetSqlFld & ",[qClpNum]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpNum").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qNumX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qNumX").ToString & "'"
+        qRetSqlFld = qRetSqlFld & ",[dNum01]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum01", oRdr("dNum01"))
+        qRetSqlFld = qRetSqlFld & ",[dNum02]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum02", oRdr("dNum02"))
+        qRetSqlFld = qRetSqlFld & ",[dNum03]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum03", oRdr("dNum03"))
+        qRetSqlFld = qRetSqlFld & ",[dNum04]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum04", oRdr("dNum04"))
+        qRetSqlFld = qRetSqlFld & ",[dNum05]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum05", oRdr("dNum05"))
+        qRetSqlFld = qRetSqlFld & ",[dNum06]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum06", oRdr("dNum06"))
+        qRetSqlFld = qRetSqlFld & ",[dNum07]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum07", oRdr("dNum07"))
+        qRetSqlFld = qRetSqlFld & ",[dNum08]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum08", oRdr("dNum08"))
+        qRetSqlFld = qRetSqlFld & ",[dNum09]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum09", oRdr("dNum09"))
+        qRetSqlFld = qRetSqlFld & ",[dNum10]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum10", oRdr("dNum10"))
+        qRetSqlFld = qRetSqlFld & ",[dNum11]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum11", oRdr("dNum11"))
+        qRetSqlFld = qRetSqlFld & ",[dNum12]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dNum12", oRdr("dNum12"))
+        qRetSqlFld = qRetSqlFld & ",[qClpNum]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpNum", oRdr("qClpNum"))
+        qRetSqlFld = qRetSqlFld & ",[qNumX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qNumX", oRdr("qNumX"))
 
-        qRetSqlFld = qRetSqlFld & ",[bChk01]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk01").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk02]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk02").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk03]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk03").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk04]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk04").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk05]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk05").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk06]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk06").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk07]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk07").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk08]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk08").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk09]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk09").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk10]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk10").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk11]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk11").ToString
-        qRetSqlFld = qRetSqlFld & ",[bChk12]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bChk12").ToString
-        qRetSqlFld = qRetSqlFld & ",[qClpChk]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpChk").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qChkX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qChkX").ToString & "'"
+        qRetSqlFld = qRetSqlFld & ",[bChk01]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk01", oRdr("bChk01"))
+        qRetSqlFld = qRetSqlFld & ",[bChk02]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk02", oRdr("bChk02"))
+        qRetSqlFld = qRetSqlFld & ",[bChk03]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk03", oRdr("bChk03"))
+        qRetSqlFld = qRetSqlFld & ",[bChk04]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk04", oRdr("bChk04"))
+        qRetSqlFld = qRetSqlFld & ",[bChk05]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk05", oRdr("bChk05"))
+        qRetSqlFld = qRetSqlFld & ",[bChk06]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk06", oRdr("bChk06"))
+        qRetSqlFld = qRetSqlFld & ",[bChk07]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk07", oRdr("bChk07"))
+        qRetSqlFld = qRetSqlFld & ",[bChk08]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk08", oRdr("bChk08"))
+        qRetSqlFld = qRetSqlFld & ",[bChk09]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk09", oRdr("bChk09"))
+        qRetSqlFld = qRetSqlFld & ",[bChk10]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk10", oRdr("bChk10"))
+        qRetSqlFld = qRetSqlFld & ",[bChk11]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk11", oRdr("bChk11"))
+        qRetSqlFld = qRetSqlFld & ",[bChk12]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bChk12", oRdr("bChk12"))
+        qRetSqlFld = qRetSqlFld & ",[qClpChk]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpChk", oRdr("qClpChk"))
+        qRetSqlFld = qRetSqlFld & ",[qChkX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qChkX", oRdr("qChkX"))
 
-        qRetSqlFld = qRetSqlFld & ",[qClpObo1]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpObo1").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpObo2]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpObo2").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qOboX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qOboX").ToString & "'"
+        qRetSqlFld = qRetSqlFld & ",[qClpObo1]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpObo1", oRdr("qClpObo1"))
+        qRetSqlFld = qRetSqlFld & ",[qClpObo2]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpObo2", oRdr("qClpObo2"))
+        qRetSqlFld = qRetSqlFld & ",[qOboX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qOboX", oRdr("qOboX"))
 
-        qRetSqlFld = qRetSqlFld & ",[nXpdRowS]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nXpdRowS").ToString
-        qRetSqlFld = qRetSqlFld & ",[qClpXpdStr]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpXpdStr").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpXpdDte]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpXpdDte").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpXpdNum]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpXpdNum").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpXpdChk]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpXpdChk").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qXpdX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qXpdX").ToString & "'"
+        qRetSqlFld = qRetSqlFld & ",[nXpdRowS]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nXpdRowS", oRdr("nXpdRowS"))
+        qRetSqlFld = qRetSqlFld & ",[qClpXpdStr]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpXpdStr", oRdr("qClpXpdStr"))
+        qRetSqlFld = qRetSqlFld & ",[qClpXpdDte]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpXpdDte", oRdr("qClpXpdDte"))
+        qRetSqlFld = qRetSqlFld & ",[qClpXpdNum]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpXpdNum", oRdr("qClpXpdNum"))
+        qRetSqlFld = qRetSqlFld & ",[qClpXpdChk]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpXpdChk", oRdr("qClpXpdChk"))
+        qRetSqlFld = qRetSqlFld & ",[qXpdX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qXpdX", oRdr("qXpdX"))
 
-        qRetSqlFld = qRetSqlFld & ",[qAabX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qAabX").ToString & "'"
+        qRetSqlFld = qRetSqlFld & ",[qAabX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qAabX", oRdr("qAabX"))
 
-        qRetSqlFld = qRetSqlFld & ",[nAahRowS]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nAahRowS").ToString
-        qRetSqlFld = qRetSqlFld & ",[nAahChkS]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nAahChkS").ToString
-        qRetSqlFld = qRetSqlFld & ",[nAahDteLast]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nAahDteLast").ToString
-        qRetSqlFld = qRetSqlFld & ",[qAahDteLast]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qAahDteLast").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[dAahSum]" : qRetSqlVal = qRetSqlVal & "," & oRdr("dAahSum").ToString
+        qRetSqlFld = qRetSqlFld & ",[nAahRowS]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nAahRowS", oRdr("nAahRowS"))
+        qRetSqlFld = qRetSqlFld & ",[nAahChkS]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nAahChkS", oRdr("nAahChkS"))
+        qRetSqlFld = qRetSqlFld & ",[nAahDteLast]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nAahDteLast", oRdr("nAahDteLast"))
+        qRetSqlFld = qRetSqlFld & ",[qAahDteLast]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qAahDteLast", oRdr("qAahDteLast"))
+        qRetSqlFld = qRetSqlFld & ",[dAahSum]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@dAahSum", oRdr("dAahSum"))
 
-        qRetSqlFld = qRetSqlFld & ",[qClpAahChk]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpAahChk").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpAahDte]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpAahDte").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpAahStr1]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpAahStr1").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpAahStr2]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpAahStr2").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpAahStr3]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpAahStr3").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpAahStr4]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpAahStr4").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpAahNum]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpAahNum").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpAahSum]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpAahSum").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qClpAahX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qClpAahX").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qAahX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qAahX").ToString & "'"
+        qRetSqlFld = qRetSqlFld & ",[qClpAahChk]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpAahChk", oRdr("qClpAahChk"))
+        qRetSqlFld = qRetSqlFld & ",[qClpAahDte]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpAahDte", oRdr("qClpAahDte"))
+        qRetSqlFld = qRetSqlFld & ",[qClpAahStr1]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpAahStr1", oRdr("qClpAahStr1"))
+        qRetSqlFld = qRetSqlFld & ",[qClpAahStr2]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpAahStr2", oRdr("qClpAahStr2"))
+        qRetSqlFld = qRetSqlFld & ",[qClpAahStr3]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpAahStr3", oRdr("qClpAahStr3"))
+        qRetSqlFld = qRetSqlFld & ",[qClpAahStr4]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpAahStr4", oRdr("qClpAahStr4"))
+        qRetSqlFld = qRetSqlFld & ",[qClpAahNum]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpAahNum", oRdr("qClpAahNum"))
+        qRetSqlFld = qRetSqlFld & ",[qClpAahSum]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpAahSum", oRdr("qClpAahSum"))
+        qRetSqlFld = qRetSqlFld & ",[qClpAahX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qClpAahX", oRdr("qClpAahX"))
+        qRetSqlFld = qRetSqlFld & ",[qAahX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qAahX", oRdr("qAahX"))
 
-        qRetSqlFld = qRetSqlFld & ",[bExtX]" : qRetSqlVal = qRetSqlVal & "," & oRdr("bExtX").ToString
-        qRetSqlFld = qRetSqlFld & ",[nExtX]" : qRetSqlVal = qRetSqlVal & "," & oRdr("nExtX").ToString
-        qRetSqlFld = qRetSqlFld & ",[jExtX]" : qRetSqlVal = qRetSqlVal & "," & oRdr("jExtX").ToString
-        qRetSqlFld = qRetSqlFld & ",[qExt]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qExt").ToString & "'"
-        qRetSqlFld = qRetSqlFld & ",[qExtX]" : qRetSqlVal = qRetSqlVal & ",'" & oRdr("qExtX").ToString & "'"
+        qRetSqlFld = qRetSqlFld & ",[bExtX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@bExtX", oRdr("bExtX"))
+        qRetSqlFld = qRetSqlFld & ",[nExtX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@nExtX", oRdr("nExtX"))
+        qRetSqlFld = qRetSqlFld & ",[jExtX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@jExtX", oRdr("jExtX"))
+        qRetSqlFld = qRetSqlFld & ",[qExt]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qExt", oRdr("qExt"))
+        qRetSqlFld = qRetSqlFld & ",[qExtX]" : qRetSqlVal = qRetSqlVal & ",?" : oPrm.AddWithValue("@qExtX", oRdr("qExtX"))
 
         qRetSqlFld = qRetSqlFld & ",[nUpdDte]" : qRetSqlVal = qRetSqlVal & "," & FormUtil.n_Dte(qUpd)
         qRetSqlFld = qRetSqlFld & ",[nUpdTme]" : qRetSqlVal = qRetSqlVal & "," & FormUtil.n_Tme("now").ToString
@@ -161,9 +161,9 @@ Partial Friend Module AaxRecordLoader
         Dim qPfx As String = "bas", nGrp_Fil As Integer = nGrp
         qFilNme = qBasDir & ActionHelpers.GetFileName(qPfx, nGrp_Fil, 0)
         '================================================================================================================
+        Dim oDbCon As New OleDbConnection
         Try
             qRowSCnt = "SELECT COUNT([qIdz]) FROM TblAax"
-            Dim oDbCon As New OleDbConnection
             Dim oDbCmd As New OleDbCommand
             If AccessDatabase.bMdb_Open(oDbCon, qFilNme, "<database-password>", nRetErr, qRetErr) Then
                 With oDbCmd
@@ -189,6 +189,7 @@ Partial Friend Module AaxRecordLoader
         '================================================================================================================
 zExit:
         '================================================================================================================
+        oDbCon.Close()
         Return bOk
         '================================================================================================================
     End Function
@@ -204,10 +205,10 @@ zExit:
         Dim qFilNme As String = ""
         Dim qRowSCnt As String = ""
         '================================================================================================================
+        Dim oDbCon As New OleDbConnection
         Try
             '
             qRowSCnt = "SELECT COUNT([qIdz]) FROM TblAax"
-            Dim oDbCon As New OleDbConnection
             Dim oDbCmd As New OleDbCommand
             For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
                 '============================================================================================================
@@ -244,6 +245,7 @@ zExit:
         '================================================================================================================
 zExit:
         '================================================================================================================
+        oDbCon.Close()
         Return bOk
         '================================================================================================================
     End Function

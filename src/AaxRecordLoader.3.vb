@@ -32,8 +32,8 @@ Partial Module AaxRecordLoader
         Dim s As Integer
 
         cTrn = Nothing
+        Dim cDbe As New System.Data.OleDb.OleDbConnection
         Try
-            Dim cDbe As New System.Data.OleDb.OleDbConnection
             Dim cCmd As New System.Data.OleDb.OleDbCommand
 
             If Not bMdb_Open(cDbe, qFrzNamx, _
@@ -261,6 +261,8 @@ Partial Module AaxRecordLoader
         ImportRows = True
 
 ExitPos:
+        ' Closing the connection also rolls back a transaction that a failed insert left open.
+        cDbe.Close()
 
     End Function
 

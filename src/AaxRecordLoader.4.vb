@@ -65,10 +65,10 @@ RtnOnly:
 
         ' Starts as False so that every jump to RtnOnly reports failure.
         TryReadIdList = False      'returnコードの初期化
+        Dim o_Cnn As Data.OleDb.OleDbConnection = New Data.OleDb.OleDbConnection()
 
         Try
 
-            Dim o_Cnn As Data.OleDb.OleDbConnection = New Data.OleDb.OleDbConnection()
             Dim o_Cmd As Data.OleDb.OleDbCommand = New Data.OleDb.OleDbCommand()
             Dim o_Rdr As OleDb.OleDbDataReader = Nothing
 
@@ -88,9 +88,9 @@ RtnOnly:
                 Do While o_Rdr.Read()
 
                     nRetIdzS = nRetIdzS + 1     '当該関数内でカウントアップしているのは事前に行数を調べることが出来ないため
-                    ' Rows beyond nAasRowS are not stored; the extra slot from the ReDim keeps the
-                    ' index in range.
+                    ' Rows beyond nAasRowS are neither stored nor counted.
                     If nRetIdzS > ActionHelpers.o1Max.nAasRowS Then
+                        nRetIdzS = ActionHelpers.o1Max.nAasRowS
                         Exit Do
                     End If
                     ' A null ID cannot be cast to String, so it throws and the read fails.
@@ -122,6 +122,7 @@ RtnOnly:
         TryReadIdList = True
 
 RtnOnly:
+        o_Cnn.Close()
     End Function
     ''' <summary>
     ''' qRetClpA needs slots 1 to 4. Each slot holds one field group joined by line breaks with none

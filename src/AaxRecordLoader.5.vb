@@ -371,10 +371,10 @@ Partial Friend Module AaxRecordLoader
         Dim qFld1 As String = "" : Dim qFld2 As String = ""
         Dim qSQLS As String = ""
         Dim qClpA(5) As String
-        Dim qPrmL As New List(Of String)
+        Dim qPrmL As New List(Of Object)
         Dim oTrn As OleDb.OleDbTransaction = Nothing
+        Dim oCnn As New OleDb.OleDbConnection : Dim oCmd As New OleDb.OleDbCommand : Dim oRdr As OleDb.OleDbDataReader = Nothing
         Try
-            Dim oCnn As New OleDb.OleDbConnection : Dim oCmd As New OleDb.OleDbCommand : Dim oRdr As OleDb.OleDbDataReader = Nothing
             ' If the open fails, oTrn is still Nothing. The rollback block at the end then throws
             ' and that error is ignored.
             If AccessDatabase.bMdb_Open(oCnn, qPthFil, "DATABASE_PASSWORD", nRetErr, qRetErr) = False Then
@@ -426,15 +426,14 @@ Partial Friend Module AaxRecordLoader
                                 ' one entry for each "?" in the order they appear in qSQLS.
                                 Select Case nRow1
                                     Case 37 To 48
-                                        ' A date slot writes both of its columns. The nDte value
-                                        ' goes into the SQL text and the qDte value is added as a
+                                        ' A date slot writes both of its columns, each as a
                                         ' parameter.
-                                        qSQLS = qSQLS & qFld1 & "=" & qDat1 & "," & qFld2 & "=?"
-                                        qPrmL.Add(qDat2)
+                                        qSQLS = qSQLS & qFld1 & "=?," & qFld2 & "=?"
+                                        qPrmL.Add(CInt(qDat1)) : qPrmL.Add(qDat2)
                                     Case 49 To 60
-                                        qSQLS = qSQLS & qFld1 & "=" & qDat1
+                                        qSQLS = qSQLS & qFld1 & "=?" : qPrmL.Add(CDbl(qDat1))
                                     Case 61 To 72
-                                        qSQLS = qSQLS & qFld1 & "=" & qDat1
+                                        qSQLS = qSQLS & qFld1 & "=?" : qPrmL.Add(CBool(qDat1))
                                     Case Else
                                         qSQLS = qSQLS & qFld1 & "=?"
                                         qPrmL.Add(qDat1)
@@ -450,7 +449,7 @@ Partial Friend Module AaxRecordLoader
                         qPrmL.Add(qIdzA(nIdz))
                         .CommandText = qSQLS
                         .Parameters.Clear()
-                        For Each qPrm As String In qPrmL
+                        For Each qPrm As Object In qPrmL
                             .Parameters.AddWithValue("?", If(qPrm, ""))
                         Next
                         .ExecuteNonQuery()
@@ -485,6 +484,8 @@ Partial Friend Module AaxRecordLoader
                         .Parameters.AddWithValue("?", If(qClpA(4), ""))
                         .Parameters.AddWithValue("?", If(qIdzA(nIdz), ""))
                         .ExecuteNonQuery()
+                    Else
+                        oRdr.Close()
                     End If
                 Next nIdz
                 ' Nothing is committed until every record has been processed, so an error on any
@@ -512,5 +513,6 @@ Partial Friend Module AaxRecordLoader
                 .Dispose()
             End With
         Catch exa As System.Exception : End Try
+        oCnn.Close()
     End Function
 End Module

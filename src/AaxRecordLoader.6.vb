@@ -124,8 +124,8 @@ Partial Friend Module AaxRecordLoader
         '[tblMas]1001-1036 MAS＿毎
         Dim jTrn As OleDb.OleDbTransaction
         jTrn = Nothing
+        Dim jCnn As New OleDb.OleDbConnection
         Try
-            Dim jCnn As New OleDb.OleDbConnection
             Dim jCmd As New OleDb.OleDbCommand
             Dim jSdr As OleDb.OleDbDataReader = Nothing
 
@@ -198,6 +198,7 @@ GotoEnd:
         Catch ex As Exception
             ' 例外
         End Try
+        jCnn.Close()
 
         ReorderMasterTable = bRet
     End Function
@@ -285,8 +286,8 @@ GotoEnd:
 
         'BEGIN TRANSACTION
         jTrn = Nothing
+        Dim jCnn As New OleDb.OleDbConnection
         Try
-            Dim jCnn As New OleDb.OleDbConnection
             Dim jCmd As New OleDb.OleDbCommand
             ' 開く
             Dim bOk As Boolean = AccessDatabase.bMdb_Open(jCnn, qBasFilNme, qCod, nRetErr, qRetErr)
@@ -310,7 +311,7 @@ GotoEnd:
 
                         qValS = CStr(.GetValue(nRow - 1, nHedTel + 1 - 1))
                         qVal = ""
-                        For nCol = 1 To qValS.Length
+                        For nCol = 1 To Len(qValS)
                             qStr = FormUtil.q_StrMid(qValS, nCol, 1, 0)
                             Select Case qStr
                                 Case "1", "１"
@@ -386,6 +387,7 @@ GotoEnd:
         Catch ex As Exception
             ' 例外
         End Try
+        jCnn.Close()
 
         NormalizeDigitColumn = bRet
     End Function
@@ -502,8 +504,8 @@ GotoEnd:
         'BEGIN TRANSACTION
         Dim jTrn As OleDb.OleDbTransaction
         jTrn = Nothing
+        Dim jCnn As New OleDb.OleDbConnection
         Try
-            Dim jCnn As New OleDb.OleDbConnection
             Dim jCmd As New OleDb.OleDbCommand
             Dim jSdr As OleDb.OleDbDataReader = Nothing
             ' 開く
@@ -529,16 +531,16 @@ GotoEnd:
                     bUpd = False
                     If jSdr.Read Then
                         bUpd = True
-                        BuildCopyFieldList(jSdr, qIdz, qUpd, qKmkIns, qValIns)
+                        BuildCopyFieldList(jSdr, qIdz, qUpd, qKmkIns, qValIns, .Parameters)
                     End If
                     jSdr.Close()
                     If bUpd Then
                         '挿入クエリー発行
-                        .Parameters.Clear()
                         .CommandText = "INSERT INTO TblAax(" & qKmkIns & ") VALUES (" & qValIns & ");"
                         .ExecuteNonQuery()
                         If bMve Then
                             .CommandText = "DELETE FROM TblAax WHERE [qIdz]=?;"
+                            .Parameters.Clear()
                             .Parameters.AddWithValue("@qIdz", If(qIdzA(nRow), ""))
                             .ExecuteNonQuery()
                         End If
@@ -577,6 +579,7 @@ GotoEnd:
         Catch ex As Exception
             ' 例外
         End Try
+        jCnn.Close()
 
         CopyOrMoveDbRows = bRet
     End Function

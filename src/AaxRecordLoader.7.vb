@@ -243,8 +243,8 @@ PrcErr:
         qSqlStr = "SELECT * FROM TblAax" _
                 & " WHERE [qIdz]=?;"
 
+        Dim cn As New OleDb.OleDbConnection
         Try
-            Dim cn As New OleDb.OleDbConnection
             Dim cm As New OleDb.OleDbCommand
             Dim dr As OleDb.OleDbDataReader = Nothing
             If AccessDatabase.bMdb_Open(cn, qBasStr, "YOUR_DB_PASSWORD", nRetErr, qRetErr) = False Then GoTo PrcErr
@@ -389,6 +389,7 @@ PrcErr:
         LoadAaxRecord = True
         '  ***エラー処理-1*** ******************************************
 PrcErr:
+        cn.Close()
     End Function
     '--------------------------------------------------------------------------------------------------
     '   機能：　ファイルコピー・移動処理
@@ -410,15 +411,16 @@ PrcErr:
         Dim qFldStr As String = ""
         Dim qValStr As String = ""
         Dim tr As OleDb.OleDbTransaction
+        Dim trNow As OleDb.OleDbTransaction = Nothing
 
         qBasNow = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", nGrpNow, 0)
         qBasPrc = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", nGrpPrc, 0)
         tr = Nothing
+        Dim cnNow As New OleDb.OleDbConnection
+        Dim cnPrc As New OleDb.OleDbConnection
+        Dim cmNow As New OleDb.OleDbCommand
+        Dim cmPrc As New OleDb.OleDbCommand
         Try
-            Dim cnNow As New OleDb.OleDbConnection
-            Dim cnPrc As New OleDb.OleDbConnection
-            Dim cmNow As New OleDb.OleDbCommand
-            Dim cmPrc As New OleDb.OleDbCommand
             Dim dr As OleDb.OleDbDataReader = Nothing
             If AccessDatabase.bMdb_Open(cnNow, qBasNow, "YOUR_DB_PASSWORD", nRetErr, qRetErr) = False Then GoTo PrcErr
             If AccessDatabase.bMdb_Open(cnPrc, qBasPrc, "YOUR_DB_PASSWORD", nRetErr, qRetErr) = False Then GoTo PrcErr
@@ -428,9 +430,10 @@ PrcErr:
             cmPrc.Connection = cnPrc
             cmNow.CommandType = CommandType.Text
             cmPrc.CommandType = CommandType.Text
-            ' The transaction is opened on cnPrc only. The commands on cmNow run outside it.
+            ' Each connection has its own transaction, so a move's deletes are undone with its inserts.
             tr = cnPrc.BeginTransaction()
             cmPrc.Transaction = tr
+            trNow = cnNow.BeginTransaction() : cmNow.Transaction = trNow
             ' qIdzA and nRowA are read from index 1 to nIdzS, and index 0 is not used.
             For nCot = 1 To nIdzS
                 ' New IDs continue from the target's highest qIdz. With a highest value of 120 and
@@ -447,7 +450,7 @@ PrcErr:
                     bFnd = True
                     ' The field and value lists are built while dr is still open, because they are
                     ' read from the current row.
-                    BuildCopyFieldList(dr, qIdzNew, FormUtil.q_Dte(-1, False, 11), qFldStr, qValStr)
+                    BuildCopyFieldList(dr, qIdzNew, FormUtil.q_Dte(-1, False, 11), qFldStr, qValStr, cmPrc.Parameters)
                 End If
                 dr.Close()
                 If bFnd Then
@@ -468,6 +471,7 @@ PrcErr:
                 End If
             Next nCot
             tr.Commit()
+            trNow.Commit()
             cmPrc.Dispose()
             cmNow.Dispose()
             If AccessDatabase.bMdb_Close(cnPrc, nRetErr, qRetErr) = False Then GoTo PrcErr
@@ -505,6 +509,14 @@ PrcErr:
             End With
         Catch ex As Exception
         End Try
+        Try
+            With trNow
+                If TransferRecords = False Then .Rollback()
+                .Dispose()
+            End With
+        Catch ex As Exception
+        End Try
+        cnPrc.Close() : cnNow.Close()
     End Function
     Private Function DeleteRecords(ByVal nGrpNow As Integer, ByVal nIdzS As Integer, ByVal qIdzA() As String, ByVal nRowA() As Integer, ByRef nRetErr As Integer, ByRef qRetErr As String) As Boolean
         DeleteRecords = False
@@ -569,6 +581,7 @@ PrcErr:
             End With
         Catch ex As Exception
         End Try
+        cn.Close()
     End Function
     ''' <summary>
     ''' Reads the highest stored qIdz of group nGrpNow's database into jRetIdz, the same value
@@ -581,8 +594,8 @@ PrcErr:
         Dim qBasStr As String = ""
 
         qBasStr = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", nGrpNow, 0)
+        Dim cn As New OleDb.OleDbConnection
         Try
-            Dim cn As New OleDb.OleDbConnection
             If AccessDatabase.bMdb_Open(cn, qBasStr, "YOUR_DB_PASSWORD", nRetErr, qRetErr) = False Then GoTo PrcErr
             If AccessDatabase.bMdb_Idz(cn, "TblAax", "[qIdz]", qIdzMax, nRetErr, qRetErr) = False Then GoTo PrcErr
             jRetIdz = FormUtil.j_Cchg(qIdzMax)
@@ -598,6 +611,7 @@ PrcErr:
         ReadBaseIndex = True
         '  ***エラー処理-1*** ******************************************
 PrcErr:
+        cn.Close()
     End Function
 #End Region
 

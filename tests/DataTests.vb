@@ -200,13 +200,19 @@ Public Class DataTests
     Public Sub RecordsCopyMoveAndDeleteWithinAndAcrossGroups()
         AddCustomer(1, "1000000000000001", "青木") : AddCustomer(1, "1000000000000002", "馬場")
         AddCustomer(2, "1000000000000009", "千葉")
+        Sql("UPDATE TblAax SET [qStr08]=[qStr08] || '''s'")
         OpenWindow()
+        Answer(2)
         Assert.That(AaxRecordLoader.ProcessFile("cpy", 1, 1, 1, {"", "1000000000000001"}, {0, 1}), [Is].True)
         Assert.That(Aas.ActiveSheet.RowCount, [Is].EqualTo(3))
-        Assert.That(Sql("kob7x001.mdb", "SELECT COUNT(*) FROM TblAax WHERE [qStr08]='青木'"), [Is].EqualTo(2))
+        Assert.That(Sql("kob7x001.mdb", "SELECT COUNT(*) FROM TblAax WHERE [qStr08]='青木''s'"), [Is].EqualTo(2))
         Assert.That(AaxRecordLoader.ProcessFile("mve", 1, 2, 1, {"", "1000000000000002"}, {0, 2}), [Is].True)
-        Assert.That(Sql("kob7x002.mdb", "SELECT group_concat([qIdz] || [qStr08]) FROM TblAax"), [Is].EqualTo("1000000000000009千葉,1000000000000011馬場"))
-        Assert.That(Sql("kob7x001.mdb", "SELECT COUNT(*) FROM TblAax WHERE [qStr08]='馬場'"), [Is].EqualTo(0))
+        Assert.That(Sql("kob7x002.mdb", "SELECT group_concat([qIdz] || [qStr08]) FROM TblAax"), [Is].EqualTo("1000000000000009千葉,1000000000000011馬場's"))
+        Assert.That(Sql("kob7x001.mdb", "SELECT COUNT(*) FROM TblAax WHERE [qStr08]='馬場''s'"), [Is].EqualTo(0))
+        ' A move whose second record is gone (another PC deleted it) moves neither.
+        Assert.That(AaxRecordLoader.ProcessFile("mve", 1, 2, 2, {"", "1000000000000001", "1000000000000099"}, {0, 1, 2}), [Is].False)
+        Assert.That(Sql("kob7x001.mdb", "SELECT COUNT(*) FROM TblAax WHERE [qIdz]='1000000000000001'"), [Is].EqualTo(1))
+        Assert.That(Sql("kob7x002.mdb", "SELECT COUNT(*) FROM TblAax"), [Is].EqualTo(2))
         Assert.That(AaxRecordLoader.ProcessFile("del", 1, 1, 1, {"", "1000000000000001"}, {0, 1}), [Is].True)
         Assert.That(Sql("kob7x001.mdb", "SELECT COUNT(*) FROM TblAax"), [Is].EqualTo(1))
         Assert.That(Aas.ActiveSheet.RowCount, [Is].EqualTo(1))
@@ -253,15 +259,24 @@ Public Class DataTests
     <Test>
     Public Sub FieldsReorderInRecordsAndHeader()
         AddCustomer(1, "1000000000000001", "青木", "03-1111")
+        Sql("UPDATE TblAax SET [dNum01]=1.5")
         OpenWindow()
+        Answer(1)
         For Each f In {"kob7x000.mdb", "kob7xtpl.mdb", "kob7x001.mdb", "kob7x002.mdb", "kob7x003.mdb"}
             File.Copy(qFol & f, qFol & "tmp/" & f)
         Next
         Dim nDatA(72) As Integer
         For n = 1 To 72 : nDatA(n) = If(n <= 36, n, If(n <= 48, n - 36, If(n <= 60, n - 48, n - 60))) : Next
-        nDatA(8) = 12 : nDatA(12) = 8
-        Assert.That(AaxRecordLoader.ProcessData("mvh", 0, nDatA, 0, ""), [Is].True)
-        Assert.That(Sql("tmp/kob7x001.mdb", "SELECT [qStr08] || '/' || [qStr12] FROM TblAax"), [Is].EqualTo("03-1111/青木"))
+        nDatA(8) = 12 : nDatA(12) = 8 : nDatA(49) = 2 : nDatA(50) = 1
+        ' Under a culture whose decimal mark is a comma.
+        Dim oCul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.That(AaxRecordLoader.ProcessData("mvh", 0, nDatA, 0, ""), [Is].True)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = oCul
+        End Try
+        Assert.That(Sql("tmp/kob7x001.mdb", "SELECT [qStr08] || '/' || [qStr12] || '/' || [dNum02] FROM TblAax"), [Is].EqualTo("03-1111/青木/1.5"))
         Assert.That(AaxRecordLoader.ProcessData("mvi", 0, nDatA, 0, ""), [Is].True)
         Assert.That(CStr(Sql("tmp/kob7x000.mdb", "SELECT [qClpStrNme] FROM TblHed")).Split({vbCrLf}, StringSplitOptions.None)(7), [Is].EqualTo("電話番号"))
     End Sub
