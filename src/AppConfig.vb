@@ -478,8 +478,8 @@ Module AppConfig
                 End If
 
                 ' nKndEdi 2 starts with aZza_SkyFst, and every other value, including 0, takes
-                ' aZza_EvrFst. At exit only kinds 1 and 2 run an end step, so kind 0 has a start
-                ' step with no end step.
+                ' aZza_EvrFst. At exit kinds 0 and 1 end with aZza_EvrEnd and kind 2 with
+                ' aZza_SkyEnd.
                 If (Not (o0App.bOfflin)) Then
 
                     '   Ftp
@@ -530,7 +530,7 @@ Module AppConfig
                             ' The upload and the registry and file saves below still run.
                             With o0App
                                 Select Case .nKndEdi
-                                    Case 1
+                                    Case 0, 1
                                         aZza_EvrEnd()
                                     Case 2
                                         aZza_SkyEnd()
@@ -1924,7 +1924,7 @@ Exit_Jump:
         With LocalData
             If (.CheckSkyTemplate) Then
                 qFil = GetFileName("bas", -1, 0)
-                Do While (Not (bSky_UseDwl(qFil, o0App.nGrpNow, nErr, qErr)))
+                Do While (Not (bSky_UseDwl(qFil, -1, nErr, qErr)))
                     If (MessageForm.b_ErrRetry(nErr, "クラウドエラー", qErr)) Then
                         Continue Do
                     Else

@@ -339,13 +339,13 @@ Module DatabaseConverter
         qNewFil = _
             AppState.o0App.qFolTmp & ActionHelpers.GetFileName("bas", nGrp, 0)
 
+        Dim oOldCon As New System.Data.OleDb.OleDbConnection
+        Dim oNewCon As New System.Data.OleDb.OleDbConnection
         Try
             ' SQL文の編集
             qSqlOld = "SELECT * FROM " & qTblAax & _
                       " " & "ORDER BY [qIdz];"
 
-            Dim oOldCon As New System.Data.OleDb.OleDbConnection
-            Dim oNewCon As New System.Data.OleDb.OleDbConnection
             Dim oOldCmd As New System.Data.OleDb.OleDbCommand
             Dim oNewCmd As New System.Data.OleDb.OleDbCommand
             Dim oRdr As System.Data.OleDb.OleDbDataReader = Nothing
@@ -490,6 +490,7 @@ Module DatabaseConverter
         '   異常終了
         '   *******
 ErrorHandler:
+        oOldCon.Close() : oNewCon.Close()
         Return bResult
 
     End Function
@@ -1379,13 +1380,13 @@ ErrorHandler:
         qNewFil = _
             AppState.o0App.qFolTmp & ActionHelpers.GetFileName("bas", nGrp, 0)
 
+        Dim oOldCon As New System.Data.OleDb.OleDbConnection
+        Dim oNewCon As New System.Data.OleDb.OleDbConnection
         Try
             ' SQL文の編集
             qSqlOld = "SELECT * FROM " & qTblAax & _
                       " " & "ORDER BY [qIdz];"
 
-            Dim oOldCon As New System.Data.OleDb.OleDbConnection
-            Dim oNewCon As New System.Data.OleDb.OleDbConnection
             Dim oOldCmd As New System.Data.OleDb.OleDbCommand
             Dim oNewCmd As New System.Data.OleDb.OleDbCommand
             Dim oRdr As System.Data.OleDb.OleDbDataReader = Nothing
@@ -1505,6 +1506,7 @@ ErrorHandler:
         '   異常終了
         '   *******
 ErrorHandler:
+        oOldCon.Close() : oNewCon.Close()
         Return bResult
 
     End Function
@@ -2050,6 +2052,7 @@ ErrorHandler:
         '   異常終了
         '   *******
 ErrorHandler:
+        oCon.Close()
         Return bResult
 
     End Function
@@ -2068,13 +2071,15 @@ ErrorHandler:
         ' 戻り値
         Dim qResult As String = ""
 
+        Dim oSteRea As StreamReader = Nothing
+
         '   処理開始
         '   *******
         Try
             ' Returns the decoded file content. On an exception it returns an empty string, with
             ' the Err number and description in nRetErr and qRetErr. StreamReader(path) reads the
             ' file as UTF-8 unless a byte order mark names another encoding.
-            Dim oSteRea As New StreamReader(qFilMas)
+            oSteRea = New StreamReader(qFilMas)
             ' ファイル内容の取り出し
             qResult = AppState.q_PwdDec(1, _
                                         oSteRea.ReadToEnd(), _
@@ -2099,6 +2104,7 @@ ErrorHandler:
                 nRetErr = .Number
                 qRetErr = .Description
             End With
+            If oSteRea IsNot Nothing Then oSteRea.Close()
         End Try
 
         Return qResult

@@ -218,28 +218,31 @@ RtyZip:
                 '-----------------------------------------------
                 'バックアップ容量チェック→バックアップ実行
                 '-----------------------------------------------
-                With New System.IO.DriveInfo(qRefPth)
+                ' A network share (\\server\share\) is no drive that DriveInfo takes; its space is not checked.
+                If Not qRefPth.StartsWith("\\") Then
+                    With New System.IO.DriveInfo(qRefPth)
 
-                    If .IsReady Then
+                        If .IsReady Then
 
-                        lBakByt = .TotalFreeSpace       'バックアップ空き容量
+                            lBakByt = .TotalFreeSpace       'バックアップ空き容量
 
-                        If lBakByt < lTtlByt Then
+                            If lBakByt < lTtlByt Then
 
-                            q0Msg = "バックアップ先の空き容量が、不足しています。" & vbCrLf & vbCrLf &
-                                    "●ソフトデータ容量： " & Format(lTtlByt, "#,###,###,###,###,##0") & "バイト" & vbCrLf &
-                                    "◯バックアップ先空き容量： " & Format(lBakByt, "#,###,###,###,###,##0") & "バイト" & vbCrLf & vbCrLf &
-                                    "別の空き容量の多い USBメモリー等を用意し、処理をやり直してください。"
-                            q0Ttl = "■ バックアップ ■"
-                            n0Dmy = MessageForm.n_MsgBox(3, q0Msg, q0Ttl, 30, True)
+                                q0Msg = "バックアップ先の空き容量が、不足しています。" & vbCrLf & vbCrLf &
+                                        "●ソフトデータ容量： " & Format(lTtlByt, "#,###,###,###,###,##0") & "バイト" & vbCrLf &
+                                        "◯バックアップ先空き容量： " & Format(lBakByt, "#,###,###,###,###,##0") & "バイト" & vbCrLf & vbCrLf &
+                                        "別の空き容量の多い USBメモリー等を用意し、処理をやり直してください。"
+                                q0Ttl = "■ バックアップ ■"
+                                n0Dmy = MessageForm.n_MsgBox(3, q0Msg, q0Ttl, 30, True)
 
-                            GoTo ExitSub
+                                GoTo ExitSub
+
+                            End If
 
                         End If
 
-                    End If
-
-                End With
+                    End With
+                End If
 
 
                 qToFolNme = qRefPth & n_Dte("now").ToString & q_StrRit((n_Tme("now") + 1000000).ToString, 6, 0) & "\"
@@ -929,16 +932,15 @@ RtyZip:
             RunConversion(Me, StaStr1, StatusLabel, nVerSet, qRefPth, True)
 
 
-            'Tempファイル削除
-            a_DelTmp("C:\ProgramWxTmp\")
-            StatusLabel.Text = z2FrmMsg
-            Cursor = Cursors.Default            'カーソルを戻す
-
             bFst_CnvEvr = True        'コンバージョン実施
 
         End If
 
 ExitSub:
+        'Tempファイル削除
+        a_DelTmp("C:\ProgramWxTmp\")
+        StatusLabel.Text = z2FrmMsg
+        Cursor = Cursors.Default            'カーソルを戻す
     End Function
 
     '***************************************************************

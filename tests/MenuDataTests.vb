@@ -108,6 +108,11 @@ Public Class MenuDataTests
         Click("BtnRes1")
         Assert.That(qMsgL.Last(), Does.StartWith("リストアを完了いたしました。"))
         Assert.That(Customers(qDat & "kob7x001.mdb"), [Is].EqualTo(0))
+
+        ' A network share (\\host\share) as the target, which DriveInfo does not take.
+        Answer("1", "\" & qBak.Replace("/", "\"), "1")
+        Click("BtnBak1")
+        Assert.That(qMsgL.Last(), Does.StartWith("バックアップを完了いたしました。"))
     End Sub
 
     <Test>
