@@ -23,8 +23,8 @@ Partial Module AaxRecordLoader
         qFilOld = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, nTme)
         tr = Nothing
         '***************************************************************************
+        Dim cn As New OleDb.OleDbConnection
         Try
-            Dim cn As New OleDb.OleDbConnection
             Dim cm As New OleDb.OleDbCommand
             With cn
                 If Not AccessDatabase.bMdb_Open(cn, qFilOld, "<db-password>", nRetErr, qRetErr) Then Exit Try
@@ -179,6 +179,7 @@ Partial Module AaxRecordLoader
             End With
         Catch ex As Exception
         End Try
+        cn.Close()
     End Function
     ''' <summary>
     ''' Adds the value as a positional OLE DB parameter and returns its placeholder, so each
@@ -228,8 +229,8 @@ Partial Module AaxRecordLoader
         ' Excluding the current qIdz keeps the record being edited from matching itself.
         sql = "SELECT [qIdz] FROM TblAax WHERE " & sql & " AND [qIdz]<>?;"
         '---------------------------------------
+        Dim cn As New OleDb.OleDbConnection
         Try
-            Dim cn As New OleDb.OleDbConnection
             Dim cm As New OleDb.OleDbCommand
             Dim rd As OleDb.OleDbDataReader
             With cn
@@ -261,6 +262,7 @@ Partial Module AaxRecordLoader
             nRetErr = Err.Number : qRetErr = Err.Description
             Exit Try
         End Try
+        cn.Close()
     End Function
     ''' <summary>
     ''' Rewrites the TblAax row whose qIdz matches, using the SET list from qZzf_SetSqlAax, in one
@@ -280,8 +282,8 @@ Partial Module AaxRecordLoader
         qFilTbl = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, nTme)
         tr = Nothing
         '***************************************************************************
+        Dim cn As New OleDb.OleDbConnection
         Try
-            Dim cn As New OleDb.OleDbConnection
             Dim cm As New OleDb.OleDbCommand
             With cn
                 If Not AccessDatabase.bMdb_Open(cn, qFilTbl, "<db-password>", nRetErr, qRetErr) Then Exit Try
@@ -318,6 +320,7 @@ Partial Module AaxRecordLoader
             End With
         Catch ex As Exception
         End Try
+        cn.Close()
     End Function
     ''' <summary>
     ''' Saves every sheet row marked by the check read with iCodChk, each as its own UPDATE keyed by
@@ -338,8 +341,8 @@ Partial Module AaxRecordLoader
         qFilTbl = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, nTme)
         tr = Nothing
         '***************************************************************************
+        Dim cn As New OleDb.OleDbConnection
         Try
-            Dim cn As New OleDb.OleDbConnection
             Dim cm As New OleDb.OleDbCommand
             With cn
                 If Not AccessDatabase.bMdb_Open(cn, qFilTbl, "<db-password>", nRetErr, qRetErr) Then Exit Try
@@ -382,6 +385,7 @@ Partial Module AaxRecordLoader
             End With
         Catch ex As Exception
         End Try
+        cn.Close()
     End Function
     ''' <summary>
     ''' Replaces the TblHed row with the fixed key below by the row built from oHed. bCnv True

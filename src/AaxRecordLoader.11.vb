@@ -16,8 +16,8 @@ Partial Module AaxRecordLoader
                 qFilBas = GetDataFolder() & GetFileName("bas", 0, 0)
         End Select
         Dim oTrn As OleDbTransaction = Nothing
+        Dim oCnn As New OleDbConnection
         Try
-            Dim oCnn As New OleDbConnection
             Dim oCmd As New OleDbCommand
             If Not bMdb_Open(oCnn, qFilBas, "DB_PASSWORD_PLACEHOLDER", nRetErr, qRetErr) Then
                 GoTo Cleanup
@@ -63,6 +63,7 @@ Cleanup:
             End With
         Catch ex As Exception
         End Try
+        oCnn.Close()
     End Function
 #End Region
 #Region "Prs Dat Read"
@@ -79,8 +80,8 @@ Cleanup:
         End Select
         Dim oTrn As OleDbTransaction = Nothing
         Dim oCmd As OleDbCommand
+        Dim oCnn As New OleDbConnection
         Try
-            Dim oCnn As New OleDbConnection
             oCmd = New OleDbCommand
             If Not bMdb_Open(oCnn, qFilBas, "DB_PASSWORD_PLACEHOLDER", nRetErr, qRetErr) Then
                 GoTo Cleanup
@@ -124,6 +125,7 @@ Cleanup:
             End With
         Catch ex As Exception
         End Try
+        oCnn.Close()
     End Function
 #End Region
 #Region "Aaa to QP"
@@ -135,17 +137,19 @@ Cleanup:
         ' unlike the master and parameter saves.
         qFilDat = GetDataFolder() & GetFileName("bas", -1, 0)
         Dim oTrn As OleDbTransaction = Nothing
+        Dim oCnn As New OleDbConnection
         Try
-            Dim oCnn As New OleDbConnection
             Dim oCmd As New OleDbCommand
             If Not bMdb_Open(oCnn, qFilDat, "DB_PASSWORD_PLACEHOLDER", nRetErr, qRetErr) Then
                 GoTo Cleanup
             End If
             With oCmd
                 .Connection = oCnn
+                oTrn = oCnn.BeginTransaction
+                .Transaction = oTrn
 
-                ' This delete runs before the transaction begins, so it is not undone if the
-                ' insert below fails and Cleanup rolls back. Any error from it is ignored.
+                ' This delete runs in the transaction, so Cleanup's rollback restores the old
+                ' template if the insert below fails. Any error from it is ignored.
                 Try
                     .CommandText = "DELETE FROM TblAax WHERE [qIdz]='1000000000000000';"
                     .ExecuteNonQuery()
@@ -156,8 +160,6 @@ Cleanup:
                 qVal = qZzf_SetSqlTpl("1000000000000000")
                 .CommandText = "INSERT INTO TblAax " & qVal & ";"
                 .CommandType = CommandType.Text
-                oTrn = oCnn.BeginTransaction
-                .Transaction = oTrn
                 .ExecuteNonQuery()
 
                 oTrn.Commit()
@@ -181,6 +183,7 @@ Cleanup:
             End With
         Catch ex As Exception
         End Try
+        oCnn.Close()
     End Function
 #End Region
 End Module

@@ -123,51 +123,51 @@ Partial Module AaxRecordLoader
             qSql = qSql & ",[qClpDte]='" & q_RplApoDQ(qClp) & "'"
 
             '数値
-            qSql = qSql & ",[dNum01]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum01)
-            qSql = qSql & ",[dNum02]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum02)
-            qSql = qSql & ",[dNum03]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum03)
-            qSql = qSql & ",[dNum04]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum04)
-            qSql = qSql & ",[dNum05]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum05)
-            qSql = qSql & ",[dNum06]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum06)
-            qSql = qSql & ",[dNum07]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum07)
-            qSql = qSql & ",[dNum08]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum08)
-            qSql = qSql & ",[dNum09]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum09)
-            qSql = qSql & ",[dNum10]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum10)
-            qSql = qSql & ",[dNum11]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum11)
-            qSql = qSql & ",[dNum12]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.dNum12)
+            qSql = qSql & ",[dNum01]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum01)))
+            qSql = qSql & ",[dNum02]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum02)))
+            qSql = qSql & ",[dNum03]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum03)))
+            qSql = qSql & ",[dNum04]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum04)))
+            qSql = qSql & ",[dNum05]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum05)))
+            qSql = qSql & ",[dNum06]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum06)))
+            qSql = qSql & ",[dNum07]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum07)))
+            qSql = qSql & ",[dNum08]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum08)))
+            qSql = qSql & ",[dNum09]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum09)))
+            qSql = qSql & ",[dNum10]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum10)))
+            qSql = qSql & ",[dNum11]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum11)))
+            qSql = qSql & ",[dNum12]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum12)))
 
             '数値CP
             qClp = ""
             For i = 50 To 61
                 If i = 61 Then
-                    qClp = qClp & .GetValue(nCol, i - 1).ToString
+                    qClp = qClp & .GetValue(nCol, i - 1)
                 Else
-                    qClp = qClp & .GetValue(nCol, i - 1).ToString & vbCrLf
+                    qClp = qClp & .GetValue(nCol, i - 1) & vbCrLf
                 End If
             Next
             qSql = qSql & ",[qClpNum]='" & q_RplApoDQ(qClp) & "'"
 
             'チェック
-            qSql = qSql & ",[bChk01]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk01)
-            qSql = qSql & ",[bChk02]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk02)
-            qSql = qSql & ",[bChk03]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk03)
-            qSql = qSql & ",[bChk04]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk04)
-            qSql = qSql & ",[bChk05]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk05)
-            qSql = qSql & ",[bChk06]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk06)
-            qSql = qSql & ",[bChk07]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk07)
-            qSql = qSql & ",[bChk08]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk08)
-            qSql = qSql & ",[bChk09]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk09)
-            qSql = qSql & ",[bChk10]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk10)
-            qSql = qSql & ",[bChk11]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk11)
-            qSql = qSql & ",[bChk12]=" & .GetValue(nCol, zz4_FpSpdTrn_CLM.bChk12)
+            qSql = qSql & ",[bChk01]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk01))
+            qSql = qSql & ",[bChk02]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk02))
+            qSql = qSql & ",[bChk03]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk03))
+            qSql = qSql & ",[bChk04]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk04))
+            qSql = qSql & ",[bChk05]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk05))
+            qSql = qSql & ",[bChk06]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk06))
+            qSql = qSql & ",[bChk07]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk07))
+            qSql = qSql & ",[bChk08]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk08))
+            qSql = qSql & ",[bChk09]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk09))
+            qSql = qSql & ",[bChk10]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk10))
+            qSql = qSql & ",[bChk11]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk11))
+            qSql = qSql & ",[bChk12]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk12))
 
             'チェックCP
             qClp = ""
             For i = 62 To 73
                 If i = 73 Then
-                    qClp = qClp & .GetValue(nCol, i - 1).ToString
+                    qClp = qClp & .GetValue(nCol, i - 1)
                 Else
-                    qClp = qClp & .GetValue(nCol, i - 1).ToString & vbCrLf
+                    qClp = qClp & .GetValue(nCol, i - 1) & vbCrLf
                 End If
             Next
             qSql = qSql & ",[qClpChk]='" & q_RplApoDQ(qClp) & "'"

@@ -300,32 +300,31 @@ Partial Module AaxRecordLoader
         ' The spare columns are always empty here, so they are quoted without Replace.
         iStrValue = iStrValue & ",'" & oAxs.SpareDate & "'"
         iStrField &= ",[dNum01]"
-        ' Amounts go in unquoted through ToString, which follows the current culture. The value
-        ' list keeps its comma separation only where that culture's decimal separator is not a
-        ' comma.
-        iStrValue = iStrValue & "," & oAxs.dNum01.ToString()
+        ' Amounts go in unquoted, written with the invariant culture's decimal point, so a comma
+        ' in the value list only ever separates values.
+        iStrValue = iStrValue & "," & oAxs.dNum01.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum02]"
-        iStrValue = iStrValue & "," & oAxs.dNum02.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum02.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum03]"
-        iStrValue = iStrValue & "," & oAxs.dNum03.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum03.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum04]"
-        iStrValue = iStrValue & "," & oAxs.dNum04.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum04.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum05]"
-        iStrValue = iStrValue & "," & oAxs.dNum05.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum05.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum06]"
-        iStrValue = iStrValue & "," & oAxs.dNum06.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum06.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum07]"
-        iStrValue = iStrValue & "," & oAxs.dNum07.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum07.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum08]"
-        iStrValue = iStrValue & "," & oAxs.dNum08.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum08.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum09]"
-        iStrValue = iStrValue & "," & oAxs.dNum09.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum09.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum10]"
-        iStrValue = iStrValue & "," & oAxs.dNum10.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum10.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum11]"
-        iStrValue = iStrValue & "," & oAxs.dNum11.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum11.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[dNum12]"
-        iStrValue = iStrValue & "," & oAxs.dNum12.ToString()
+        iStrValue = iStrValue & "," & oAxs.dNum12.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[qClpNum]"
         iStrValue = iStrValue & ",'" & Replace(oAxs.ClipboardAmount, "'", "''") & "'"
         iStrField &= ",[qNumX]"
@@ -390,7 +389,7 @@ Partial Module AaxRecordLoader
         iStrField &= ",[qAahDteLast]"
         iStrValue = iStrValue & ",'" & Replace(oAxs.qAahDteLast, "'", "''") & "'"
         iStrField &= ",[dAahSum]"
-        iStrValue = iStrValue & "," & oAxs.dAahSum.ToString()
+        iStrValue = iStrValue & "," & oAxs.dAahSum.ToString(Globalization.CultureInfo.InvariantCulture)
         iStrField &= ",[qClpAahChk]"
         iStrValue = iStrValue & ",'" & Replace(oAxs.ClipboardSummaryFlag, "'", "''") & "'"
         iStrField &= ",[qClpAahDte]"

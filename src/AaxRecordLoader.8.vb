@@ -21,11 +21,11 @@ Partial Friend Module AaxRecordLoader
         ' All three database loaders build the same path and open the same database, each with its
         ' own connection.
         qDb0Pth = q1 & ActionHelpers.GetFileName(q2, n, nRowS)
+        Dim cn As New OleDbConnection
         Try
             qSql = "SELECT * FROM TblHed" _
                  & " WHERE [qIdz]='1000000000000000';"
 
-            Dim cn As New OleDbConnection
             Dim cm As New OleDbCommand
             Dim dr As OleDbDataReader = Nothing
             ' If the open fails, nRetErr and qRetErr were already set by bMdb_Open and the
@@ -150,6 +150,7 @@ Partial Friend Module AaxRecordLoader
                 nRetErr = .Number
                 qRetErr = .Description
             End With
+            cn.Close()
             Exit Function
         End Try
         LoadHeader = True
@@ -166,12 +167,12 @@ Partial Friend Module AaxRecordLoader
         Dim n As Integer = 0
         Dim nRowS As Integer = 0
         qDb0Pth = q1 & ActionHelpers.GetFileName(q2, n, nRowS)
+        Dim cn As New OleDbConnection
         Try
             qSql = "SELECT * FROM TblIni" _
                & " WHERE [qIdz]='1000000000000000';"
 
 
-            Dim cn As New OleDbConnection
             Dim cm As New OleDbCommand
             Dim dr As OleDbDataReader = Nothing
 
@@ -250,6 +251,7 @@ Partial Friend Module AaxRecordLoader
                 nRetErr = .Number
                 qRetErr = .Description
             End With
+            cn.Close()
             Exit Function
         End Try
         LoadIni = True
@@ -278,8 +280,9 @@ Partial Friend Module AaxRecordLoader
             ' Every line of this file is read by position, so the order of the reads below must
             ' match the order the file was written in. New settings can only be appended after the
             ' last read, or older files will shift by one line.
+            Dim obj As StreamReader = Nothing
             Try                 ' 実存時、このファイルの構造が古い場合、例外と成り得る
-                Dim obj As New StreamReader(qLclPth,
+                obj = New StreamReader(qLclPth,
                                             Encoding.GetEncoding("shift_jis"))
                 With LocalData
                     .FolderPath = obj.ReadLine()
@@ -326,6 +329,7 @@ Partial Friend Module AaxRecordLoader
                 obj.Dispose()
                 obj = Nothing
             Catch ObjExc As Exception
+                If obj IsNot Nothing Then obj.Close()
                 ' Error 13 is the VB type-mismatch error. It occurs when a line cannot be
                 ' converted, or when an older, shorter file runs out of lines. The function then
                 ' succeeds quietly: fields read before the bad line keep their new values, the
@@ -370,12 +374,12 @@ Partial Friend Module AaxRecordLoader
         Dim n As Integer = 0
         Dim nRowS As Integer = 0
         qDb0Pth = q1 & ActionHelpers.GetFileName(q2, n, nRowS)
+        Dim cn As New OleDbConnection
         Try
             ' OLE DB placeholders are positional. The name "@nKnd" is only a label, and the
             ' parameters must be added in the same order as the ? marks.
             qSql = "SELECT * FROM TblMas WHERE [nKnd]=?;"
 
-            Dim cn As New OleDbConnection
             Dim cm As New OleDbCommand
             Dim dr As OleDbDataReader = Nothing
 
@@ -406,6 +410,7 @@ Partial Friend Module AaxRecordLoader
                 nRetErr = .Number
                 qRetErr = .Description
             End With
+            cn.Close()
             Exit Function
         End Try
         LoadMaster = True

@@ -26,6 +26,7 @@ Partial Module AaxRecordLoader
         Dim nSeqClsNow As Integer = 0
         q1PthFilDat = qFolDat & GetFileName(QIdtCls, nIdxCls, nSeqClsNow)
 
+        Dim Cnn As New System.Data.OleDb.OleDbConnection()
         Try
             '*********************
             'SetVar q3Sql
@@ -37,7 +38,6 @@ Partial Module AaxRecordLoader
             '*****************************************************
             'Open MSAccess for Reading /validate bOK in calling p
             '*****************************************************
-            Dim Cnn As New System.Data.OleDb.OleDbConnection()
             Dim Cmd As New System.Data.OleDb.OleDbCommand()
             Dim Rdr As System.Data.OleDb.OleDbDataReader = Nothing
 
@@ -108,6 +108,7 @@ Partial Module AaxRecordLoader
                 nRetErr = .Number
                 qRetErr = .Description
             End With
+            Cnn.Close()
             Exit Function
         End Try
 
@@ -147,6 +148,7 @@ Partial Module AaxRecordLoader
         ' The transaction is declared outside the Try so the Finally block can roll it back or
         ' dispose of it.
         Dim uTrn As System.Data.OleDb.OleDbTransaction = Nothing 'must be declared Global to this Function
+        Dim Cnn As New System.Data.OleDb.OleDbConnection()
         Try
 
             '******************
@@ -418,7 +420,6 @@ Partial Module AaxRecordLoader
             '******************
             'Get ready to write
             '******************
-            Dim Cnn As New System.Data.OleDb.OleDbConnection()
             Dim Cmd As New System.Data.OleDb.OleDbCommand()
             '**********************************************
             'Open MSAccess DB
@@ -481,6 +482,7 @@ Partial Module AaxRecordLoader
                 End With
             Catch ex As Exception
             End Try
+            Cnn.Close()
 
         End Try
 

@@ -16,8 +16,8 @@ Partial Module AaxRecordLoader
         qMdb1Fln = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", -1, 0)
         qSqlStr = "SELECT * FROM TblAax WHERE [qIdz]=?;"
 
+        Dim cn As New OleDbConnection
         Try
-            Dim cn As New OleDbConnection
             Dim cmd As New OleDbCommand
             Dim rd As OleDbDataReader = Nothing
 
@@ -189,6 +189,7 @@ Partial Module AaxRecordLoader
             ' its number and text back through the optional ByRef arguments.
             nRetErr = Err.Number
             qRetErr = Err.Description
+            cn.Close()
             Exit Function
         End Try
         ' This line is reached only when the open, the read and the close have all succeeded.

@@ -163,6 +163,17 @@ Public Class DataTests
         End Get
     End Property
 
+    ' Runs act under a culture whose decimal mark is a comma.
+    Private Shared Sub InCommaCulture(act As Action)
+        Dim oCul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            act()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = oCul
+        End Try
+    End Sub
+
     <Test>
     Public Sub ListRecordAndChangedRowsLoadAndSave()
         AddCustomer(1, "1000000000000001", "青木", "03-1111") : AddCustomer(1, "1000000000000002", "馬場")
@@ -177,8 +188,11 @@ Public Class DataTests
         Assert.That(Sql("kob7x001.mdb", "SELECT [qStr08] FROM TblAax WHERE [qIdz]='1000000000000002'"), [Is].EqualTo("馬場'2"))
         SpreadReader.aXss_SetTxt(Aas, 9, 1, "青木2")
         Aas.ActiveSheet.SetValue(0, 85, True)
-        Assert.That(AaxRecordLoader.SaveFile("chg", AaxRecordLoader.Header, False, Aas), [Is].True)
-        Assert.That(Sql("kob7x001.mdb", "SELECT [qStr08] || [qStr12] FROM TblAax WHERE [qIdz]='1000000000000001'"), [Is].EqualTo("青木203-1111"))
+        ' An amount and a check left empty, an amount with a fraction under a comma decimal mark.
+        Aas.ActiveSheet.SetValue(0, 49, Nothing) : Aas.ActiveSheet.SetValue(0, 50, 1.5) : Aas.ActiveSheet.SetValue(0, 61, Nothing)
+        Answer(2)
+        InCommaCulture(Sub() Assert.That(AaxRecordLoader.SaveFile("chg", AaxRecordLoader.Header, False, Aas), [Is].True))
+        Assert.That(Sql("kob7x001.mdb", "SELECT [qStr08] || [qStr12] || '/' || [dNum01] || '/' || [dNum02] FROM TblAax WHERE [qIdz]='1000000000000001'"), [Is].EqualTo("青木203-1111/0.0/1.5"))
     End Sub
 
     <Test>
@@ -250,8 +264,10 @@ Public Class DataTests
         OpenWindow()
         SpreadReader.aXss_SelFoc(Aas, 2, 1) : AaxRecordLoader.LoadFile("aax")
         SpreadReader.aXss_SetTxt(AppForms.o1FrmAab1.XssAab1, 2, 3, "法人")
-        Assert.That(AaxRecordLoader.SaveFile("tpl", AaxRecordLoader.Header), [Is].True)
-        Assert.That(Sql("kob7xtpl.mdb", "SELECT [qIdz] || [qStr03] || [qStr08] FROM TblAax"), [Is].EqualTo("1000000000000000法人青木"))
+        AppForms.o1FrmAab1.XssAab1.ActiveSheet.SetValue(12, 9, 1.5)
+        Answer(2)
+        InCommaCulture(Sub() Assert.That(AaxRecordLoader.SaveFile("tpl", AaxRecordLoader.Header), [Is].True))
+        Assert.That(Sql("kob7xtpl.mdb", "SELECT [qIdz] || [qStr03] || [qStr08] || [dNum01] FROM TblAax"), [Is].EqualTo("1000000000000000法人青木1.5"))
         Assert.That(AaxRecordLoader.bZzf_New("tpl"), [Is].True)
         Assert.That(Sql("kob7x001.mdb", "SELECT [qStr03] FROM TblAax WHERE [qIdz]='" & AppConfig.IdzNewCopy & "'"), [Is].EqualTo("法人"))
     End Sub
@@ -268,14 +284,7 @@ Public Class DataTests
         Dim nDatA(72) As Integer
         For n = 1 To 72 : nDatA(n) = If(n <= 36, n, If(n <= 48, n - 36, If(n <= 60, n - 48, n - 60))) : Next
         nDatA(8) = 12 : nDatA(12) = 8 : nDatA(49) = 2 : nDatA(50) = 1
-        ' Under a culture whose decimal mark is a comma.
-        Dim oCul As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            Assert.That(AaxRecordLoader.ProcessData("mvh", 0, nDatA, 0, ""), [Is].True)
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = oCul
-        End Try
+        InCommaCulture(Sub() Assert.That(AaxRecordLoader.ProcessData("mvh", 0, nDatA, 0, ""), [Is].True))
         Assert.That(Sql("tmp/kob7x001.mdb", "SELECT [qStr08] || '/' || [qStr12] || '/' || [dNum02] FROM TblAax"), [Is].EqualTo("03-1111/青木/1.5"))
         Assert.That(AaxRecordLoader.ProcessData("mvi", 0, nDatA, 0, ""), [Is].True)
         Assert.That(CStr(Sql("tmp/kob7x000.mdb", "SELECT [qClpStrNme] FROM TblHed")).Split({vbCrLf}, StringSplitOptions.None)(7), [Is].EqualTo("電話番号"))
