@@ -755,13 +755,14 @@ LblEnd:
 					Case = 2
 						
 						'サーバーに接続し、顧客ファイルをアップロード
+RtyUpl:
 						qDir = CloudSync.o0SksA(FormUtil.o0App.nSvrNbr).qFtpSkyDat & FormUtil.o0App.qNbx & "/"
 						If CloudSync.bSky_UplFilEch(FormUtil.o0App.nSvrNbr _
 								, qDir, GetDataFolder() _
 								, GetFileName("bas", nGrp, 0), nRtnGet, qMsgGet) = False Then
 							
 							'エラーの場合
-							
+							If MessageForm.b_ErrRetry(nRtnGet, "クラウドエラー", qMsgGet) Then GoTo RtyUpl
 							GoTo LblEnd
 							
 						End If
@@ -1043,13 +1044,14 @@ LblEnd:
 					Case = 2
 						
 						'サーバーに接続し、顧客ファイルをアップロード
+RtyUpl:
 						qDir = CloudSync.o0SksA(FormUtil.o0App.nSvrNbr).qFtpSkyDat & FormUtil.o0App.qNbx & "/"
 						If CloudSync.bSky_UplFilEch(FormUtil.o0App.nSvrNbr _
 								, qDir, GetDataFolder() _
 								, GetFileName("bas", nGrp, 0), nRtnGet, qMsgGet) = False Then
 							
 							'エラーの場合
-							
+							If MessageForm.b_ErrRetry(nRtnGet, "クラウドエラー", qMsgGet) Then GoTo RtyUpl
 							GoTo LblEnd
 							
 						End If

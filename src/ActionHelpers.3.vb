@@ -126,8 +126,12 @@ Partial Module ActionHelpers '顧客ファイルの汎用機能
                     Select Case o0App.nKndEdi
                         Case 2 'データは、相手グループをコピーした後、バックアップ
                             qFtpPth = o0SksA(o0App.nSvrNbr).qFtpSkyDat & o0App.qNbx & "/"
+RtyUpl:
                             If Not bSky_UplFilEch(o0App.nSvrNbr, qFtpPth, _
-                                                  GetDataFolder(), GetFileName("bas", nGrpGet, 0), nRet, qMsg) Then GoTo ExitSub
+                                                  GetDataFolder(), GetFileName("bas", nGrpGet, 0), nRet, qMsg) Then
+                                If MessageForm.b_ErrRetry(nRet, "クラウドエラー", qMsg) Then GoTo RtyUpl
+                                GoTo ExitSub
+                            End If
                     End Select
                 End If
                 aZzc_NavDsp()
@@ -275,11 +279,13 @@ ExitSub:
                         Select Case o0App.nKndEdi
                             Case 2 'データは、相手グループをコピーした後、バックアップ
                                 qFtpPth = o0SksA(o0App.nSvrNbr).qFtpSkyDat & o0App.qNbx & "/"
+RtyUpl:
                                 If Not bSky_UplFilEch(o0App.nSvrNbr, qFtpPth, _
                                                       GetDataFolder(), _
                                                       GetFileName("bas", _
                                                                   nGrpSet, 0), _
                                                       nRet, qMsg) Then
+                                    If MessageForm.b_ErrRetry(nRet, "クラウドエラー", qMsg) Then GoTo RtyUpl
                                     GoTo ExitSub
                                 End If
                         End Select

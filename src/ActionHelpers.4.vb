@@ -541,9 +541,6 @@ PRC_ERR:
                 .TxtIpf1.ImeMode = Windows.Forms.ImeMode.Off
             End If
         End With
-        ' The input-mode flag of the chosen heading is stored as the fuzzy setting that QuickFind
-        ' passes to n_Instr, so picking a heading also switches fuzzy matching on or off.
-        AaxRecordLoader.IniData.CheckImportFuzzy = bIme
 PROC_EXIT:
     End Sub
 

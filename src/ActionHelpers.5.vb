@@ -723,15 +723,13 @@ Partial Module ActionHelpers
 
                     '-------------------
                     Call oXpd.Print(aPrinterSettings, True)
-
-                    ' The switch back to the standard printer sits inside the Try. It runs only if
-                    ' Print returns without an exception, and only if the earlier switch
-                    ' succeeded.
-                    If (AaxRecordLoader.LocalData.PrintChanged) Then
-                        If (bPrnChg) Then bPrnChg = ChangePrinter(2) '標準プリンターに設定変更
-                    End If
                 Catch ex As Exception
                 End Try
+                ' The switch back to the standard printer runs after the Try, so a failed print
+                ' also gets it, but only if the earlier switch succeeded.
+                If (AaxRecordLoader.LocalData.PrintChanged) Then
+                    If (bPrnChg) Then bPrnChg = ChangePrinter(2) '標準プリンターに設定変更
+                End If
 
         End Select
     End Sub

@@ -603,7 +603,7 @@ abt:
             Case 4 '週間
                 nDay = 7
             Case 5 '2週間
-                nDay = 15
+                nDay = 14
             Case 6 '月間
                 nDay = 30
             Case 7 '2カ月間

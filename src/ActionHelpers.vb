@@ -423,7 +423,7 @@ Partial Module ActionHelpers
             ' Keeps RowCount fixed, so the last row drops off when the sheet is full.
             .XssAah1.ActiveSheet.RowCount -= 1
 
-            Call aXss_FmtNum(.XssAah1, 8, o1Max.nAahRowS, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, 8, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
             Call aXss_CelLok(.XssAah1, 8, nCelRow, Nothing)
 

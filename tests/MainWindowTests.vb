@@ -232,6 +232,13 @@ Public Class MainWindowTests
         AppForms.o1FrmAas1.TxtIpf1.Text = "Chi"
         ActionHelpers.QuickFind()
         Assert.That(List.ActiveRowIndex, [Is].EqualTo(2))
+        ' Fuzzy matching stays as the settings have it (off) when the heading is shown again.
+        AaxRecordLoader.IniData.CheckImportFuzzy = False
+        ActionHelpers.ChooseQuickSearchColumns(False)
+        AppForms.o1FrmAas1.TxtIpf1.Text = "aoki"
+        Answer(1)
+        ActionHelpers.QuickFind()
+        Assert.That(qMsgL.Single(), Does.StartWith("一発検索文字が見つかりませんでした。"))
     End Sub
 
     <Test>
