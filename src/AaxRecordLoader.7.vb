@@ -430,7 +430,8 @@ PrcErr:
             cmPrc.Connection = cnPrc
             cmNow.CommandType = CommandType.Text
             cmPrc.CommandType = CommandType.Text
-            ' Each connection has its own transaction, so a move's deletes are undone with its inserts.
+            ' Each connection has its own transaction, so a move's deletes are undone with its
+            ' inserts.
             tr = cnPrc.BeginTransaction()
             cmPrc.Transaction = tr
             trNow = cnNow.BeginTransaction() : cmNow.Transaction = trNow

@@ -218,7 +218,8 @@ RtyZip:
                 '-----------------------------------------------
                 'バックアップ容量チェック→バックアップ実行
                 '-----------------------------------------------
-                ' A network share (\\server\share\) is no drive that DriveInfo takes; its space is not checked.
+                ' A network share (\\server\share\) is no drive that DriveInfo takes; its free space is
+                ' not checked.
                 If Not qRefPth.StartsWith("\\") Then
                     With New System.IO.DriveInfo(qRefPth)
 
