@@ -12,27 +12,27 @@ Partial Module AaxRecordLoader
     Private Function qZzf_SrtStr() As String
         Dim nFld As Integer = 0
         Dim nOdr As Integer = 0
-        Dim iCnt As Integer = 0
-        Dim wAry As String = ""
-        Dim wOrd As String = ""
-        Dim w_Sql As String = ""
+        Dim nSlt As Integer = 0
+        Dim qCol As String = ""
+        Dim qOrd As String = ""
+        Dim qTrm As String = ""
         ' Code 78 is the highest code that has a column; it maps to [qUpdDte].
-        Const cZZZ As Integer = 78
+        Const cSrtUpd As Integer = 78
         ' Code 79 has no column in the table below, so a single slot set to 79 is skipped like any
         ' unknown code.
-        Const c___ As Integer = 79
+        Const cSrtNon As Integer = 79
         With LocalData
             ' The [qIdz] fallback is used only when all three slots are 79. Slots that are all 0,
             ' as in a fresh LclStr, or all unknown in another way, give an empty string and no
             ' ORDER BY.
-            If .SortField1 = c___ AndAlso .SortField2 = c___ AndAlso .SortField3 = c___ Then
+            If .SortField1 = cSrtNon AndAlso .SortField2 = cSrtNon AndAlso .SortField3 = cSrtNon Then
                 ' The closing bracket ends the identifier, so ASC or DESC can follow without a
                 ' space. The loop below builds its terms the same way.
                 qZzf_SrtStr = " ORDER BY [qIdz]ASC"
                 Exit Function
             End If
-            For iCnt = 1 To 3
-                Select Case iCnt
+            For nSlt = 1 To 3
+                Select Case nSlt
                     Case 1
                         nFld = .SortField1 : nOdr = .SortOrder1
                     Case 2
@@ -41,124 +41,124 @@ Partial Module AaxRecordLoader
                         nFld = .SortField3 : nOdr = .SortOrder3
                 End Select
                 ' Reset on each pass so an unknown code does not reuse the previous slot's column.
-                wAry = ""
+                qCol = ""
                 Select Case nFld
                     ' Code 1 sorts by [qIdz], the same column as the all-79 fallback.
-                    Case 1 : wAry = "[qIdz]"
+                    Case 1 : qCol = "[qIdz]"
                     ' Codes 2 to 37 map to [qStr01] to [qStr36], with column number = code - 1;
                     ' code 10 gives [qStr09].
-                    Case 2 : wAry = "[qStr01]"
-                    Case 3 : wAry = "[qStr02]"
-                    Case 4 : wAry = "[qStr03]"
-                    Case 5 : wAry = "[qStr04]"
-                    Case 6 : wAry = "[qStr05]"
-                    Case 7 : wAry = "[qStr06]"
-                    Case 8 : wAry = "[qStr07]"
-                    Case 9 : wAry = "[qStr08]"
-                    Case 10 : wAry = "[qStr09]"
-                    Case 11 : wAry = "[qStr10]"
-                    Case 12 : wAry = "[qStr11]"
-                    Case 13 : wAry = "[qStr12]"
-                    Case 14 : wAry = "[qStr13]"
-                    Case 15 : wAry = "[qStr14]"
-                    Case 16 : wAry = "[qStr15]"
-                    Case 17 : wAry = "[qStr16]"
-                    Case 18 : wAry = "[qStr17]"
-                    Case 19 : wAry = "[qStr18]"
-                    Case 20 : wAry = "[qStr19]"
-                    Case 21 : wAry = "[qStr20]"
-                    Case 22 : wAry = "[qStr21]"
-                    Case 23 : wAry = "[qStr22]"
-                    Case 24 : wAry = "[qStr23]"
-                    Case 25 : wAry = "[qStr24]"
-                    Case 26 : wAry = "[qStr25]"
-                    Case 27 : wAry = "[qStr26]"
-                    Case 28 : wAry = "[qStr27]"
-                    Case 29 : wAry = "[qStr28]"
-                    Case 30 : wAry = "[qStr29]"
-                    Case 31 : wAry = "[qStr30]"
-                    Case 32 : wAry = "[qStr31]"
-                    Case 33 : wAry = "[qStr32]"
-                    Case 34 : wAry = "[qStr33]"
-                    Case 35 : wAry = "[qStr34]"
-                    Case 36 : wAry = "[qStr35]"
-                    Case 37 : wAry = "[qStr36]"
+                    Case 2 : qCol = "[qStr01]"
+                    Case 3 : qCol = "[qStr02]"
+                    Case 4 : qCol = "[qStr03]"
+                    Case 5 : qCol = "[qStr04]"
+                    Case 6 : qCol = "[qStr05]"
+                    Case 7 : qCol = "[qStr06]"
+                    Case 8 : qCol = "[qStr07]"
+                    Case 9 : qCol = "[qStr08]"
+                    Case 10 : qCol = "[qStr09]"
+                    Case 11 : qCol = "[qStr10]"
+                    Case 12 : qCol = "[qStr11]"
+                    Case 13 : qCol = "[qStr12]"
+                    Case 14 : qCol = "[qStr13]"
+                    Case 15 : qCol = "[qStr14]"
+                    Case 16 : qCol = "[qStr15]"
+                    Case 17 : qCol = "[qStr16]"
+                    Case 18 : qCol = "[qStr17]"
+                    Case 19 : qCol = "[qStr18]"
+                    Case 20 : qCol = "[qStr19]"
+                    Case 21 : qCol = "[qStr20]"
+                    Case 22 : qCol = "[qStr21]"
+                    Case 23 : qCol = "[qStr22]"
+                    Case 24 : qCol = "[qStr23]"
+                    Case 25 : qCol = "[qStr24]"
+                    Case 26 : qCol = "[qStr25]"
+                    Case 27 : qCol = "[qStr26]"
+                    Case 28 : qCol = "[qStr27]"
+                    Case 29 : qCol = "[qStr28]"
+                    Case 30 : qCol = "[qStr29]"
+                    Case 31 : qCol = "[qStr30]"
+                    Case 32 : qCol = "[qStr31]"
+                    Case 33 : qCol = "[qStr32]"
+                    Case 34 : qCol = "[qStr33]"
+                    Case 35 : qCol = "[qStr34]"
+                    Case 36 : qCol = "[qStr35]"
+                    Case 37 : qCol = "[qStr36]"
                     ' Codes 38 to 49 map to [qDte01] to [qDte12], with number = code - 37; code 45
                     ' gives [qDte08].
-                    Case 38 : wAry = "[qDte01]"
-                    Case 39 : wAry = "[qDte02]"
-                    Case 40 : wAry = "[qDte03]"
-                    Case 41 : wAry = "[qDte04]"
-                    Case 42 : wAry = "[qDte05]"
-                    Case 43 : wAry = "[qDte06]"
-                    Case 44 : wAry = "[qDte07]"
-                    Case 45 : wAry = "[qDte08]"
-                    Case 46 : wAry = "[qDte09]"
-                    Case 47 : wAry = "[qDte10]"
-                    Case 48 : wAry = "[qDte11]"
-                    Case 49 : wAry = "[qDte12]"
+                    Case 38 : qCol = "[qDte01]"
+                    Case 39 : qCol = "[qDte02]"
+                    Case 40 : qCol = "[qDte03]"
+                    Case 41 : qCol = "[qDte04]"
+                    Case 42 : qCol = "[qDte05]"
+                    Case 43 : qCol = "[qDte06]"
+                    Case 44 : qCol = "[qDte07]"
+                    Case 45 : qCol = "[qDte08]"
+                    Case 46 : qCol = "[qDte09]"
+                    Case 47 : qCol = "[qDte10]"
+                    Case 48 : qCol = "[qDte11]"
+                    Case 49 : qCol = "[qDte12]"
                     ' Codes 50 to 61 map to [dNum01] to [dNum12], with number = code - 49; code 55
                     ' gives [dNum06].
-                    Case 50 : wAry = "[dNum01]"
-                    Case 51 : wAry = "[dNum02]"
-                    Case 52 : wAry = "[dNum03]"
-                    Case 53 : wAry = "[dNum04]"
-                    Case 54 : wAry = "[dNum05]"
-                    Case 55 : wAry = "[dNum06]"
-                    Case 56 : wAry = "[dNum07]"
-                    Case 57 : wAry = "[dNum08]"
-                    Case 58 : wAry = "[dNum09]"
-                    Case 59 : wAry = "[dNum10]"
-                    Case 60 : wAry = "[dNum11]"
-                    Case 61 : wAry = "[dNum12]"
+                    Case 50 : qCol = "[dNum01]"
+                    Case 51 : qCol = "[dNum02]"
+                    Case 52 : qCol = "[dNum03]"
+                    Case 53 : qCol = "[dNum04]"
+                    Case 54 : qCol = "[dNum05]"
+                    Case 55 : qCol = "[dNum06]"
+                    Case 56 : qCol = "[dNum07]"
+                    Case 57 : qCol = "[dNum08]"
+                    Case 58 : qCol = "[dNum09]"
+                    Case 59 : qCol = "[dNum10]"
+                    Case 60 : qCol = "[dNum11]"
+                    Case 61 : qCol = "[dNum12]"
                     ' Codes 62 to 73 map to [bChk01] to [bChk12], with number = code - 61; code 70
                     ' gives [bChk09].
-                    Case 62 : wAry = "[bChk01]"
-                    Case 63 : wAry = "[bChk02]"
-                    Case 64 : wAry = "[bChk03]"
-                    Case 65 : wAry = "[bChk04]"
-                    Case 66 : wAry = "[bChk05]"
-                    Case 67 : wAry = "[bChk06]"
-                    Case 68 : wAry = "[bChk07]"
-                    Case 69 : wAry = "[bChk08]"
-                    Case 70 : wAry = "[bChk09]"
-                    Case 71 : wAry = "[bChk10]"
-                    Case 72 : wAry = "[bChk11]"
-                    Case 73 : wAry = "[bChk12]"
+                    Case 62 : qCol = "[bChk01]"
+                    Case 63 : qCol = "[bChk02]"
+                    Case 64 : qCol = "[bChk03]"
+                    Case 65 : qCol = "[bChk04]"
+                    Case 66 : qCol = "[bChk05]"
+                    Case 67 : qCol = "[bChk06]"
+                    Case 68 : qCol = "[bChk07]"
+                    Case 69 : qCol = "[bChk08]"
+                    Case 70 : qCol = "[bChk09]"
+                    Case 71 : qCol = "[bChk10]"
+                    Case 72 : qCol = "[bChk11]"
+                    Case 73 : qCol = "[bChk12]"
                     ' Codes 74 to 77 map to single columns outside the numbered series.
-                    Case 74 : wAry = "[nAahRowS]"
-                    Case 75 : wAry = "[nAahChkS]"
-                    Case 76 : wAry = "[qAahDteLast]"
-                    Case 77 : wAry = "[dAahSum]"
-                    Case cZZZ : wAry = "[qUpdDte]"
-                    ' Zero, negative values, 79 and anything above it leave wAry empty, so the
+                    Case 74 : qCol = "[nAahRowS]"
+                    Case 75 : qCol = "[nAahChkS]"
+                    Case 76 : qCol = "[qAahDteLast]"
+                    Case 77 : qCol = "[dAahSum]"
+                    Case cSrtUpd : qCol = "[qUpdDte]"
+                    ' Zero, negative values, 79 and anything above it leave qCol empty, so the
                     ' slot adds nothing.
                     Case Else
                 End Select
 
-                w_Sql = ""
-                If wAry <> "" Then
-                    w_Sql = wAry
+                qTrm = ""
+                If qCol <> "" Then
+                    qTrm = qCol
                     ' Only 2 means descending; 0, 1 and any other value sort ascending.
                     If nOdr = 2 Then
-                        w_Sql = w_Sql & "DESC"
+                        qTrm = qTrm & "DESC"
                     Else
-                        w_Sql = w_Sql & "ASC"
+                        qTrm = qTrm & "ASC"
                     End If
                     ' Commas go only between terms, so skipped slots leave no empty entries. A
                     ' code chosen in more than one slot is appended each time.
-                    If wOrd = "" Then
-                        wOrd = w_Sql
+                    If qOrd = "" Then
+                        qOrd = qTrm
                     Else
-                        wOrd = wOrd & "," & w_Sql
+                        qOrd = qOrd & "," & qTrm
                     End If
                 End If
             Next
             ' The keyword is added only once at least one term exists, so callers get either a
             ' full clause or an empty string.
-            If wOrd <> "" Then wOrd = " ORDER BY " & wOrd
+            If qOrd <> "" Then qOrd = " ORDER BY " & qOrd
         End With
-        qZzf_SrtStr = wOrd
+        qZzf_SrtStr = qOrd
     End Function
 
     ''' <summary>
