@@ -157,9 +157,7 @@ Partial Friend Module AaxRecordLoader
         Dim qFilNme As String = ""
         Dim qRowSCnt As String = ""
         '================================================================================================================
-        Dim qBasDir As String = ActionHelpers.GetDataFolder()
-        Dim qPfx As String = "bas", nGrp_Fil As Integer = nGrp
-        qFilNme = qBasDir & ActionHelpers.GetFileName(qPfx, nGrp_Fil, 0)
+        qFilNme = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", nGrp, 0)
         '================================================================================================================
         Dim oDbCon As New OleDbConnection
         Try
@@ -212,9 +210,7 @@ zExit:
             Dim oDbCmd As New OleDbCommand
             For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
                 '============================================================================================================
-                Dim qBasDir As String = ActionHelpers.GetDataFolder()
-                Dim qPfx As String = "bas", nGrp_Fil As Integer = nGrp
-                qFilNme = qBasDir & ActionHelpers.GetFileName(qPfx, nGrp_Fil, 0)
+                qFilNme = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", nGrp, 0)
                 '============================================================================================================
                 If AccessDatabase.bMdb_Open(oDbCon, qFilNme, "<database-password>", nRetErr, qRetErr) Then
                     '============================================================================================================
@@ -233,8 +229,7 @@ zExit:
             '================================================================================================================
             'GET DMY GRP Info
             '================================================================================================================
-            Dim qSveDir As String = ActionHelpers.GetDataFolder(), qSvePfx As String = "bas", nSveFil As Integer = -2
-            Dim qSveFilNme As String = qSveDir & ActionHelpers.GetFileName(qSvePfx, nSveFil, 0)
+            Dim qSveFilNme As String = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", -2, 0)
             FormUtil.b0Dmy = FormUtil.b_GrpSve(qSveFilNme, 0, 0, 0, "")
             '================================================================================================================
         Catch ex As Exception

@@ -20,13 +20,9 @@ Partial Module AaxRecordLoader
         Dim Qsql As String
         Dim Vsql As String
 
-        Dim qFrzPth As String = GetDataFolder()
-        Dim qFrzTyp As String = "bas"
-        Dim nGrp As Integer = o0App.nGrpNow
-        Dim nFilRet As Integer
         ' The database file is picked by the "bas" type and the current group, so a group change
         ' between calls writes to a different file.
-        Dim qFrzNamx As String = qFrzPth & GetFileName(qFrzTyp, nGrp, nFilRet)
+        Dim qFrzNamx As String = GetDataFolder() & GetFileName("bas", o0App.nGrpNow, 0)
         Dim cTrn As System.Data.OleDb.OleDbTransaction
 
         Dim s As Integer

@@ -14,13 +14,9 @@ Partial Friend Module AaxRecordLoader
 
         Dim qDb0Pth As String = ""
         Dim qSql As String = ""
-        Dim q1 As String = ActionHelpers.GetDataFolder()
-        Dim q2 As String = "bas"
-        Dim n As Integer = 0
-        Dim nRowS As Integer = 0
         ' All three database loaders build the same path and open the same database, each with its
         ' own connection.
-        qDb0Pth = q1 & ActionHelpers.GetFileName(q2, n, nRowS)
+        qDb0Pth = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", 0, 0)
         Dim cn As New OleDbConnection
         Try
             qSql = "SELECT * FROM TblHed" _
@@ -162,11 +158,7 @@ Partial Friend Module AaxRecordLoader
 
         Dim qDb0Pth As String = ""
         Dim qSql As String = ""
-        Dim q1 As String = ActionHelpers.GetDataFolder()
-        Dim q2 As String = "bas"
-        Dim n As Integer = 0
-        Dim nRowS As Integer = 0
-        qDb0Pth = q1 & ActionHelpers.GetFileName(q2, n, nRowS)
+        qDb0Pth = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", 0, 0)
         Dim cn As New OleDbConnection
         Try
             qSql = "SELECT * FROM TblIni" _
@@ -262,12 +254,11 @@ Partial Friend Module AaxRecordLoader
         LoadLocal = False
 
         Dim b_FilExs As Boolean
-        Dim qLclPth As String : Dim q1 As String = q_AppPth(True)
-        Dim q2 As String = "etc" : Dim n As Integer = -1
+        Dim qLclPth As String
         Dim nRowS As Integer = 0
         ' The local file sits under the application path and not the data folder, so it holds
         ' per-PC settings, separate from the shared database.
-        qLclPth = q1 & ActionHelpers.GetFileName(q2, n, nRowS)
+        qLclPth = q_AppPth(True) & ActionHelpers.GetFileName("etc", -1, 0)
 
         ' b_Dir1 only reports whether the file exists. If that check itself fails, the function
         ' returns False with its error.
@@ -369,11 +360,7 @@ Partial Friend Module AaxRecordLoader
 
         Dim qDb0Pth As String = ""
         Dim qSql As String = ""
-        Dim q1 As String = ActionHelpers.GetDataFolder()
-        Dim q2 As String = "bas"
-        Dim n As Integer = 0
-        Dim nRowS As Integer = 0
-        qDb0Pth = q1 & ActionHelpers.GetFileName(q2, n, nRowS)
+        qDb0Pth = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", 0, 0)
         Dim cn As New OleDbConnection
         Try
             ' OLE DB placeholders are positional. The name "@nKnd" is only a label, and the

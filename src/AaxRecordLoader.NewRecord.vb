@@ -18,13 +18,9 @@ Partial Module AaxRecordLoader
         '***********
         'Get PthFil
         '***********
-        Dim qFolDat As String = GetDataFolder()
         ' Presets always come from index 0, not the current group, unlike the insert below, which
         ' uses o0App.nGrpNow.
-        Dim QIdtCls As String = "bas"
-        Dim nIdxCls As Integer = 0
-        Dim nSeqClsNow As Integer = 0
-        q1PthFilDat = qFolDat & GetFileName(QIdtCls, nIdxCls, nSeqClsNow)
+        q1PthFilDat = GetDataFolder() & GetFileName("bas", 0, 0)
 
         Dim Cnn As New System.Data.OleDb.OleDbConnection()
         Try
@@ -138,12 +134,8 @@ Partial Module AaxRecordLoader
         '***********
         'Get PthFil
         '***********
-        Dim qFolDat As String = GetDataFolder()
-        Dim QIdtCls As String = "bas"
         ' Unlike LoadPresets, the target file follows the current group.
-        Dim nIdxCls As Integer = o0App.nGrpNow
-        Dim nSeqClsNow As Integer = 0
-        q1File = qFolDat & GetFileName(QIdtCls, nIdxCls, nSeqClsNow)
+        q1File = GetDataFolder() & GetFileName("bas", o0App.nGrpNow, 0)
 
         ' The transaction is declared outside the Try so the Finally block can roll it back or
         ' dispose of it.

@@ -19,8 +19,7 @@ Partial Module AaxRecordLoader
         Dim qFldNme As String = ""
         Dim qFldTxt As String = ""
         Dim tr As OleDb.OleDbTransaction
-        Dim nTme As Integer = 0
-        qFilOld = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, nTme)
+        qFilOld = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, 0)
         tr = Nothing
         '***************************************************************************
         Dim cn As New OleDb.OleDbConnection
@@ -209,9 +208,8 @@ Partial Module AaxRecordLoader
         Dim qIdz As String = ""
         Dim qFilSrc As String = ""
         Dim sql As String = ""
-        Dim nTme As Integer = 0
         '---------------------------------------
-        qFilSrc = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, nTme)
+        qFilSrc = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, 0)
         With AppForms.o1FrmAas1
             qIdz = SpreadReader.qXss_Idz(.XssAas1, 0, 0)
         End With
@@ -278,8 +276,7 @@ Partial Module AaxRecordLoader
         Dim qFilTbl As String = ""
         Dim sql As String = ""
         Dim tr As OleDb.OleDbTransaction
-        Dim nTme As Integer = 0
-        qFilTbl = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, nTme)
+        qFilTbl = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, 0)
         tr = Nothing
         '***************************************************************************
         Dim cn As New OleDb.OleDbConnection
@@ -337,8 +334,7 @@ Partial Module AaxRecordLoader
         Dim qFilTbl As String = "", sql As String = ""
         Dim iCodChk As Integer = 86
         Dim tr As OleDb.OleDbTransaction
-        Dim nTme As Integer = 0
-        qFilTbl = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, nTme)
+        qFilTbl = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, 0)
         tr = Nothing
         '***************************************************************************
         Dim cn As New OleDb.OleDbConnection
@@ -399,11 +395,11 @@ Partial Module AaxRecordLoader
         '       return bSts
         '-------------------------------------------------------------------------------
         SaveHeader = False
-        Dim qFilSrc As String = "", nTme As Integer = 0
+        Dim qFilSrc As String = ""
         Dim tr As OleDb.OleDbTransaction
         Select Case bCnv
-            Case True : qFilSrc = FormUtil.o0App.qFolTmp & ActionHelpers.GetFileName("bas", 0, nTme)
-            Case Else : qFilSrc = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", 0, nTme)
+            Case True : qFilSrc = FormUtil.o0App.qFolTmp & ActionHelpers.GetFileName("bas", 0, 0)
+            Case Else : qFilSrc = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", 0, 0)
         End Select
         tr = Nothing
         '***************************************************************************
@@ -462,11 +458,11 @@ Partial Module AaxRecordLoader
         '       return bSts
         '-------------------------------------------------------------------------------
         SaveIniData = False
-        Dim qFilSrc As String = "", nTme As Integer = 0
+        Dim qFilSrc As String = ""
         Dim tr As OleDb.OleDbTransaction
         Select Case bCnv
-            Case True : qFilSrc = FormUtil.o0App.qFolTmp & ActionHelpers.GetFileName("bas", 0, nTme)
-            Case Else : qFilSrc = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", 0, nTme)
+            Case True : qFilSrc = FormUtil.o0App.qFolTmp & ActionHelpers.GetFileName("bas", 0, 0)
+            Case Else : qFilSrc = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", 0, 0)
         End Select
         tr = Nothing
         '***************************************************************************
@@ -526,8 +522,8 @@ Partial Module AaxRecordLoader
         '-------------------------------------------------------------------------------
         Const csb_Encod As String = "shift_jis"
         SaveLocalSettings = False
-        Dim qFilTxt As String = "", nTme As Integer = 0
-        qFilTxt = FormUtil.q_AppPth(True) & ActionHelpers.GetFileName("etc", -1, nTme)
+        Dim qFilTxt As String = ""
+        qFilTxt = FormUtil.q_AppPth(True) & ActionHelpers.GetFileName("etc", -1, 0)
         Try
             ' The file is written in Shift_JIS, and False overwrites the file rather than
             ' appending to it.
