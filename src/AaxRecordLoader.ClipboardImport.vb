@@ -311,8 +311,8 @@ zExit:
                                 End Try
                         End Select
                     Next
-                    .SetValue(nRetRowS + nClpRow - 1, 81 - 1, FormUtil.q_Dte(-1, False, 11))
-                    .SetValue(nRetRowS + nClpRow - 1, 85 - 1, (dIdzBas + nClpRow).ToString)
+                    .SetValue(nRetRowS + nClpRow - 1, z1ColAasUpd - 1, FormUtil.q_Dte(-1, False, 11))
+                    .SetValue(nRetRowS + nClpRow - 1, z1ColAasIdz - 1, (dIdzBas + nClpRow).ToString)
                     '=========================================================================================================
                 Next
             End With

@@ -55,7 +55,7 @@ Partial Module AaxRecordLoader
                         ' Text values are embedded as literals. Doubling each single quote keeps a
                         ' value such as O'Neil inside its quotes. The "" & turns an empty cell
                         ' into an empty string.
-                        Bsql = "[qIdz]" : Vsql = "'" & Replace("" & .GetValue(y - 1, 84), "'", "''") & "'"
+                        Bsql = "[qIdz]" : Vsql = "'" & Replace("" & .GetValue(y - 1, z1ColAasIdz - 1), "'", "''") & "'"
 
                         Bsql += ",[qStr01]" : Vsql += ",'" & Replace("" & .GetValue(y - 1, 1), "'", "''") & "'"
                         Bsql += ",[qStr02]" : Vsql += ",'" & Replace("" & .GetValue(y - 1, 2), "'", "''") & "'"
@@ -227,7 +227,7 @@ Partial Module AaxRecordLoader
                         Bsql += ",[nUpdDte]" : Vsql += "," & n_Dte("now").ToString
                         Bsql += ",[nUpdTme]" : Vsql += "," & n_Tme("now").ToString
 
-                        Bsql += ",[qUpdDte]" : Vsql += ",'" & Replace("" & .GetValue(y - 1, 80), "'", "''") & "'"
+                        Bsql += ",[qUpdDte]" : Vsql += ",'" & Replace("" & .GetValue(y - 1, z1ColAasUpd - 1), "'", "''") & "'"
 
                         ' Bsql and Vsql are built in lockstep, so each column name pairs with the
                         ' value at the same position. Adding a column to one list without the

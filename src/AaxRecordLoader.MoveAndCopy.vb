@@ -307,7 +307,7 @@ GotoEnd:
                     nRowAas = .RowCount
 
                     For nRow = 1 To nRowAas
-                        qIdz = CStr(.GetValue(nRow - 1, 84))
+                        qIdz = CStr(.GetValue(nRow - 1, z1ColAasIdz - 1))
 
                         qValS = CStr(.GetValue(nRow - 1, nHedTel + 1 - 1))
                         qVal = ""
@@ -441,7 +441,7 @@ SkipDel:
             With AppForms.o1FrmAas1
                 nRowD = .XssAas1.ActiveSheet.RowCount
 
-                AppConfig.IdzNewCopy = SpreadReader.qXss_GetTxt(.XssAas1, 85, nRowD)
+                AppConfig.IdzNewCopy = SpreadReader.qXss_GetTxt(.XssAas1, z1ColAasIdz, nRowD)
                 SpreadReader.aXss_SelFoc(.XssAas1, 2, nRowD)
             End With
         End If
@@ -469,11 +469,11 @@ GotoEnd:
             End With
 
             For nRow = 1 To nIdzS
-                qCopy = SpreadReader.qXss_GetClp(.XssAas1, 1, nRowA(nRow), 84, nRowA(nRow), False)
+                qCopy = SpreadReader.qXss_GetClp(.XssAas1, 1, nRowA(nRow), z1ColAasIdz - 1, nRowA(nRow), False)
                 qCopy = qCopy & Chr(9) & (jIdzBas + nRow).ToString
 
-                SpreadReader.aXss_SetClp(.XssAas1, 1, nRetRowS + nRow, 85, nRetRowS + nRow, qCopy, False, True)
-                SpreadReader.aXss_SetTxt(.XssAas1, 81, nRetRowS + nRow, qUpd)
+                SpreadReader.aXss_SetClp(.XssAas1, 1, nRetRowS + nRow, z1ColAasIdz, nRetRowS + nRow, qCopy, False, True)
+                SpreadReader.aXss_SetTxt(.XssAas1, z1ColAasUpd, nRetRowS + nRow, qUpd)
             Next nRow
 
             .XssAas1.ResumeLayout()

@@ -171,8 +171,8 @@ Partial Module AaxRecordLoader
                     .BindDataColumn(74, "nAahChkS")
                     .BindDataColumn(75, "qAahDteLast")
                     .BindDataColumn(76, "dAahSum")
-                    .BindDataColumn(80, "qUpdDte")
-                    .BindDataColumn(84, "qIdz")
+                    .BindDataColumn(z1ColAasUpd - 1, "qUpdDte")
+                    .BindDataColumn(z1ColAasIdz - 1, "qIdz")
                 End With
 
                 ' LoadHeaderArrays has to leave sLc and nLc with at least 13 elements, because the

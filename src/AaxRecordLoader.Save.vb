@@ -358,7 +358,7 @@ Partial Module AaxRecordLoader
                             ' The previous row's key is cleared so each UPDATE carries exactly one
                             ' parameter, matching the single "?" in its WHERE clause.
                             .Parameters.Clear()
-                            .Parameters.AddWithValue("?", If(SpreadReader.qXss_GetTxt(oXss, 85, nRow), ""))
+                            .Parameters.AddWithValue("?", If(SpreadReader.qXss_GetTxt(oXss, z1ColAasIdz, nRow), ""))
                             .CommandType = CommandType.Text
                             .ExecuteNonQuery()
                         End If
