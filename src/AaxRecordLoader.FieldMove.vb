@@ -11,33 +11,33 @@ Partial Module AaxRecordLoader
 
         'returnコードの初期化
         TryMoveData = False
-        Dim i_Cnt As Integer = 0, i_IdzS As Integer = 0
-        Dim q_PthFil As String = ""
+        Dim nGrp As Integer = 0, nIdzS As Integer = 0
+        Dim qPthFil As String = ""
         Dim qIdzA() As String
 
         ' Runs for -1, then 1 to nGrpS; 0 is skipped by the step below. When nGrpS is 0 the files
         ' for -1 and 1 are still both processed.
-        For i_Cnt = -1 To ActionHelpers.o1Max.GroupLimit
+        For nGrp = -1 To ActionHelpers.o1Max.GroupLimit
 
             ' Moving the loop counter to 1 here makes Next continue from 2, so no file number is
             ' visited twice.
-            If i_Cnt = 0 Then
-                i_Cnt = 1
+            If nGrp = 0 Then
+                nGrp = 1
             End If
 
-            q_PthFil = FormUtil.o0App.qFolTmp & ActionHelpers.GetFileName("bas", i_Cnt, 0)
+            qPthFil = FormUtil.o0App.qFolTmp & ActionHelpers.GetFileName("bas", nGrp, 0)
 
             ' A fresh array for each file, so IDs from the previous file never carry over. Slot 0
             ' stays unused because the reader fills from slot 1.
             ReDim qIdzA(ActionHelpers.o1Max.nAasRowS + 1)     '1ファイル分DIM
             ' The reader adds to the count it is given, so the count must start at zero for each
             ' file.
-            i_IdzS = 0
+            nIdzS = 0
 
             ' OrElse means changes are saved only when the ID list was read. The first failure
             ' ends the loop, and later files are not touched.
-            If TryReadIdList(q_PthFil, i_IdzS, qIdzA, nRetErr, qRetErr) = False _
-            OrElse SaveRecordChanges(q_PthFil, nRowA, i_IdzS, qIdzA, nRetErr, qRetErr) = False _
+            If TryReadIdList(qPthFil, nIdzS, qIdzA, nRetErr, qRetErr) = False _
+            OrElse SaveRecordChanges(qPthFil, nRowA, nIdzS, qIdzA, nRetErr, qRetErr) = False _
             Then
                 GoTo RtnOnly
             End If
