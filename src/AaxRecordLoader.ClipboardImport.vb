@@ -278,12 +278,12 @@ zExit:
         Dim bOk As Boolean = False
         Dim nClpRowS As Integer = 0, nClpColS As Integer = 0
         Dim nClpRow As Integer = 0, nClpCol As Integer = 0
-        Dim dIdzBas As Decimal = 0D
+        Dim jIdzBas As Decimal = 0D
         '================================================================================================================
         Dim aClpCol(0) As String 'OUR QCLP COTA TO BE TRANSFORMED INTO CELL ENTRIES (EACH NODE)...
         Dim aClpRow(0) As String 'OUR QCLP ROWS COTA (EVERY NODE IS A ROW)...
         '================================================================================================================
-        If ReadBaseIndex(FormUtil.o0App.nGrpNow, dIdzBas, nRetErr, qRetErr) Then
+        If ReadBaseIndex(FormUtil.o0App.nGrpNow, jIdzBas, nRetErr, qRetErr) Then
             '============================================================================================================
             FormUtil.a_ClpAryRow(qClp, nClpRowS, aClpRow)
             If aClpRow(nClpRowS) = "" Then 'LAST ROW EMPTY...
@@ -312,7 +312,7 @@ zExit:
                         End Select
                     Next
                     .SetValue(nRetRowS + nClpRow - 1, z1ColAasUpd - 1, FormUtil.q_Dte(-1, False, 11))
-                    .SetValue(nRetRowS + nClpRow - 1, z1ColAasIdz - 1, (dIdzBas + nClpRow).ToString)
+                    .SetValue(nRetRowS + nClpRow - 1, z1ColAasIdz - 1, (jIdzBas + nClpRow).ToString)
                     '=========================================================================================================
                 Next
             End With

@@ -255,7 +255,7 @@ Partial Friend Module AaxRecordLoader
 
         Dim b_FilExs As Boolean
         Dim qLclPth As String
-        Dim nRowS As Integer = 0
+        Dim nAns As Integer = 0
         ' The local file sits under the application path and not the data folder, so it holds
         ' per-PC settings, separate from the shared database.
         qLclPth = q_AppPth(True) & ActionHelpers.GetFileName("etc", -1, 0)
@@ -336,10 +336,10 @@ Partial Friend Module AaxRecordLoader
                 q0Ttl = "■ ファイルエラー ■"
                 ' Any reply other than 2 means ignore and continue, so execution falls through to
                 ' the success path below with LocalData only partly loaded.
-                nRowS = MessageForm.n_MsgBox(2, q0Msg, q0Ttl, 30, True)
+                nAns = MessageForm.n_MsgBox(2, q0Msg, q0Ttl, 30, True)
                 ' A reply of 2 returns False with the Err number and text so the caller can show
                 ' the error and offer a retry.
-                If nRowS = 2 Then
+                If nAns = 2 Then
                     With Err()
                         nRetErr = .Number
                         qRetErr = .Description

@@ -403,23 +403,23 @@ GotoEnd:
         Dim nRow As Integer = 0
         Dim nRowS As Integer = 0
         Dim nRowD As Integer = 0
-        Dim nIdzBas As Decimal = 0
+        Dim jIdzBas As Decimal = 0
         Dim qUpd As String = ""
 
         qUpd = FormUtil.q_Dte(-1, False, 11)
 
         '①採番取得更新(TblFil)－並行処理可能
-        If Not ReadBaseIndex(nGrpNow, nIdzBas, nRetErr, qRetErr) Then
+        If Not ReadBaseIndex(nGrpNow, jIdzBas, nRetErr, qRetErr) Then
             GoTo GotoEnd
         End If
 
         '②新規追加
-        If Not AppendCopiedRows(nIdzS, nIdzBas, qUpd, nRowA, nRowS, nRetErr, qRetErr) Then
+        If Not AppendCopiedRows(nIdzS, jIdzBas, qUpd, nRowA, nRowS, nRetErr, qRetErr) Then
             GoTo GotoEnd
         End If
 
         '③既存更新
-        If Not CopyOrMoveDbRows(bMve, nGrpNow, nIdzS, nIdzBas, qUpd, qIdzA, nRetErr, qRetErr) Then
+        If Not CopyOrMoveDbRows(bMve, nGrpNow, nIdzS, jIdzBas, qUpd, qIdzA, nRetErr, qRetErr) Then
             With AppForms.o1FrmAas1.XssAas1.ActiveSheet
                 .RowCount = nRowS
             End With

@@ -495,7 +495,7 @@ Partial Module AaxRecordLoader
 
         ' The index is a Decimal so that a 16-digit key is added to exactly. A Double cannot hold
         ' every integer of that size.
-        Dim nIdxCls As Decimal = 0
+        Dim jIdzBas As Decimal = 0
 
         Dim qIdzNew As String = ""
         Dim oAaxStr As AaxStr = Nothing
@@ -505,10 +505,10 @@ Partial Module AaxRecordLoader
         If Not bZzf_NewTpl1("1000000000000000", oAaxStr, nRetErr, qRetErr) Then Exit Function
 
         'Get new BasIdz
-        If Not ReadBaseIndex(o0App.nGrpNow, nIdxCls, nRetErr, qRetErr) Then Exit Function
+        If Not ReadBaseIndex(o0App.nGrpNow, jIdzBas, nRetErr, qRetErr) Then Exit Function
         ' The new key is the highest base index plus one, as a digit string. For example,
         ' 1000000000000041 becomes "1000000000000042".
-        qIdzNew = System.Decimal.Add(nIdxCls, 1).ToString
+        qIdzNew = System.Decimal.Add(jIdzBas, 1).ToString
 
         'Copy to NewBasIdz
         If CreateTemplateRecord(qIdzNew, oAaxStr, nRetErr, qRetErr) Then
