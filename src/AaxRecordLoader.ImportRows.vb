@@ -25,8 +25,6 @@ Partial Module AaxRecordLoader
         Dim qFrzNamx As String = GetDataFolder() & GetFileName("bas", o0App.nGrpNow, 0)
         Dim cTrn As System.Data.OleDb.OleDbTransaction
 
-        Dim s As Integer
-
         cTrn = Nothing
         Dim cDbe As New System.Data.OleDb.OleDbConnection
         Try
@@ -233,7 +231,7 @@ Partial Module AaxRecordLoader
                         ' value at the same position. Adding a column to one list without the
                         ' other shifts every later value.
                         cCmd.CommandText = "INSERT INTO TblAax(" & Bsql & ") VALUES (" & Vsql & ");"
-                        s = cCmd.ExecuteNonQuery()
+                        cCmd.ExecuteNonQuery()
 
                     Next
                 End With
