@@ -320,7 +320,7 @@ Partial Module AaxRecordLoader
         cn.Close()
     End Function
     ''' <summary>
-    ''' Saves every sheet row marked by the check read with iCodChk, each as its own UPDATE keyed by
+    ''' Saves every sheet row marked by the check read with nColChk, each as its own UPDATE keyed by
     ''' the text read from that row with qXss_GetTxt.
     ''' </summary>
     Private Function SaveChangedRows(ByRef oXss As FarPoint.Win.Spread.FpSpread, _
@@ -332,7 +332,7 @@ Partial Module AaxRecordLoader
         SaveChangedRows = False
         Dim nRow As Integer = 0
         Dim qFilTbl As String = "", sql As String = ""
-        Dim iCodChk As Integer = 86
+        Dim nColChk As Integer = 86
         Dim tr As OleDb.OleDbTransaction
         qFilTbl = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", FormUtil.o0App.nGrpNow, 0)
         tr = Nothing
@@ -352,7 +352,7 @@ Partial Module AaxRecordLoader
                     ' Rows run from 1 to RowCount inclusive. With no marked rows the empty
                     ' transaction is committed and the function returns True.
                     For nRow = 1 To nRowS
-                        If SpreadReader.bXss_GetChk(oXss, iCodChk, nRow) Then
+                        If SpreadReader.bXss_GetChk(oXss, nColChk, nRow) Then
                             sql = qZzf_SetSqlChg(oXss, nRow)
                             .CommandText = "UPDATE TblAax SET " & sql & " WHERE [qIdz]=?;"
                             ' The previous row's key is cleared so each UPDATE carries exactly one
