@@ -10,78 +10,78 @@ Partial Module AaxRecordLoader
         Dim qClp As String
         Dim qDte(13) As String
         Dim qSql As String
-        Dim nCol As Integer
+        Dim nRowIdx As Integer
 
         qSql = ""
         qClp = ""
 
-        nCol = nRow - 1
+        nRowIdx = nRow - 1
         With oXss.ActiveSheet
 
-            qSql = "[qIdz]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qIdz)) & "'"
+            qSql = "[qIdz]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qIdz)) & "'"
 
             '文字
-            qSql = qSql & ",[qStr01]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr01)) & "'"
-            qSql = qSql & ",[qStr02]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr02)) & "'"
-            qSql = qSql & ",[qStr03]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr03)) & "'"
-            qSql = qSql & ",[qStr04]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr04)) & "'"
-            qSql = qSql & ",[qStr05]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr05)) & "'"
-            qSql = qSql & ",[qStr06]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr06)) & "'"
-            qSql = qSql & ",[qStr07]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr07)) & "'"
-            qSql = qSql & ",[qStr08]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr08)) & "'"
-            qSql = qSql & ",[qStr09]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr09)) & "'"
-            qSql = qSql & ",[qStr10]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr10)) & "'"
-            qSql = qSql & ",[qStr11]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr11)) & "'"
-            qSql = qSql & ",[qStr12]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr12)) & "'"
-            qSql = qSql & ",[qStr13]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr13)) & "'"
-            qSql = qSql & ",[qStr14]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr14)) & "'"
-            qSql = qSql & ",[qStr15]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr15)) & "'"
-            qSql = qSql & ",[qStr16]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr16)) & "'"
-            qSql = qSql & ",[qStr17]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr17)) & "'"
-            qSql = qSql & ",[qStr18]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr18)) & "'"
-            qSql = qSql & ",[qStr19]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr19)) & "'"
-            qSql = qSql & ",[qStr20]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr20)) & "'"
-            qSql = qSql & ",[qStr21]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr21)) & "'"
-            qSql = qSql & ",[qStr22]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr22)) & "'"
-            qSql = qSql & ",[qStr23]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr23)) & "'"
-            qSql = qSql & ",[qStr24]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr24)) & "'"
-            qSql = qSql & ",[qStr25]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr25)) & "'"
-            qSql = qSql & ",[qStr26]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr26)) & "'"
-            qSql = qSql & ",[qStr27]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr27)) & "'"
-            qSql = qSql & ",[qStr28]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr28)) & "'"
-            qSql = qSql & ",[qStr29]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr29)) & "'"
-            qSql = qSql & ",[qStr30]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr30)) & "'"
-            qSql = qSql & ",[qStr31]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr31)) & "'"
-            qSql = qSql & ",[qStr32]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr32)) & "'"
-            qSql = qSql & ",[qStr33]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr33)) & "'"
-            qSql = qSql & ",[qStr34]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr34)) & "'"
-            qSql = qSql & ",[qStr35]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr35)) & "'"
-            qSql = qSql & ",[qStr36]='" & q_RplApoDQ(.GetValue(nCol, zz4_FpSpdTrn_CLM.qStr36)) & "'"
+            qSql = qSql & ",[qStr01]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr01)) & "'"
+            qSql = qSql & ",[qStr02]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr02)) & "'"
+            qSql = qSql & ",[qStr03]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr03)) & "'"
+            qSql = qSql & ",[qStr04]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr04)) & "'"
+            qSql = qSql & ",[qStr05]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr05)) & "'"
+            qSql = qSql & ",[qStr06]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr06)) & "'"
+            qSql = qSql & ",[qStr07]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr07)) & "'"
+            qSql = qSql & ",[qStr08]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr08)) & "'"
+            qSql = qSql & ",[qStr09]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr09)) & "'"
+            qSql = qSql & ",[qStr10]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr10)) & "'"
+            qSql = qSql & ",[qStr11]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr11)) & "'"
+            qSql = qSql & ",[qStr12]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr12)) & "'"
+            qSql = qSql & ",[qStr13]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr13)) & "'"
+            qSql = qSql & ",[qStr14]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr14)) & "'"
+            qSql = qSql & ",[qStr15]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr15)) & "'"
+            qSql = qSql & ",[qStr16]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr16)) & "'"
+            qSql = qSql & ",[qStr17]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr17)) & "'"
+            qSql = qSql & ",[qStr18]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr18)) & "'"
+            qSql = qSql & ",[qStr19]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr19)) & "'"
+            qSql = qSql & ",[qStr20]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr20)) & "'"
+            qSql = qSql & ",[qStr21]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr21)) & "'"
+            qSql = qSql & ",[qStr22]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr22)) & "'"
+            qSql = qSql & ",[qStr23]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr23)) & "'"
+            qSql = qSql & ",[qStr24]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr24)) & "'"
+            qSql = qSql & ",[qStr25]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr25)) & "'"
+            qSql = qSql & ",[qStr26]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr26)) & "'"
+            qSql = qSql & ",[qStr27]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr27)) & "'"
+            qSql = qSql & ",[qStr28]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr28)) & "'"
+            qSql = qSql & ",[qStr29]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr29)) & "'"
+            qSql = qSql & ",[qStr30]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr30)) & "'"
+            qSql = qSql & ",[qStr31]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr31)) & "'"
+            qSql = qSql & ",[qStr32]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr32)) & "'"
+            qSql = qSql & ",[qStr33]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr33)) & "'"
+            qSql = qSql & ",[qStr34]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr34)) & "'"
+            qSql = qSql & ",[qStr35]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr35)) & "'"
+            qSql = qSql & ",[qStr36]='" & q_RplApoDQ(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qStr36)) & "'"
 
             '文字CP
             qClp = ""
             For i = 2 To 37
                 If i = 37 Then
-                    qClp = qClp & q_RplApoDQ(.GetValue(nCol, i - 1))
+                    qClp = qClp & q_RplApoDQ(.GetValue(nRowIdx, i - 1))
                 Else
-                    qClp = qClp & q_RplApoDQ(.GetValue(nCol, i - 1)) & vbCrLf
+                    qClp = qClp & q_RplApoDQ(.GetValue(nRowIdx, i - 1)) & vbCrLf
                 End If
             Next
             qSql = qSql & ",[qClpStr]='" & qClp & "'"
 
             '日付
-            qDte(1) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte01)
-            qDte(2) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte02)
-            qDte(3) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte03)
-            qDte(4) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte04)
-            qDte(5) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte05)
-            qDte(6) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte06)
-            qDte(7) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte07)
-            qDte(8) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte08)
-            qDte(9) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte09)
-            qDte(10) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte10)
-            qDte(11) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte11)
-            qDte(12) = .GetValue(nCol, zz4_FpSpdTrn_CLM.qDte12)
+            qDte(1) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte01)
+            qDte(2) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte02)
+            qDte(3) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte03)
+            qDte(4) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte04)
+            qDte(5) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte05)
+            qDte(6) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte06)
+            qDte(7) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte07)
+            qDte(8) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte08)
+            qDte(9) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte09)
+            qDte(10) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte10)
+            qDte(11) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte11)
+            qDte(12) = .GetValue(nRowIdx, zz4_FpSpdTrn_CLM.qDte12)
 
             '[n]
             qSql = qSql & ",[nDte01]=" & n_Dte(qDte(1))
@@ -123,51 +123,51 @@ Partial Module AaxRecordLoader
             qSql = qSql & ",[qClpDte]='" & q_RplApoDQ(qClp) & "'"
 
             '数値
-            qSql = qSql & ",[dNum01]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum01)))
-            qSql = qSql & ",[dNum02]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum02)))
-            qSql = qSql & ",[dNum03]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum03)))
-            qSql = qSql & ",[dNum04]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum04)))
-            qSql = qSql & ",[dNum05]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum05)))
-            qSql = qSql & ",[dNum06]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum06)))
-            qSql = qSql & ",[dNum07]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum07)))
-            qSql = qSql & ",[dNum08]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum08)))
-            qSql = qSql & ",[dNum09]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum09)))
-            qSql = qSql & ",[dNum10]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum10)))
-            qSql = qSql & ",[dNum11]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum11)))
-            qSql = qSql & ",[dNum12]=" & Str(Val(.GetValue(nCol, zz4_FpSpdTrn_CLM.dNum12)))
+            qSql = qSql & ",[dNum01]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum01)))
+            qSql = qSql & ",[dNum02]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum02)))
+            qSql = qSql & ",[dNum03]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum03)))
+            qSql = qSql & ",[dNum04]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum04)))
+            qSql = qSql & ",[dNum05]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum05)))
+            qSql = qSql & ",[dNum06]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum06)))
+            qSql = qSql & ",[dNum07]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum07)))
+            qSql = qSql & ",[dNum08]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum08)))
+            qSql = qSql & ",[dNum09]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum09)))
+            qSql = qSql & ",[dNum10]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum10)))
+            qSql = qSql & ",[dNum11]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum11)))
+            qSql = qSql & ",[dNum12]=" & Str(Val(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.dNum12)))
 
             '数値CP
             qClp = ""
             For i = 50 To 61
                 If i = 61 Then
-                    qClp = qClp & .GetValue(nCol, i - 1)
+                    qClp = qClp & .GetValue(nRowIdx, i - 1)
                 Else
-                    qClp = qClp & .GetValue(nCol, i - 1) & vbCrLf
+                    qClp = qClp & .GetValue(nRowIdx, i - 1) & vbCrLf
                 End If
             Next
             qSql = qSql & ",[qClpNum]='" & q_RplApoDQ(qClp) & "'"
 
             'チェック
-            qSql = qSql & ",[bChk01]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk01))
-            qSql = qSql & ",[bChk02]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk02))
-            qSql = qSql & ",[bChk03]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk03))
-            qSql = qSql & ",[bChk04]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk04))
-            qSql = qSql & ",[bChk05]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk05))
-            qSql = qSql & ",[bChk06]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk06))
-            qSql = qSql & ",[bChk07]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk07))
-            qSql = qSql & ",[bChk08]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk08))
-            qSql = qSql & ",[bChk09]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk09))
-            qSql = qSql & ",[bChk10]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk10))
-            qSql = qSql & ",[bChk11]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk11))
-            qSql = qSql & ",[bChk12]=" & CBool(.GetValue(nCol, zz4_FpSpdTrn_CLM.bChk12))
+            qSql = qSql & ",[bChk01]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk01))
+            qSql = qSql & ",[bChk02]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk02))
+            qSql = qSql & ",[bChk03]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk03))
+            qSql = qSql & ",[bChk04]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk04))
+            qSql = qSql & ",[bChk05]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk05))
+            qSql = qSql & ",[bChk06]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk06))
+            qSql = qSql & ",[bChk07]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk07))
+            qSql = qSql & ",[bChk08]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk08))
+            qSql = qSql & ",[bChk09]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk09))
+            qSql = qSql & ",[bChk10]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk10))
+            qSql = qSql & ",[bChk11]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk11))
+            qSql = qSql & ",[bChk12]=" & CBool(.GetValue(nRowIdx, zz4_FpSpdTrn_CLM.bChk12))
 
             'チェックCP
             qClp = ""
             For i = 62 To 73
                 If i = 73 Then
-                    qClp = qClp & .GetValue(nCol, i - 1)
+                    qClp = qClp & .GetValue(nRowIdx, i - 1)
                 Else
-                    qClp = qClp & .GetValue(nCol, i - 1) & vbCrLf
+                    qClp = qClp & .GetValue(nRowIdx, i - 1) & vbCrLf
                 End If
             Next
             qSql = qSql & ",[qClpChk]='" & q_RplApoDQ(qClp) & "'"
