@@ -22,7 +22,7 @@ Partial Module AaxRecordLoader
 
         ' The database file is picked by the "bas" type and the current group, so a group change
         ' between calls writes to a different file.
-        Dim qFrzNamx As String = GetDataFolder() & GetFileName("bas", o0App.nGrpNow, 0)
+        Dim qFilNme As String = GetDataFolder() & GetFileName("bas", o0App.nGrpNow, 0)
         Dim cTrn As System.Data.OleDb.OleDbTransaction
 
         cTrn = Nothing
@@ -30,7 +30,7 @@ Partial Module AaxRecordLoader
         Try
             Dim cCmd As New System.Data.OleDb.OleDbCommand
 
-            If Not bMdb_Open(cDbe, qFrzNamx, _
+            If Not bMdb_Open(cDbe, qFilNme, _
                 "DB_PASSWORD", nRetErr, qRetErr) Then GoTo ExitPos
             With cCmd
                 .Connection = cDbe
