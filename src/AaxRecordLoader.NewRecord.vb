@@ -18,13 +18,9 @@ Partial Module AaxRecordLoader
         '***********
         'Get PthFil
         '***********
-        Dim qFolDat As String = GetDataFolder()
         ' Presets always come from index 0, not the current group, unlike the insert below, which
         ' uses o0App.nGrpNow.
-        Dim QIdtCls As String = "bas"
-        Dim nIdxCls As Integer = 0
-        Dim nSeqClsNow As Integer = 0
-        q1PthFilDat = qFolDat & GetFileName(QIdtCls, nIdxCls, nSeqClsNow)
+        q1PthFilDat = GetDataFolder() & GetFileName("bas", 0, 0)
 
         Dim Cnn As New System.Data.OleDb.OleDbConnection()
         Try
@@ -138,12 +134,8 @@ Partial Module AaxRecordLoader
         '***********
         'Get PthFil
         '***********
-        Dim qFolDat As String = GetDataFolder()
-        Dim QIdtCls As String = "bas"
         ' Unlike LoadPresets, the target file follows the current group.
-        Dim nIdxCls As Integer = o0App.nGrpNow
-        Dim nSeqClsNow As Integer = 0
-        q1File = qFolDat & GetFileName(QIdtCls, nIdxCls, nSeqClsNow)
+        q1File = GetDataFolder() & GetFileName("bas", o0App.nGrpNow, 0)
 
         ' The transaction is declared outside the Try so the Finally block can roll it back or
         ' dispose of it.
@@ -503,7 +495,7 @@ Partial Module AaxRecordLoader
 
         ' The index is a Decimal so that a 16-digit key is added to exactly. A Double cannot hold
         ' every integer of that size.
-        Dim nIdxCls As Decimal = 0
+        Dim jIdzBas As Decimal = 0
 
         Dim qIdzNew As String = ""
         Dim oAaxStr As AaxStr = Nothing
@@ -513,10 +505,10 @@ Partial Module AaxRecordLoader
         If Not bZzf_NewTpl1("1000000000000000", oAaxStr, nRetErr, qRetErr) Then Exit Function
 
         'Get new BasIdz
-        If Not ReadBaseIndex(o0App.nGrpNow, nIdxCls, nRetErr, qRetErr) Then Exit Function
+        If Not ReadBaseIndex(o0App.nGrpNow, jIdzBas, nRetErr, qRetErr) Then Exit Function
         ' The new key is the highest base index plus one, as a digit string. For example,
         ' 1000000000000041 becomes "1000000000000042".
-        qIdzNew = System.Decimal.Add(nIdxCls, 1).ToString
+        qIdzNew = System.Decimal.Add(jIdzBas, 1).ToString
 
         'Copy to NewBasIdz
         If CreateTemplateRecord(qIdzNew, oAaxStr, nRetErr, qRetErr) Then

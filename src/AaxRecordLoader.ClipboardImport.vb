@@ -157,9 +157,7 @@ Partial Friend Module AaxRecordLoader
         Dim qFilNme As String = ""
         Dim qRowSCnt As String = ""
         '================================================================================================================
-        Dim qBasDir As String = ActionHelpers.GetDataFolder()
-        Dim qPfx As String = "bas", nGrp_Fil As Integer = nGrp
-        qFilNme = qBasDir & ActionHelpers.GetFileName(qPfx, nGrp_Fil, 0)
+        qFilNme = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", nGrp, 0)
         '================================================================================================================
         Dim oDbCon As New OleDbConnection
         Try
@@ -212,9 +210,7 @@ zExit:
             Dim oDbCmd As New OleDbCommand
             For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
                 '============================================================================================================
-                Dim qBasDir As String = ActionHelpers.GetDataFolder()
-                Dim qPfx As String = "bas", nGrp_Fil As Integer = nGrp
-                qFilNme = qBasDir & ActionHelpers.GetFileName(qPfx, nGrp_Fil, 0)
+                qFilNme = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", nGrp, 0)
                 '============================================================================================================
                 If AccessDatabase.bMdb_Open(oDbCon, qFilNme, "<database-password>", nRetErr, qRetErr) Then
                     '============================================================================================================
@@ -233,8 +229,7 @@ zExit:
             '================================================================================================================
             'GET DMY GRP Info
             '================================================================================================================
-            Dim qSveDir As String = ActionHelpers.GetDataFolder(), qSvePfx As String = "bas", nSveFil As Integer = -2
-            Dim qSveFilNme As String = qSveDir & ActionHelpers.GetFileName(qSvePfx, nSveFil, 0)
+            Dim qSveFilNme As String = ActionHelpers.GetDataFolder() & ActionHelpers.GetFileName("bas", -2, 0)
             FormUtil.b0Dmy = FormUtil.b_GrpSve(qSveFilNme, 0, 0, 0, "")
             '================================================================================================================
         Catch ex As Exception
@@ -283,12 +278,12 @@ zExit:
         Dim bOk As Boolean = False
         Dim nClpRowS As Integer = 0, nClpColS As Integer = 0
         Dim nClpRow As Integer = 0, nClpCol As Integer = 0
-        Dim dIdzBas As Decimal = 0D
+        Dim jIdzBas As Decimal = 0D
         '================================================================================================================
         Dim aClpCol(0) As String 'OUR QCLP COTA TO BE TRANSFORMED INTO CELL ENTRIES (EACH NODE)...
         Dim aClpRow(0) As String 'OUR QCLP ROWS COTA (EVERY NODE IS A ROW)...
         '================================================================================================================
-        If ReadBaseIndex(FormUtil.o0App.nGrpNow, dIdzBas, nRetErr, qRetErr) Then
+        If ReadBaseIndex(FormUtil.o0App.nGrpNow, jIdzBas, nRetErr, qRetErr) Then
             '============================================================================================================
             FormUtil.a_ClpAryRow(qClp, nClpRowS, aClpRow)
             If aClpRow(nClpRowS) = "" Then 'LAST ROW EMPTY...
@@ -316,8 +311,8 @@ zExit:
                                 End Try
                         End Select
                     Next
-                    .SetValue(nRetRowS + nClpRow - 1, 81 - 1, FormUtil.q_Dte(-1, False, 11))
-                    .SetValue(nRetRowS + nClpRow - 1, 85 - 1, (dIdzBas + nClpRow).ToString)
+                    .SetValue(nRetRowS + nClpRow - 1, z1ColAasUpd - 1, FormUtil.q_Dte(-1, False, 11))
+                    .SetValue(nRetRowS + nClpRow - 1, z1ColAasIdz - 1, (jIdzBas + nClpRow).ToString)
                     '=========================================================================================================
                 Next
             End With

@@ -20,23 +20,17 @@ Partial Module AaxRecordLoader
         Dim Qsql As String
         Dim Vsql As String
 
-        Dim qFrzPth As String = GetDataFolder()
-        Dim qFrzTyp As String = "bas"
-        Dim nGrp As Integer = o0App.nGrpNow
-        Dim nFilRet As Integer
         ' The database file is picked by the "bas" type and the current group, so a group change
         ' between calls writes to a different file.
-        Dim qFrzNamx As String = qFrzPth & GetFileName(qFrzTyp, nGrp, nFilRet)
+        Dim qFilNme As String = GetDataFolder() & GetFileName("bas", o0App.nGrpNow, 0)
         Dim cTrn As System.Data.OleDb.OleDbTransaction
-
-        Dim s As Integer
 
         cTrn = Nothing
         Dim cDbe As New System.Data.OleDb.OleDbConnection
         Try
             Dim cCmd As New System.Data.OleDb.OleDbCommand
 
-            If Not bMdb_Open(cDbe, qFrzNamx, _
+            If Not bMdb_Open(cDbe, qFilNme, _
                 "DB_PASSWORD", nRetErr, qRetErr) Then GoTo ExitPos
             With cCmd
                 .Connection = cDbe
@@ -59,7 +53,7 @@ Partial Module AaxRecordLoader
                         ' Text values are embedded as literals. Doubling each single quote keeps a
                         ' value such as O'Neil inside its quotes. The "" & turns an empty cell
                         ' into an empty string.
-                        Bsql = "[qIdz]" : Vsql = "'" & Replace("" & .GetValue(y - 1, 84), "'", "''") & "'"
+                        Bsql = "[qIdz]" : Vsql = "'" & Replace("" & .GetValue(y - 1, z1ColAasIdz - 1), "'", "''") & "'"
 
                         Bsql += ",[qStr01]" : Vsql += ",'" & Replace("" & .GetValue(y - 1, 1), "'", "''") & "'"
                         Bsql += ",[qStr02]" : Vsql += ",'" & Replace("" & .GetValue(y - 1, 2), "'", "''") & "'"
@@ -231,13 +225,13 @@ Partial Module AaxRecordLoader
                         Bsql += ",[nUpdDte]" : Vsql += "," & n_Dte("now").ToString
                         Bsql += ",[nUpdTme]" : Vsql += "," & n_Tme("now").ToString
 
-                        Bsql += ",[qUpdDte]" : Vsql += ",'" & Replace("" & .GetValue(y - 1, 80), "'", "''") & "'"
+                        Bsql += ",[qUpdDte]" : Vsql += ",'" & Replace("" & .GetValue(y - 1, z1ColAasUpd - 1), "'", "''") & "'"
 
                         ' Bsql and Vsql are built in lockstep, so each column name pairs with the
                         ' value at the same position. Adding a column to one list without the
                         ' other shifts every later value.
                         cCmd.CommandText = "INSERT INTO TblAax(" & Bsql & ") VALUES (" & Vsql & ");"
-                        s = cCmd.ExecuteNonQuery()
+                        cCmd.ExecuteNonQuery()
 
                     Next
                 End With
