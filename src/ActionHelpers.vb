@@ -24,9 +24,7 @@ Partial Module ActionHelpers
 
         Dim nRow As Integer = 0
 
-        Dim oAab1 As InspectionSheetForm = o1FrmAab1
-
-        Dim shtXss1 As FarPoint.Win.Spread.SheetView = oAab1.XssAab1.ActiveSheet
+        Dim shtXss1 As FarPoint.Win.Spread.SheetView = o1FrmAab1.XssAab1.ActiveSheet
 
         For nRow = 25 To 36
             Try
@@ -41,9 +39,7 @@ Partial Module ActionHelpers
 
         shtXss1 = Nothing
 
-        Call aXss_SetTxt(oAab1.XssAab2, 1, 21, "チェック数：" & nRetChkS)
-
-        oAab1 = Nothing
+        Call aXss_SetTxt(o1FrmAab1.XssAab2, 1, 21, "チェック数：" & nRetChkS)
 
     End Sub
 
