@@ -12,7 +12,7 @@ Partial Module ActionHelpers
         ' bChkDiaFin is set.
         If (MessageForm.n_MsgBox(2, FormUtil.q0Msg, FormUtil.q0Ttl, 30, True) = 1) Then
             Call FormUtil.a_FolDelMak(FormUtil.o0App.qFolTmp)
-            If (CBool(AaxRecordLoader.IniData.CheckDialogFinish)) Then
+            If (AaxRecordLoader.IniData.CheckDialogFinish) Then
                 FormUtil.q0Msg = "ローカルPCの暫定データを クリアしました。"
                 FormUtil.q0Ttl = "■ ローカルクリア ■"
                 FormUtil.n0Dmy = MessageForm.n_MsgBox(1, FormUtil.q0Msg, FormUtil.q0Ttl, 10, True)
