@@ -123,8 +123,6 @@ Partial Module ActionHelpers
 	Sub FindBarcodeRow()
 		'バーコードから、該当者を探し、カーソル移動する
 		
-		Dim bEnt As Boolean = True	'処理実行
-
 		Dim bFnd As Boolean = False	'該当者あり
 		Dim nBcd As Integer = 0
 		Dim nBcdMax As Integer = 0
@@ -249,8 +247,7 @@ Partial Module ActionHelpers
 							
 						End With
 						
-						' bEnt is never changed, so this tests bFnd alone.
-						If bFnd = bEnt Then
+						If bFnd Then
 							
 							'該当者あり
 							

@@ -441,7 +441,6 @@ PRC_ERR:
     ''' </summary>
     Public Sub QuickFind()
         '一発検索
-        Dim b0Rel As Boolean
         Dim b0Fnd As Boolean
         Dim i0Rel As Integer
         Dim i0Cnt As Integer
@@ -451,7 +450,6 @@ PRC_ERR:
         Dim i0Ipf As Integer
         Dim q0Ipf As String
 
-        b0Rel = True
         b0Fnd = False
         i0Rel = 0
         i0Cnt = 0
@@ -489,8 +487,7 @@ PRC_ERR:
                 End If
             Loop Until i0Cnt = i0Row
         End With
-        ' b0Rel is never changed from True, so this branch runs only when a match was found.
-        If b0Fnd = b0Rel Then
+        If b0Fnd Then
             ' After a match the aab screen opens only if bChkIpfAab is set.
             If AaxRecordLoader.IniData.CheckImportAab = True Then
                 AppForms.o1FrmAaa1.aAaa_Aaa("aab")
