@@ -5,8 +5,6 @@ Imports C1.Win.C1Command
 Imports FarPoint.Win.Spread
 Partial Module ActionHelpers
 
-	Private CurrentTitle As String
-
 	''' <summary>
 	''' Fills the age and years-of-membership cells. A missing or unreadable date shows "－" instead
 	''' of a number.

@@ -328,7 +328,7 @@ Bye:
     Private Function ChangePrinter(ByVal nOdr As Integer) As Boolean
         ' Static keeps the printer name between calls. Case 1 must run before case 2, otherwise
         ' case 2 passes an empty name.
-        Static CurrentTitle As String = ""
+        Static qPrtOld As String = ""
         Dim bRet As Boolean = False
 
         Select Case nOdr
@@ -336,11 +336,11 @@ Bye:
                 ' A new PrintDocument starts with the system default printer, so this records the
                 ' printer that was active before the change.
                 With New System.Drawing.Printing.PrintDocument
-                    CurrentTitle = .PrinterSettings.PrinterName
+                    qPrtOld = .PrinterSettings.PrinterName
                 End With
                 If (bSrt_PrtChgWMI()) Then Else GoTo Bye
             Case 2  'Print Set WMI
-                b0Dmy = bSrt_PrtSetWMI(CurrentTitle)
+                b0Dmy = bSrt_PrtSetWMI(qPrtOld)
         End Select
 
         bRet = True
