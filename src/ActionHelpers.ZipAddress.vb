@@ -358,7 +358,7 @@ abt:
     '----------------------------------------------------------------------------------------------------
     Sub aZzc_ZipAdr1(ByVal qPthFil As String, ByVal nHedZ As Integer, ByVal nHedA As Integer)
 
-        Dim nCnt As Integer = 0, nMax As Integer = 0, nRet As Integer = 0
+        Dim nErr As Integer = 0, nCnd As Integer = 0, nRet As Integer = 0
         Dim qMsg As String = "", qZip As String = ""
         Dim qCndA(0) As String
         
@@ -382,10 +382,10 @@ abt:
                     
 zip:
         If AccessDatabase.bMdb_ZipAdr(1, AaxRecordLoader.IniData.bChkZipPrf, AaxRecordLoader.IniData.bChkZipWid, _
-                            qPthFil, qZip, "：", nRet, qCndA, nCnt, qMsg) = False Then
-            ' Retries by jumping back while b_ErrRetry returns True. nCnt is passed in each time,
+                            qPthFil, qZip, "：", nRet, qCndA, nErr, qMsg) = False Then
+            ' Retries by jumping back while b_ErrRetry returns True. nErr is passed in each time,
             ' so that call decides when to stop.
-            If My.Forms.MessageForm.b_ErrRetry(nCnt, "ファイルエラー", qMsg) = True Then GoTo zip
+            If My.Forms.MessageForm.b_ErrRetry(nErr, "ファイルエラー", qMsg) = True Then GoTo zip
             Exit Sub
         End If
         
@@ -415,8 +415,8 @@ zip:
                     .Selection = 1
                     .SelectionCount = nRet
                   
-                    For nMax = 1 To nRet
-                        oClp.Append(qCndA(nMax) & vbCrLf)
+                    For nCnd = 1 To nRet
+                        oClp.Append(qCndA(nCnd) & vbCrLf)
                     Next
                     .ClipText = oClp.ToString
                 End With
@@ -436,7 +436,7 @@ zip:
     '----------------------------------------------------------------------------------------------------
     Sub aZzc_ZipAdr2(ByVal qPthFil As String, ByVal nHedZ As Integer, ByVal nHedA As Integer)
 
-        Dim nCnt As Integer = 0, nMax As Integer = 0, nRet As Integer = 0
+        Dim nErr As Integer = 0, nCnd As Integer = 0, nRet As Integer = 0
         Dim qMsg As String = "", qAdr As String = ""
         Dim qCndA(0) As String
         
@@ -459,8 +459,8 @@ zip:
         
 adr:
         If AccessDatabase.bMdb_ZipAdr(2, AaxRecordLoader.IniData.bChkZipPrf, AaxRecordLoader.IniData.bChkZipWid, _
-                            qPthFil, qAdr, "：", nRet, qCndA, nCnt, qMsg) = False Then
-            If My.Forms.MessageForm.b_ErrRetry(nCnt, "ファイルエラー", qMsg) = True Then GoTo adr
+                            qPthFil, qAdr, "：", nRet, qCndA, nErr, qMsg) = False Then
+            If My.Forms.MessageForm.b_ErrRetry(nErr, "ファイルエラー", qMsg) = True Then GoTo adr
             Exit Sub
         End If
         
@@ -489,8 +489,8 @@ adr:
                     .Selection = 1
                     .SelectionCount = nRet
                     
-                    For nMax = 1 To nRet
-                        oClp.Append(qCndA(nMax) & vbCrLf)
+                    For nCnd = 1 To nRet
+                        oClp.Append(qCndA(nCnd) & vbCrLf)
                     Next
                     .ClipText = oClp.ToString()
                 End With
