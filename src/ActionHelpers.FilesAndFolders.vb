@@ -187,7 +187,7 @@ Bye:
 
         With AppForms.o1FrmAas1
 
-            SpreadReader.aXss_ColWidFil(.XssAas1, 2, 85, AaxRecordLoader.LocalData.ClipboardAasWidth)
+            SpreadReader.aXss_ColWidFil(.XssAas1, 2, z1ColAasIdz, AaxRecordLoader.LocalData.ClipboardAasWidth)
 
             ' An empty list first drops an active filter and reloads. Only an empty list with no
             ' filter makes a new customer file, and the load is then retried.
@@ -218,7 +218,7 @@ Bye:
                 End If
             Loop
 
-            SpreadReader.aXss_ColWidFil(.XssAas1, 1, 85, AaxRecordLoader.LocalData.ClipboardAasWidth)
+            SpreadReader.aXss_ColWidFil(.XssAas1, 1, z1ColAasIdz, AaxRecordLoader.LocalData.ClipboardAasWidth)
 
             ' nRowNow is 1-based. -1 selects the last row, -2 the row of the just-created ID, and
             ' 0 the row of the ID currently shown. Any other value is used as given.
@@ -467,7 +467,7 @@ Bye:
             For n = 1 To r
                 ' Column 84 (0-based) holds the ID. Returns the 1-based row of the first match, or
                 ' 0 if none.
-                If (.GetValue(n - 1, 84) = qIdz) Then
+                If (.GetValue(n - 1, zz4_FpSpdTrn_CLM.qIdz) = qIdz) Then
                     nRet = n
                     Exit For
                 End If
@@ -518,7 +518,7 @@ Bye:
         Dim n As Integer = 0        '添字（無条件ループ用）
         Dim c As Integer = 0        'カラム
 
-        c = 84      'ＩＤ
+        c = zz4_FpSpdTrn_CLM.qIdz      'ＩＤ
         ' Only 16-character IDs are searched. Any other length returns 0, and the caller then
         ' falls back to the active row.
         If (qIdz.Length = "1000000000000000".Length) Then

@@ -86,7 +86,7 @@ Partial Friend Module ActionHelpers
                         .Cells(0, 81).Text = AaxRecordLoader.Header.Extra4 & " "
                         .Cells(0, 82).Text = AaxRecordLoader.Header.Extra5 & " "
                         .Cells(0, 83).Text = AaxRecordLoader.Header.Extra6 & " "
-                        .Cells(0, 84).Text = AaxRecordLoader.Header.Id & " "
+                        .Cells(0, zz4_FpSpdTrn_CLM.qIdz).Text = AaxRecordLoader.Header.Id & " "
                     End With
                     .ResumeLayout()
                 End With
@@ -254,7 +254,7 @@ PRC_ERR:
         ReDim qRetIdzA(nSelS + 1)
         With AppForms.o1FrmAas1
             For i0Nbr = 1 To nSelS
-                qRetIdzA(i0Nbr) = SpreadReader.qXss_Idz(.XssAas1, 85, nSelA(i0Nbr))
+                qRetIdzA(i0Nbr) = SpreadReader.qXss_Idz(.XssAas1, AppConfig.z1ColAasIdz, nSelA(i0Nbr))
             Next
         End With
     End Sub

@@ -92,7 +92,7 @@ Partial Module ActionHelpers
         If My.Forms.MessageForm.n_MsgBox(2, q0Msg, q0Ttl, 30, True) = 1 Then
 
             With o1FrmAas1
-                qObj = qXss_Idz(.XssAas1, 85, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
+                qObj = qXss_Idz(.XssAas1, z1ColAasIdz, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
             End With
 
             If b_FilDel(q1FolImg & qObj & "_00.png", nMsg, qMsg) Then
@@ -123,7 +123,7 @@ Partial Module ActionHelpers
         Dim nErr As Integer, qErr As String = ""
 
         With o1FrmAas1
-            qObjFil = qXss_Idz(.XssAas1, 85, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
+            qObjFil = qXss_Idz(.XssAas1, z1ColAasIdz, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
         End With
 
         qFilFull = q1FolImg & qObjFil & "_00.png"
@@ -171,7 +171,7 @@ Partial Module ActionHelpers
         If b_DiaFilOpn(21, qFolBas, "", qObjNew, False, "") Then
 
             With o1FrmAas1
-                qObjFil = qXss_Idz(.XssAas1, 85, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
+                qObjFil = qXss_Idz(.XssAas1, z1ColAasIdz, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
                 qObj = q1FolImg & qObjFil & "_00.png"
             End With
 
