@@ -160,12 +160,12 @@ Partial Friend Module ActionHelpers
                 End With
                 With AppForms.o1FrmAah1
                     .XssAah1.SuspendLayout()
-                    SpreadReader.aXss_FmtTxt(.XssAah1, 3, -1, AaxRecordLoader.Header.bImeAahStr1, 0, False, "", False)
-                    SpreadReader.aXss_FmtTxt(.XssAah1, 4, -1, AaxRecordLoader.Header.bImeAahStr2, 0, False, "", False)
-                    SpreadReader.aXss_FmtTxt(.XssAah1, 5, -1, AaxRecordLoader.Header.bImeAahStr3, 0, False, "", False)
-                    SpreadReader.aXss_FmtTxt(.XssAah1, 6, -1, AaxRecordLoader.Header.bImeAahStr4, 0, False, "", False)
-                    SpreadReader.aXss_FmtNum(.XssAah1, 7, -1, AaxRecordLoader.Header.SummaryAmountComma, True, True, True, AaxRecordLoader.Header.SummaryAmountKind, False, 0.0, 0.0, True)
-                    SpreadReader.aXss_FmtNum(.XssAah1, 8, -1, AaxRecordLoader.Header.SummaryTotalComma, True, True, True, AaxRecordLoader.Header.SummaryTotalKind, False, 0.0, 0.0, True)
+                    SpreadReader.aXss_FmtTxt(.XssAah1, AppConfig.z1ColAahStr1, -1, AaxRecordLoader.Header.bImeAahStr1, 0, False, "", False)
+                    SpreadReader.aXss_FmtTxt(.XssAah1, AppConfig.z1ColAahStr2, -1, AaxRecordLoader.Header.bImeAahStr2, 0, False, "", False)
+                    SpreadReader.aXss_FmtTxt(.XssAah1, AppConfig.z1ColAahStr3, -1, AaxRecordLoader.Header.bImeAahStr3, 0, False, "", False)
+                    SpreadReader.aXss_FmtTxt(.XssAah1, AppConfig.z1ColAahStr4, -1, AaxRecordLoader.Header.bImeAahStr4, 0, False, "", False)
+                    SpreadReader.aXss_FmtNum(.XssAah1, AppConfig.z1ColAahNum, -1, AaxRecordLoader.Header.SummaryAmountComma, True, True, True, AaxRecordLoader.Header.SummaryAmountKind, False, 0.0, 0.0, True)
+                    SpreadReader.aXss_FmtNum(.XssAah1, AppConfig.z1ColAahSum, -1, AaxRecordLoader.Header.SummaryTotalComma, True, True, True, AaxRecordLoader.Header.SummaryTotalKind, False, 0.0, 0.0, True)
                     .XssAah1.ResumeLayout()
                 End With
             Case Else

@@ -306,9 +306,9 @@ Partial Module ActionHelpers
         With AppForms.o1FrmAah1.XssAah1.ActiveSheet
 
             If AaxRecordLoader.LocalData.bAddHed = True Then
-                qRow = "" : nHed = 1
+                qRow = "" : nHed = AppConfig.z1ColAahChk
                 Do
-                    If nHed = 1 Then
+                    If nHed = AppConfig.z1ColAahChk Then
                         ' Only the first line of the first column's header text is written. If
                         ' that text yields no line, the column name is left out and the header row
                         ' has one field fewer than the data rows.
@@ -318,7 +318,7 @@ Partial Module ActionHelpers
                         qRow += .ColumnHeader.Cells(0, nHed - 1).Text & vbTab
                     End If
                     nHed += 1
-                Loop Until nHed > 8
+                Loop Until nHed > AppConfig.z1ColAahSum
                 ' The loop leaves a tab after the last field, and that tab is replaced by a line
                 ' break so no empty column follows it.
                 If FormUtil.q_StrRit(qRow, 1, 0) & "" = vbTab Then qRow = FormUtil.q_StrLft(qRow, qRow.Length - 1, 0) & vbNewLine
@@ -330,10 +330,10 @@ Partial Module ActionHelpers
             '------------------------------------------------------------
             For nRow = CurrentTransfer.nRowStt To CurrentTransfer.nRowEnd
 
-                qRow = "" : nHed = 1
+                qRow = "" : nHed = AppConfig.z1ColAahChk
                 Do
                     qBuf = .Cells(nRow - 1, nHed - 1).Value
-                    If nHed = 2 Then
+                    If nHed = AppConfig.z1ColAahDte Then
                         ' A date cell that was never filled still holds the empty mask, so it is
                         ' written as an empty field instead of the mask characters.
                         If qBuf = qDte Then
@@ -345,7 +345,7 @@ Partial Module ActionHelpers
                         qRow += qBuf & vbTab
                     End If
                     nHed += 1
-                Loop Until nHed > 8
+                Loop Until nHed > AppConfig.z1ColAahSum
                 If FormUtil.q_StrRit(qRow, 1, 0) & "" = vbTab Then qRow = FormUtil.q_StrLft(qRow, qRow.Length - 1, 0) & vbNewLine
                 VBstr.Append(qRow)
 
@@ -447,10 +447,10 @@ Partial Module ActionHelpers
                         ' it was, and the rest of the row still loads.
                         Try
                             Select Case nHed
-                                Case 1 To 6 ' データ行
+                                Case AppConfig.z1ColAahChk To AppConfig.z1ColAahStr4 ' データ行
                                     .SetValue(nAahRow + nRow - 1, nHed - 1, qTmp(nHed))
 
-                                Case 7      ' 取引金額
+                                Case AppConfig.z1ColAahNum      ' 取引金額
                                     dVal = FormUtil.d_Cchg(qTmp(nHed))
                                     .SetValue(nAahRow + nRow - 1, nHed - 1, dVal)
 

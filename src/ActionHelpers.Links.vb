@@ -401,13 +401,13 @@ Partial Module ActionHelpers
                     .Kind = 2000 + (nCol - 2)
                     .KindText = SpreadReader.qXss_GetHedNme(oXss, 1, nCol)
                     Select Case nCol
-                        Case 3
+                        Case AppConfig.z1ColAahStr1
                             .Immediate = AaxRecordLoader.Header.bImeAahStr1
-                        Case 4
+                        Case AppConfig.z1ColAahStr2
                             .Immediate = AaxRecordLoader.Header.bImeAahStr2
-                        Case 5
+                        Case AppConfig.z1ColAahStr3
                             .Immediate = AaxRecordLoader.Header.bImeAahStr3
-                        Case 6
+                        Case AppConfig.z1ColAahStr4
                             .Immediate = AaxRecordLoader.Header.bImeAahStr4
                     End Select
                     If (nPrc = 2) Then

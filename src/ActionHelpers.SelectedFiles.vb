@@ -375,20 +375,20 @@ FoundedFndSlj:
                     ' A cursor left of the main part (columns 1 and 2) is treated as sitting on
                     ' column 6 of the row above. The first step then lands on column 3 of the
                     ' cursor's own row. From row 1 it wraps back to row nAahRowS.
-                    If nC < 3 Then
+                    If nC < z1ColAahStr1 Then
                         nR = nR - 1
                         If nR = 0 Then
                             nR = o1Max.nAahRowS
                         End If
-                        nC = 6
+                        nC = z1ColAahStr4
                     End If
                     nD = nC
                     nCS = nR
                     '順検索
                     Do
                         nC = nC + 1
-                        If nC > 6 Then
-                            nC = 3
+                        If nC > z1ColAahStr4 Then
+                            nC = z1ColAahStr1
                             nR = nR + 1
                         End If
                         If nR > o1Max.nAahRowS Then

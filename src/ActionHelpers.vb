@@ -231,7 +231,7 @@ Partial Module ActionHelpers
         qMsg = Header.SummaryFlag & vbNewLine & "（計：" & nRetChkS.ToString & "）"
 
         With o1FrmAah1
-            Call aXss_SetHedCol(.XssAah1, 1, qMsg)
+            Call aXss_SetHedCol(.XssAah1, z1ColAahChk, qMsg)
         End With
 
     End Sub
@@ -305,7 +305,7 @@ Partial Module ActionHelpers
 
             ' Setting nClpRowS to 1 is what lets aZzc_AahRowPst accept this clipboard.
             .nClpRowS = 1
-            .ClipText = qXss_GetClp(o1FrmAah1.XssAah1, 1, nCelRow, 7, nCelRow, False)
+            .ClipText = qXss_GetClp(o1FrmAah1.XssAah1, z1ColAahChk, nCelRow, z1ColAahNum, nCelRow, False)
 
         End With
 
@@ -333,11 +333,11 @@ Partial Module ActionHelpers
             With o1FrmAah1
                 .XssAah1.SuspendLayout()
 
-                Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+                Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
                 With o1Row
                     .nClpRowS = 1
-                    .ClipText = qXss_GetClp(o1FrmAah1.XssAah1, 1, nCelRow, 7, nCelRow, False)
+                    .ClipText = qXss_GetClp(o1FrmAah1.XssAah1, z1ColAahChk, nCelRow, z1ColAahNum, nCelRow, False)
                 End With
 
                 Call aXss_RowEdt(.XssAah1, "del", nCelRow, 1, Nothing)
@@ -372,7 +372,7 @@ Partial Module ActionHelpers
             With o1FrmAah1
                 .XssAah1.SuspendLayout()
 
-                Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+                Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
                 Call aXss_RowEdt(.XssAah1, "del", nCelRow, 1, Nothing)
 
@@ -412,16 +412,16 @@ Partial Module ActionHelpers
 
             Call aXss_CelNow(.XssAah1, nCelCol, nCelRow)
 
-            Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+            Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
             Call aXss_RowEdt(.XssAah1, "ins", nCelRow, 1, Nothing)
 
             ' Keeps RowCount fixed, so the last row drops off when the sheet is full.
             .XssAah1.ActiveSheet.RowCount -= 1
 
-            Call aXss_FmtNum(.XssAah1, 8, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, z1ColAahSum, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
-            Call aXss_CelLok(.XssAah1, 8, nCelRow, Nothing)
+            Call aXss_CelLok(.XssAah1, z1ColAahSum, nCelRow, Nothing)
 
             Call aXss_CelMve(.XssAah1, nCelCol, nCelRow, True, False, False)
 
@@ -497,9 +497,9 @@ Partial Module ActionHelpers
 
             .XssAah1.SuspendLayout()
 
-            Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+            Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
-            qClp = qXss_GetClp(o1FrmAah1.XssAah1, 1, nCelRow, 7, nCelRow, False)
+            qClp = qXss_GetClp(o1FrmAah1.XssAah1, z1ColAahChk, nCelRow, z1ColAahNum, nCelRow, False)
 
             Call aXss_RowEdt(.XssAah1, "del", nCelRow, 1, Nothing)
 
@@ -509,11 +509,11 @@ Partial Module ActionHelpers
             ' row 4.
             Call aXss_RowEdt(.XssAah1, "ins", nCelRowNew, 1, Nothing)
 
-            Call aXss_SetClp(.XssAah1, 1, nCelRowNew, 7, nCelRowNew, qClp, False, True)
+            Call aXss_SetClp(.XssAah1, z1ColAahChk, nCelRowNew, z1ColAahNum, nCelRowNew, qClp, False, True)
 
-            Call aXss_FmtNum(.XssAah1, 8, nCelRowNew, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, z1ColAahSum, nCelRowNew, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
-            Call aXss_CelLok(.XssAah1, 8, nCelRowNew, Nothing)
+            Call aXss_CelLok(.XssAah1, z1ColAahSum, nCelRowNew, Nothing)
 
             Call aXss_CelMve(.XssAah1, nCelCol, nCelRowNew, True, False, False)
 
@@ -558,7 +558,7 @@ Partial Module ActionHelpers
 
             Call aXss_CelNow(.XssAah1, nCelCol, nCelRow)
 
-            Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+            Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
             Call aXss_RowEdt(.XssAah1, "ins", nCelRow, 1, Nothing)
 
@@ -566,11 +566,11 @@ Partial Module ActionHelpers
             ' full, the last row is lost, as the prompt warns.
             .XssAah1.ActiveSheet.RowCount -= 1
 
-            Call aXss_SetClp(.XssAah1, 1, nCelRow, 8, nCelRow, o1Row.ClipText, False, True)
+            Call aXss_SetClp(.XssAah1, z1ColAahChk, nCelRow, z1ColAahSum, nCelRow, o1Row.ClipText, False, True)
 
-            Call aXss_FmtNum(.XssAah1, 8, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, z1ColAahSum, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
-            Call aXss_CelLok(.XssAah1, 8, nCelRow, Nothing)
+            Call aXss_CelLok(.XssAah1, z1ColAahSum, nCelRow, Nothing)
 
             Call aXss_CelMve(.XssAah1, nCelCol, nCelRow, True, False, False)
 
