@@ -27,10 +27,10 @@ Partial Module ActionHelpers
 			
 			'日付　取得
 			If AaxRecordLoader.Header.nHedAge > 0 Then
-				qDteBrt = SpreadReader.qXss_GetDte(.XssAab1, 10, AaxRecordLoader.Header.nHedAge)
+				qDteBrt = SpreadReader.qXss_GetDte(.XssAab1, AppConfig.z1ColAabDat2, AaxRecordLoader.Header.nHedAge)
 			End If
 			If AaxRecordLoader.Header.nHedYearS > 0 Then
-				qDteEnt = SpreadReader.qXss_GetDte(.XssAab1, 10, AaxRecordLoader.Header.nHedYearS)
+				qDteEnt = SpreadReader.qXss_GetDte(.XssAab1, AppConfig.z1ColAabDat2, AaxRecordLoader.Header.nHedYearS)
 			End If
 			
 		End With
@@ -104,12 +104,12 @@ Partial Module ActionHelpers
 		
 		qAge = "年齢： " & qAgeCut & "歳"
 		With AppForms.o1FrmAab1
-			SpreadReader.aXss_SetTxt(.XssAab2, 1, 5, qAge)
+			SpreadReader.aXss_SetTxt(.XssAab2, 1, AppConfig.z1RowAabAge, qAge)
 		End With
 		
 		qAge = "年数： " & qYearSCut & "年"
 		With AppForms.o1FrmAab1
-			SpreadReader.aXss_SetTxt(.XssAab2, 1, 6, qAge)
+			SpreadReader.aXss_SetTxt(.XssAab2, 1, AppConfig.z1RowAabYearS, qAge)
 		End With
 		
 	End Sub
@@ -297,7 +297,7 @@ Partial Module ActionHelpers
 		End If
 		
 		'URLの入力があるか
-		qUrl = SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, 2, AaxRecordLoader.Header.nHedUrl)
+		qUrl = SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabDat1, AaxRecordLoader.Header.nHedUrl)
 		Select Case qUrl
 				
 			Case = ""

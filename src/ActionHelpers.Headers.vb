@@ -106,15 +106,15 @@ Partial Friend Module ActionHelpers
             Case 0, 2													'aab
                 With AppForms.o1FrmAab1
                     .XssAab1.SuspendLayout()
-                    SpreadReader.aXss_SetClp(.XssAab1, 1, 1, 1, 36, AaxRecordLoader.Header.qClpStrNme, False, True)				  '列記憶
-                    SpreadReader.aXss_SetClp(.XssAab1, 9, 1, 9, 12, AaxRecordLoader.Header.ClipboardDateName, False, True)				  '列記憶
-                    SpreadReader.aXss_SetClp(.XssAab1, 9, 13, 9, 24, AaxRecordLoader.Header.ClipboardAmountName, False, True)				  '列記憶
-                    SpreadReader.aXss_SetClp(.XssAab1, 9, 25, 9, 36, AaxRecordLoader.Header.ClipboardFlagName, False, True)				  '列記憶
+                    SpreadReader.aXss_SetClp(.XssAab1, AppConfig.z1ColAabNme1, AppConfig.z1RowAabStr1, AppConfig.z1ColAabNme1, AppConfig.z1RowAabStr2, AaxRecordLoader.Header.qClpStrNme, False, True)				  '列記憶
+                    SpreadReader.aXss_SetClp(.XssAab1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabDte1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabDte2, AaxRecordLoader.Header.ClipboardDateName, False, True)				  '列記憶
+                    SpreadReader.aXss_SetClp(.XssAab1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabNum1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabNum2, AaxRecordLoader.Header.ClipboardAmountName, False, True)				  '列記憶
+                    SpreadReader.aXss_SetClp(.XssAab1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabChk1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabChk2, AaxRecordLoader.Header.ClipboardFlagName, False, True)				  '列記憶
                     LoadHeaderArrays(1, 3, FormUtil.b0DmyA, FormUtil.q0DmyA, bJbn, FormUtil.n0DmyA, FormUtil.b0DmyA)
                     ' bJbn index and column are the same, 1 to 36.
                     i0Cll = 1
                     Do
-                        SpreadReader.aXss_FmtTxt(.XssAab1, 2, i0Cll, bJbn(i0Cll), 60, False, "", False)
+                        SpreadReader.aXss_FmtTxt(.XssAab1, AppConfig.z1ColAabDat1, i0Cll, bJbn(i0Cll), 60, False, "", False)
                         i0Cll = i0Cll + 1
                     Loop While i0Cll <= 36
                     LoadHeaderArrays(3, 45, FormUtil.b0DmyA, FormUtil.q0DmyA, FormUtil.b0DmyA, nWid, bDmy)
@@ -124,7 +124,7 @@ Partial Friend Module ActionHelpers
                     ' index and column differ by 12.
                     Do
                         i0Row = i0Row + 1
-                        SpreadReader.aXss_FmtNum(.XssAab1, 10, i0Cll, bDmy(i0Row), True, True, True, nWid(i0Row), False, 0.0, 0.0, True)
+                        SpreadReader.aXss_FmtNum(.XssAab1, AppConfig.z1ColAabDat2, i0Cll, bDmy(i0Row), True, True, True, nWid(i0Row), False, 0.0, 0.0, True)
                         i0Cll = i0Cll + 1
                     Loop While i0Cll <= 24
                     .XssAab1.ResumeLayout()

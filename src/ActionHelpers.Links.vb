@@ -166,15 +166,15 @@ Partial Module ActionHelpers
         With AppForms.o1FrmAab1
             Call .SuspendLayout()
             'いったん削除
-            Call SpreadReader.aXss_Cls(.XssAab1, 3, 1, 3, 36, True)
-            Call SpreadReader.aXss_Cls(.XssAab1, 11, 1, 11, 36, True)
+            Call SpreadReader.aXss_Cls(.XssAab1, AppConfig.z1ColAabHed1, AppConfig.z1RowAabStr1, AppConfig.z1ColAabHed1, AppConfig.z1RowAabStr2, True)
+            Call SpreadReader.aXss_Cls(.XssAab1, AppConfig.z1ColAabHed2, AppConfig.z1RowAabDte1, AppConfig.z1ColAabHed2, AppConfig.z1RowAabChk2, True)
             'セット
-            For aRow = 1 To 36
-                Call SpreadReader.aXss_SetBtn(.XssAab1, 4, aRow, "－")
+            For aRow = AppConfig.z1RowAabStr1 To AppConfig.z1RowAabStr2
+                Call SpreadReader.aXss_SetBtn(.XssAab1, AppConfig.z1ColAabLnk1, aRow, "－")
             Next
 
-            For aRow = 1 To 12
-                Call SpreadReader.aXss_SetBtn(.XssAab1, 12, aRow, "－")
+            For aRow = AppConfig.z1RowAabDte1 To AppConfig.z1RowAabDte2
+                Call SpreadReader.aXss_SetBtn(.XssAab1, AppConfig.z1ColAabLnk2, aRow, "－")
             Next
 
             With .XssAab1.ActiveSheet
@@ -187,87 +187,87 @@ Partial Module ActionHelpers
                     ' the third column cleared above. Example: HeaderMail = 5 writes 10 into row
                     ' index 4 and labels the column 4 button on row 5 "メール".
                     .SetValue(AaxRecordLoader.Header.HeaderZipCode1 - 1, 2, 1)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderZipCode1, "●郵便番号")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderZipCode1, "●郵便番号")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderAddressZip1 <> 0) Then 'ADR1
                     .SetValue(AaxRecordLoader.Header.HeaderAddressZip1 - 1, 2, 2)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderAddressZip1, "●住所1")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderAddressZip1, "●住所1")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderAddress2 <> 0) Then 'ADR2
                     .SetValue(AaxRecordLoader.Header.HeaderAddress2 - 1, 2, 3)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderAddress2, "住所2")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderAddress2, "住所2")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderAddress3 <> 0) Then 'ADR3
                     .SetValue(AaxRecordLoader.Header.HeaderAddress3 - 1, 2, 4)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderAddress3, "住所3")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderAddress3, "住所3")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderZipCode2 <> 0) Then 'ZIP2
                     .SetValue(AaxRecordLoader.Header.HeaderZipCode2 - 1, 2, 5)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderZipCode2, "○郵便番号")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderZipCode2, "○郵便番号")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderAddressZip2 <> 0) Then 'ADR2
                     .SetValue(AaxRecordLoader.Header.HeaderAddressZip2 - 1, 2, 6)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderAddressZip2, "○住所")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderAddressZip2, "○住所")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderName1 <> 0) Then 'NME1
                     .SetValue(AaxRecordLoader.Header.HeaderName1 - 1, 2, 7)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderName1, "名前1")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderName1, "名前1")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderName2 <> 0) Then 'NME2
                     .SetValue(AaxRecordLoader.Header.HeaderName2 - 1, 2, 8)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderName2, "名前2")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderName2, "名前2")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderName3 <> 0) Then 'NME3
                     .SetValue(AaxRecordLoader.Header.HeaderName3 - 1, 2, 9)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderName3, "名前3")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderName3, "名前3")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderMail <> 0) Then 'MAL
                     .SetValue(AaxRecordLoader.Header.HeaderMail - 1, 2, 10)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderMail, "メール")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderMail, "メール")
                 End If
 
                 If (AaxRecordLoader.Header.nHedUrl <> 0) Then 'URL
                     .SetValue(AaxRecordLoader.Header.nHedUrl - 1, 2, 11)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.nHedUrl, "URL")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.nHedUrl, "URL")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderBarcode <> 0) Then 'BCD
                     .SetValue(AaxRecordLoader.Header.HeaderBarcode - 1, 2, 12)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderBarcode, "バーコード")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderBarcode, "バーコード")
                 End If
 
                 If (AaxRecordLoader.Header.nHedNot <> 0) Then 'NOT
                     .SetValue(AaxRecordLoader.Header.nHedNot - 1, 2, 13)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.nHedNot, "重複禁止")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.nHedNot, "重複禁止")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderPhone <> 0) Then 'TEL
                     .SetValue(AaxRecordLoader.Header.HeaderPhone - 1, 2, 14)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 4, AaxRecordLoader.Header.HeaderPhone, "電話番号")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk1, AaxRecordLoader.Header.HeaderPhone, "電話番号")
                 End If
 
                 If (AaxRecordLoader.Header.nHedAge <> 0) Then '年齢
                     .SetValue(AaxRecordLoader.Header.nHedAge - 1, 10, 1)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 12, AaxRecordLoader.Header.nHedAge, "年齢")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk2, AaxRecordLoader.Header.nHedAge, "年齢")
                 End If
 
                 If (AaxRecordLoader.Header.nHedYearS <> 0) Then '年数
                     .SetValue(AaxRecordLoader.Header.nHedYearS - 1, 10, 2)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 12, AaxRecordLoader.Header.nHedYearS, "年数")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk2, AaxRecordLoader.Header.nHedYearS, "年数")
                 End If
 
                 If (AaxRecordLoader.Header.HeaderSchedule <> 0) Then 'お知らせ
                     .SetValue(AaxRecordLoader.Header.HeaderSchedule - 1, 10, 3)
-                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, 12, AaxRecordLoader.Header.HeaderSchedule, "お知らせ")
+                    Call SpreadReader.aXss_SetBtn(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabLnk2, AaxRecordLoader.Header.HeaderSchedule, "お知らせ")
                 End If
 
             End With
@@ -295,7 +295,7 @@ Partial Module ActionHelpers
         Else
             'アドレスゲット
             With AppForms.o1FrmAab1
-                qMal = SpreadReader.qXss_GetTxt(.XssAab1, 2, AaxRecordLoader.Header.HeaderMail)
+                qMal = SpreadReader.qXss_GetTxt(.XssAab1, AppConfig.z1ColAabDat1, AaxRecordLoader.Header.HeaderMail)
             End With
         End If
 
@@ -341,13 +341,13 @@ Partial Module ActionHelpers
             ' Parts come from the rows linked as 住所1, 住所2 and 住所3. An unlinked part (0) is
             ' skipped.
             If (nHed(1) > 0) Then
-                qAds = qAds & SpreadReader.qXss_GetTxt(.XssAab1, 2, nHed(1)) & " "
+                qAds = qAds & SpreadReader.qXss_GetTxt(.XssAab1, AppConfig.z1ColAabDat1, nHed(1)) & " "
             End If
             If (nHed(2) > 0) Then
-                qAds = qAds & SpreadReader.qXss_GetTxt(.XssAab1, 2, nHed(2)) & " "
+                qAds = qAds & SpreadReader.qXss_GetTxt(.XssAab1, AppConfig.z1ColAabDat1, nHed(2)) & " "
             End If
             If (nHed(3) > 0) Then
-                qAds = qAds & SpreadReader.qXss_GetTxt(.XssAab1, 2, nHed(3))
+                qAds = qAds & SpreadReader.qXss_GetTxt(.XssAab1, AppConfig.z1ColAabDat1, nHed(3))
             End If
         End With
 
@@ -387,14 +387,14 @@ Partial Module ActionHelpers
                     ' + (column - 2) for XssAah1, so columns 3 to 6 give 2001 to 2004. It is 3000
                     ' + row for XssXpd1.
                     .Kind = 1000 + nRow
-                    .KindText = SpreadReader.qXss_GetTxt(oXss, 1, nRow)
+                    .KindText = SpreadReader.qXss_GetTxt(oXss, AppConfig.z1ColAabNme1, nRow)
                     ' Cells takes zero-based indexes, so nRow - 1 is the one-based row nRow, and
                     ' column index 1 is the second column.
                     .Immediate = (oXss.ActiveSheet.Cells(nRow - 1, 1).ImeMode = ImeMode.On) 'IMEモード取得
                     ' Only process 2 needs the current cell text. It is passed to aZzc_MasReg with
                     ' a trailing CRLF.
                     If (nPrc = 2) Then
-                        aSelPrv = SpreadReader.qXss_GetTxt(oXss, 2, nRow) & vbCrLf
+                        aSelPrv = SpreadReader.qXss_GetTxt(oXss, AppConfig.z1ColAabDat1, nRow) & vbCrLf
                     End If
 
                 Case "XssAah1" '３４５６
@@ -466,7 +466,7 @@ Partial Module ActionHelpers
         Else
             'アドレスゲット
             With AppForms.o1FrmAab1
-                qMal = SpreadReader.qXss_GetTxt(.XssAab1, 2, AaxRecordLoader.Header.HeaderMail)
+                qMal = SpreadReader.qXss_GetTxt(.XssAab1, AppConfig.z1ColAabDat1, AaxRecordLoader.Header.HeaderMail)
             End With
         End If
 

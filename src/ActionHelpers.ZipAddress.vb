@@ -363,15 +363,15 @@ abt:
         Dim qCndA(0) As String
         
         With AppForms.o1FrmAab1
-            ' Reads row 2 of the record sheet, the row both conversions read and write.
-            qZip = SpreadReader.qXss_GetTxt(.XssAab1, 2, nHedZ) 'from 郵便番号列
+            ' Reads column 2 of the record sheet, the column both conversions read and write.
+            qZip = SpreadReader.qXss_GetTxt(.XssAab1, z1ColAabDat1, nHedZ) 'from 郵便番号列
         End With
         If qZip = "" Then
             q0Msg = "郵便番号データがありません。"
             q0Ttl = "■ 郵便番号住所変換機能 ■"
             n0Dmy = My.Forms.MessageForm.n_MsgBox(3, q0Msg, q0Ttl, 10, True)    '選択ﾓｰﾄﾞにする
             With AppForms.o1FrmAab1
-                SpreadReader.aXss_CelMve(.XssAab1, 2, nHedZ, True, False, False)   'nHedZ CELL を選択させる
+                SpreadReader.aXss_CelMve(.XssAab1, z1ColAabDat1, nHedZ, True, False, False)   'nHedZ CELL を選択させる
             End With
             Exit Sub
         End If
@@ -399,7 +399,7 @@ zip:
               
             Case 1
                 With AppForms.o1FrmAab1
-                    SpreadReader.aXss_SetTxt(.XssAab1, 2, nHedA, qCndA(1))    'to 住所列
+                    SpreadReader.aXss_SetTxt(.XssAab1, z1ColAabDat1, nHedA, qCndA(1))    'to 住所列
                 End With
                
             Case Else ' 1＜多
@@ -425,7 +425,7 @@ zip:
                 With CurrentSelection
                     If .IsEntered = False Then Exit Sub
                     With AppForms.o1FrmAab1
-                        SpreadReader.aXss_SetTxt(.XssAab1, 2, nHedA, CurrentSelection.SelectionText)    'to 住所列
+                        SpreadReader.aXss_SetTxt(.XssAab1, z1ColAabDat1, nHedA, CurrentSelection.SelectionText)    'to 住所列
                     End With
                 End With
 
@@ -441,14 +441,14 @@ zip:
         Dim qCndA(0) As String
         
         With AppForms.o1FrmAab1
-            qAdr = SpreadReader.qXss_GetTxt(.XssAab1, 2, nHedA) 'from 住所列
+            qAdr = SpreadReader.qXss_GetTxt(.XssAab1, z1ColAabDat1, nHedA) 'from 住所列
         End With
         If qAdr = "" Then
             q0Msg = "住所データがありません。"
             q0Ttl = "■ 郵便番号住所変換機能 ■"
             n0Dmy = My.Forms.MessageForm.n_MsgBox(3, q0Msg, q0Ttl, 10, True)    '選択ﾓｰﾄﾞにする
             With AppForms.o1FrmAab1
-                SpreadReader.aXss_CelMve(.XssAab1, 2, nHedA, True, False, False)   'nHedA CELL を選択させる
+                SpreadReader.aXss_CelMve(.XssAab1, z1ColAabDat1, nHedA, True, False, False)   'nHedA CELL を選択させる
             End With
             Exit Sub
         End If
@@ -475,7 +475,7 @@ adr:
                 
             Case 1
                 With AppForms.o1FrmAab1
-                    SpreadReader.aXss_SetTxt(.XssAab1, 2, nHedZ, q_StrLft(qCndA(1), 8, 0))    'to 郵便番号列 8桁抽出
+                    SpreadReader.aXss_SetTxt(.XssAab1, z1ColAabDat1, nHedZ, q_StrLft(qCndA(1), 8, 0))    'to 郵便番号列 8桁抽出
                 End With
                 
             Case Else ' 1＜多
@@ -499,7 +499,7 @@ adr:
                 With CurrentSelection
                     If .IsEntered = False Then Exit Sub
                     With AppForms.o1FrmAab1
-                        SpreadReader.aXss_SetTxt(.XssAab1, 2, nHedZ, q_StrLft(CurrentSelection.SelectionText, 8, 0))   'to 郵便番号列 8桁抽出
+                        SpreadReader.aXss_SetTxt(.XssAab1, z1ColAabDat1, nHedZ, q_StrLft(CurrentSelection.SelectionText, 8, 0))   'to 郵便番号列 8桁抽出
                     End With
                 End With
         

@@ -26,7 +26,7 @@ Partial Module ActionHelpers
 
         Dim shtXss1 As FarPoint.Win.Spread.SheetView = o1FrmAab1.XssAab1.ActiveSheet
 
-        For nRow = 25 To 36
+        For nRow = z1RowAabChk1 To z1RowAabChk2
             Try
                 If CBool(shtXss1.GetValue((nRow - 1), 9)) = True Then
                     shtXss1.SetValue((nRow - 1), 9, True)
@@ -39,7 +39,7 @@ Partial Module ActionHelpers
 
         shtXss1 = Nothing
 
-        Call aXss_SetTxt(o1FrmAab1.XssAab2, 1, 21, "チェック数：" & nRetChkS)
+        Call aXss_SetTxt(o1FrmAab1.XssAab2, 1, z1RowAabChkS, "チェック数：" & nRetChkS)
 
     End Sub
 
@@ -56,9 +56,9 @@ Partial Module ActionHelpers
 
             nCol = shtXss1.ActiveColumnIndex + 1
 
-            If nCol = 10 Then
+            If nCol = z1ColAabDat2 Then
                 Dim nRow As Integer = shtXss1.ActiveRowIndex + 1
-                If nRow >= 1 AndAlso nRow <= 12 Then
+                If nRow >= z1RowAabDte1 AndAlso nRow <= z1RowAabDte2 Then
                     shtXss1.ActiveColumnIndex = 1
 
                 End If
@@ -185,7 +185,7 @@ Partial Module ActionHelpers
 
             End While
 
-            Call aXss_SetImgFil(o1FrmAab1.XssAab2, 1, 1, qDstImg, 2)
+            Call aXss_SetImgFil(o1FrmAab1.XssAab2, 1, z1RowAabPicImg, qDstImg, 2)
 
             If b_FilCpy(True, qDstImg, qObj, nMsg, qMsg) = False Then
                 q0Msg = "ファイルエラーです。" & vbNewLine & vbNewLine &
