@@ -617,7 +617,7 @@ Partial Module ActionHelpers
 
                 '「aas」に対する「aab」でなければ処理しない
                 If (AppConfig.AaaKind <> "aas") Then
-                    Call MoveToDateColumn()
+                    Call LeaveDateColumn()
                     Call LoadAaxToTop(True) 'データロード
                 End If
             End If

@@ -47,7 +47,7 @@ Partial Module ActionHelpers
     ''' When the active cell is in the tenth column of one of the first 12 rows, moves it to column
     ''' index 1 of the same row. Errors are ignored.
     ''' </summary>
-    Public Sub MoveToDateColumn()
+    Public Sub LeaveDateColumn()
 
         Dim nCol As Integer
 
