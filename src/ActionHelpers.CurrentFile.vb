@@ -204,7 +204,7 @@ Partial Module ActionHelpers
 							
 							' This equals nBcdMax. It is a zero-based column for GetValue and,
 							' plus one, a one-based column for aXss_SelFoc.
-							nBcd = 1 + nBcdMax - 1
+							nBcd = SpreadReader.zz4_FpSpdTrn_CLM.qStr01 + nBcdMax - 1
 							
 							With .XssAas1.ActiveSheet
 								

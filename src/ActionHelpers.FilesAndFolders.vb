@@ -274,7 +274,7 @@ Bye:
                 nRow = .ActiveRowIndex + 1
 
                 '対象行データ
-                qRow = qXss_GetClp(AppForms.o1FrmAas1.XssAas1, 2, nRow, 37, nRow, False)
+                qRow = qXss_GetClp(AppForms.o1FrmAas1.XssAas1, z1ColAasStr01, nRow, z1ColAasStr36, nRow, False)
 
                 'カラム幅・桁・指示
                 With AppForms.o1FrmAah1
@@ -284,8 +284,8 @@ Bye:
                 ' column 1 (the second column, where the copy starts) feeds top column 0, so
                 ' widths and visibility follow the copied cells.
                 For nCol = 1 To 36
-                    If (.Columns(1 + nCol - 1).Visible) Then
-                        nWid = .Columns(1 + nCol - 1).Width
+                    If (.Columns(zz4_FpSpdTrn_CLM.qStr01 + nCol - 1).Visible) Then
+                        nWid = .Columns(zz4_FpSpdTrn_CLM.qStr01 + nCol - 1).Width
                         With AppForms.o1FrmAah1.XssTop1.ActiveSheet.Columns(nCol - 1)
                             .Width = nWid
                             .Visible = True

@@ -467,7 +467,7 @@ PRC_ERR:
         End If
         ' This equals i0Ipf. GetValue takes it as a zero-based column, while aXss_SelFoc below is
         ' given i0Rel + 1.
-        i0Rel = 1 + i0Ipf - 1
+        i0Rel = SpreadReader.zz4_FpSpdTrn_CLM.qStr01 + i0Ipf - 1
         With AppForms.o1FrmAas1.XssAas1.ActiveSheet
             i0NRow = .RowCount
             i0Row = .ActiveRowIndex + 1

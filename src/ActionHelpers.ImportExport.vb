@@ -503,21 +503,21 @@ Partial Module ActionHelpers
             If AaxRecordLoader.LocalData.bAddHed = True Then
                 ' Column 1 is never exported. Columns 2 to 73 always are, 74 to 77 only with
                 ' bExpHst, 81 only with bExpUpd, and 78 to 80 never.
-                qRow = "" : nHed = 2
+                qRow = "" : nHed = AppConfig.z1ColAasStr01
                 Do
                     Select Case nHed
-                        Case 2 To 73 ' データ行
+                        Case AppConfig.z1ColAasStr01 To AppConfig.z1ColAasChk12 ' データ行
                             qRow += .ColumnHeader.Cells(0, nHed - 1).Text & vbTab
-                        Case 74 To 77 ' 履歴項目
+                        Case AppConfig.z1ColAasHstRowS To AppConfig.z1ColAasHstSum ' 履歴項目
                             If AaxRecordLoader.LocalData.bExpHst = True Then qRow += .ColumnHeader.Cells(0, nHed - 1).Text & vbTab
-                        Case 81
+                        Case AppConfig.z1ColAasUpd
                             ' Column 81 ends the row itself, so the trailing-tab replacement below
                             ' takes effect only when bExpUpd is off. With bExpHst on and bExpUpd
                             ' off, each line has 76 fields.
                             If AaxRecordLoader.LocalData.bExpUpd = True Then qRow += .ColumnHeader.Cells(0, nHed - 1).Text & vbNewLine
                     End Select
                     nHed += 1
-                Loop Until nHed > 81
+                Loop Until nHed > AppConfig.z1ColAasUpd
                 If FormUtil.q_StrRit(qRow, 1, 0) & "" = vbTab Then qRow = FormUtil.q_StrLft(qRow, qRow.Length - 1, 0) & vbNewLine
                 VBstr.Append(qRow)
             End If
@@ -527,20 +527,20 @@ Partial Module ActionHelpers
             '------------------------------------------------------------
             For nRow = CurrentTransfer.nRowStt To CurrentTransfer.nRowEnd
 
-                qRow = "" : nHed = 2
+                qRow = "" : nHed = AppConfig.z1ColAasStr01
                 Do
                     Select Case nHed
-                        Case 2 To 73
+                        Case AppConfig.z1ColAasStr01 To AppConfig.z1ColAasChk12
                             qRow &= .Cells(nRow - 1, nHed - 1).Value & vbTab
-                        Case 74 To 77
+                        Case AppConfig.z1ColAasHstRowS To AppConfig.z1ColAasHstSum
                             If AaxRecordLoader.LocalData.bExpHst = True Then qRow &= .Cells(nRow - 1, nHed - 1).Value & vbTab
                         ' The data rows must follow the same column rules as the header above, or
                         ' fields shift against their names.
-                        Case 81
+                        Case AppConfig.z1ColAasUpd
                             If AaxRecordLoader.LocalData.bExpUpd = True Then qRow &= .Cells(nRow - 1, nHed - 1).Value & vbNewLine
                     End Select
                     nHed += 1
-                Loop Until nHed > 81
+                Loop Until nHed > AppConfig.z1ColAasUpd
                 If FormUtil.q_StrRit(qRow, 1, 0) & "" = vbTab Then qRow = FormUtil.q_StrLft(qRow, qRow.Length - 1, 0) & vbNewLine
                 VBstr.Append(qRow)
 

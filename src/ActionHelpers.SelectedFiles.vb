@@ -350,7 +350,7 @@ ExitSub:
                             nR = 1
                         End If
                         '列項目はいつも同じ
-                        For nC = 2 To 37
+                        For nC = z1ColAasStr01 To z1ColAasStr36
                             ' GetValue takes zero-based indexes, so the one-based row and column
                             ' counters are reduced by 1 here. Only columns 2 to 37 are compared.
                             If n_Instr(CType(.GetValue(nR - 1, nC - 1), String), _
