@@ -187,9 +187,9 @@ Partial Friend Module ActionHelpers
                     .Cells(0, 7).Text = AaxRecordLoader.Header.ExpandFlag & " "
                 End With
                 With AaxRecordLoader.Header
-                    SpreadReader.aXss_SetClp(oXss, 1, 1, 1, oXss.ActiveSheet.RowCount(), .ClipboardExpand, False, True)				  '列記憶
-                    SpreadReader.aXss_FmtTxt(oXss, 2, -1, .bImeXpdStr, 60, False, "", False)
-                    SpreadReader.aXss_FmtNum(oXss, 7, -1, .bCmaXpdNum, True, True, True, .nKtaXpdNum, False, 0.0, 0.0, True)
+                    SpreadReader.aXss_SetClp(oXss, AppConfig.z1ColXpdHed, 1, AppConfig.z1ColXpdHed, oXss.ActiveSheet.RowCount(), .ClipboardExpand, False, True)				  '列記憶
+                    SpreadReader.aXss_FmtTxt(oXss, AppConfig.z1ColXpdStr, -1, .bImeXpdStr, 60, False, "", False)
+                    SpreadReader.aXss_FmtNum(oXss, AppConfig.z1ColXpdNum, -1, .bCmaXpdNum, True, True, True, .nKtaXpdNum, False, 0.0, 0.0, True)
                 End With
             Case Else
         End Select

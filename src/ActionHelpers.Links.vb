@@ -417,7 +417,7 @@ Partial Module ActionHelpers
                 Case "XssXpd1"
 
                     .Kind = 3000 + nRow
-                    .KindText = SpreadReader.qXss_GetTxt(oXss, 1, nRow)
+                    .KindText = SpreadReader.qXss_GetTxt(oXss, AppConfig.z1ColXpdHed, nRow)
                     .Immediate = AaxRecordLoader.Header.bImeXpdStr
                     If (nPrc = 2) Then
                         aSelPrv = SpreadReader.qXss_GetTxt(oXss, nCol, nRow) & vbCrLf
