@@ -167,7 +167,7 @@ Module SpreadReader
 
     ''' <summary>
     ''' グリッドの色: oClrA(1)=セル背景 (2)=罫線 (3)/(4)=列見出しの文字/背景 (5)/(6)=行見出しの文字/背景
-    ''' (10)=グリッド外 (11)=選択。見出しは nHedRowS 行、nHedColS 列（この代用品は 1 行・1 列を表示）
+    ''' (10)=グリッド外 (11)=選択。見出しは nHedRowS 行、nHedColS 列（その行数・列数は ここでは変えない）
     ''' </summary>
     Public Sub aXss_ClrXss(oXss As FpSpread, oClrA As Color(), nHedColS As Integer, nHedRowS As Integer)
         With oXss.ActiveSheet
