@@ -488,7 +488,7 @@ PRC_ERR:
             Loop Until i0Cnt = i0Row
         End With
         If b0Fnd Then
-            ' After a match the aab screen opens only if bChkIpfAab is set.
+            ' After a match the aab screen opens only if CheckImportAab is set.
             If AaxRecordLoader.IniData.CheckImportAab = True Then
                 AppForms.o1FrmAaa1.aAaa_Aaa("aab")
             End If
@@ -509,7 +509,7 @@ PRC_ERR:
 
         qDsp = ""
         ' With bSel False no dialog opens; label and input mode are refreshed from the stored
-        ' nIpfHed.
+        ' ImportHeader.
         If bSel Then
             Call ResetSelectState()
             With CurrentSelection																			    '選択選択共通構造体
@@ -524,7 +524,7 @@ PRC_ERR:
                         AaxRecordLoader.Header.ClipboardAmountName
             End With
             AppForms.aZzb_Aaa("sel1")
-            ' A cancelled dialog leaves nIpfHed, the label and the fuzzy setting unchanged.
+            ' A cancelled dialog leaves ImportHeader, the label and the fuzzy setting unchanged.
             If CurrentSelection.IsEntered = False Then GoTo PROC_EXIT
             AaxRecordLoader.LocalData.ImportHeader = CurrentSelection.Selection
         End If

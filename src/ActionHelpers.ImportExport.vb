@@ -253,8 +253,8 @@ Partial Module ActionHelpers
                         ' マスター登録（呼出した内容に追加）
                         '------------------------------------------------------------------
                         If AaxRecordLoader.SaveFile("mas", Nothing, Nothing, Nothing) = True Then
-                            ' The completion message appears only when bChkDiaFin is set. If the
-                            ' save fails, this routine shows nothing.
+                            ' The completion message appears only when CheckDialogFinish is set.
+                            ' If the save fails, this routine shows nothing.
                             If AaxRecordLoader.IniData.CheckDialogFinish = True Then
                                 FormUtil.q0Msg = "マスター登録いたしました。"
                                 FormUtil.q0Ttl = "■ マスター登録 ■"

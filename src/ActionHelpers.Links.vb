@@ -9,7 +9,7 @@ Partial Module ActionHelpers
                       "クリアしてよろしいですか？"
         FormUtil.q0Ttl = "■ ローカルクリア ■"
         ' Only a return of 1 clears the folder. The notice that it is done appears only when
-        ' bChkDiaFin is set.
+        ' CheckDialogFinish is set.
         If (MessageForm.n_MsgBox(2, FormUtil.q0Msg, FormUtil.q0Ttl, 30, True) = 1) Then
             Call FormUtil.a_FolDelMak(FormUtil.o0App.qFolTmp)
             If (AaxRecordLoader.IniData.CheckDialogFinish) Then

@@ -164,7 +164,7 @@ Partial Module ActionHelpers
 
         Dim qDstImg As String = o0App.qFolTmp & n_Dte("now") & n_Tme("now") & ".png"
 
-        ' Static keeps the dialog's start folder between calls. LocalData.qFolDio is read only
+        ' Static keeps the dialog's start folder between calls. LocalData.FolderPath is read only
         ' once.
         Static qFolBas As String = LocalData.FolderPath
 
@@ -309,7 +309,7 @@ Partial Module ActionHelpers
 
         End With
 
-        ' The notice shows only when IniData.bChkCnfDel is set. The copy is made either way.
+        ' The notice shows only when IniData.CheckConfirmDelete is set. The copy is made either way.
         If IniData.CheckConfirmDelete Then
             q0Msg = "現在の履歴行（" & nCelRow.ToString & "行目）を行コピーしました。"
             q0Ttl = "■ 履歴行コピー ■"
