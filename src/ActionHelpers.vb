@@ -24,11 +24,9 @@ Partial Module ActionHelpers
 
         Dim nRow As Integer = 0
 
-        Dim oAab1 As InspectionSheetForm = o1FrmAab1
+        Dim shtXss1 As FarPoint.Win.Spread.SheetView = o1FrmAab1.XssAab1.ActiveSheet
 
-        Dim shtXss1 As FarPoint.Win.Spread.SheetView = oAab1.XssAab1.ActiveSheet
-
-        For nRow = 25 To 36
+        For nRow = z1RowAabChk1 To z1RowAabChk2
             Try
                 If CBool(shtXss1.GetValue((nRow - 1), 9)) = True Then
                     shtXss1.SetValue((nRow - 1), 9, True)
@@ -41,9 +39,7 @@ Partial Module ActionHelpers
 
         shtXss1 = Nothing
 
-        Call aXss_SetTxt(oAab1.XssAab2, 1, 21, "チェック数：" & nRetChkS)
-
-        oAab1 = Nothing
+        Call aXss_SetTxt(o1FrmAab1.XssAab2, 1, z1RowAabChkS, "チェック数：" & nRetChkS)
 
     End Sub
 
@@ -51,7 +47,7 @@ Partial Module ActionHelpers
     ''' When the active cell is in the tenth column of one of the first 12 rows, moves it to column
     ''' index 1 of the same row. Errors are ignored.
     ''' </summary>
-    Public Sub MoveToDateColumn()
+    Public Sub LeaveDateColumn()
 
         Dim nCol As Integer
 
@@ -60,9 +56,9 @@ Partial Module ActionHelpers
 
             nCol = shtXss1.ActiveColumnIndex + 1
 
-            If nCol = 10 Then
+            If nCol = z1ColAabDat2 Then
                 Dim nRow As Integer = shtXss1.ActiveRowIndex + 1
-                If nRow >= 1 AndAlso nRow <= 12 Then
+                If nRow >= z1RowAabDte1 AndAlso nRow <= z1RowAabDte2 Then
                     shtXss1.ActiveColumnIndex = 1
 
                 End If
@@ -96,7 +92,7 @@ Partial Module ActionHelpers
         If My.Forms.MessageForm.n_MsgBox(2, q0Msg, q0Ttl, 30, True) = 1 Then
 
             With o1FrmAas1
-                qObj = qXss_Idz(.XssAas1, 85, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
+                qObj = qXss_Idz(.XssAas1, z1ColAasIdz, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
             End With
 
             If b_FilDel(q1FolImg & qObj & "_00.png", nMsg, qMsg) Then
@@ -127,7 +123,7 @@ Partial Module ActionHelpers
         Dim nErr As Integer, qErr As String = ""
 
         With o1FrmAas1
-            qObjFil = qXss_Idz(.XssAas1, 85, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
+            qObjFil = qXss_Idz(.XssAas1, z1ColAasIdz, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
         End With
 
         qFilFull = q1FolImg & qObjFil & "_00.png"
@@ -168,14 +164,14 @@ Partial Module ActionHelpers
 
         Dim qDstImg As String = o0App.qFolTmp & n_Dte("now") & n_Tme("now") & ".png"
 
-        ' Static keeps the dialog's start folder between calls. LocalData.qFolDio is read only
+        ' Static keeps the dialog's start folder between calls. LocalData.FolderPath is read only
         ' once.
         Static qFolBas As String = LocalData.FolderPath
 
         If b_DiaFilOpn(21, qFolBas, "", qObjNew, False, "") Then
 
             With o1FrmAas1
-                qObjFil = qXss_Idz(.XssAas1, 85, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
+                qObjFil = qXss_Idz(.XssAas1, z1ColAasIdz, .XssAas1.ActiveSheet.ActiveRowIndex + 1)
                 qObj = q1FolImg & qObjFil & "_00.png"
             End With
 
@@ -189,7 +185,7 @@ Partial Module ActionHelpers
 
             End While
 
-            Call aXss_SetImgFil(o1FrmAab1.XssAab2, 1, 1, qDstImg, 2)
+            Call aXss_SetImgFil(o1FrmAab1.XssAab2, 1, z1RowAabPicImg, qDstImg, 2)
 
             If b_FilCpy(True, qDstImg, qObj, nMsg, qMsg) = False Then
                 q0Msg = "ファイルエラーです。" & vbNewLine & vbNewLine &
@@ -235,7 +231,7 @@ Partial Module ActionHelpers
         qMsg = Header.SummaryFlag & vbNewLine & "（計：" & nRetChkS.ToString & "）"
 
         With o1FrmAah1
-            Call aXss_SetHedCol(.XssAah1, 1, qMsg)
+            Call aXss_SetHedCol(.XssAah1, z1ColAahChk, qMsg)
         End With
 
     End Sub
@@ -309,11 +305,11 @@ Partial Module ActionHelpers
 
             ' Setting nClpRowS to 1 is what lets aZzc_AahRowPst accept this clipboard.
             .nClpRowS = 1
-            .ClipText = qXss_GetClp(o1FrmAah1.XssAah1, 1, nCelRow, 7, nCelRow, False)
+            .ClipText = qXss_GetClp(o1FrmAah1.XssAah1, z1ColAahChk, nCelRow, z1ColAahNum, nCelRow, False)
 
         End With
 
-        ' The notice shows only when IniData.bChkCnfDel is set. The copy is made either way.
+        ' The notice shows only when IniData.CheckConfirmDelete is set. The copy is made either way.
         If IniData.CheckConfirmDelete Then
             q0Msg = "現在の履歴行（" & nCelRow.ToString & "行目）を行コピーしました。"
             q0Ttl = "■ 履歴行コピー ■"
@@ -337,11 +333,11 @@ Partial Module ActionHelpers
             With o1FrmAah1
                 .XssAah1.SuspendLayout()
 
-                Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+                Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
                 With o1Row
                     .nClpRowS = 1
-                    .ClipText = qXss_GetClp(o1FrmAah1.XssAah1, 1, nCelRow, 7, nCelRow, False)
+                    .ClipText = qXss_GetClp(o1FrmAah1.XssAah1, z1ColAahChk, nCelRow, z1ColAahNum, nCelRow, False)
                 End With
 
                 Call aXss_RowEdt(.XssAah1, "del", nCelRow, 1, Nothing)
@@ -376,7 +372,7 @@ Partial Module ActionHelpers
             With o1FrmAah1
                 .XssAah1.SuspendLayout()
 
-                Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+                Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
                 Call aXss_RowEdt(.XssAah1, "del", nCelRow, 1, Nothing)
 
@@ -416,16 +412,16 @@ Partial Module ActionHelpers
 
             Call aXss_CelNow(.XssAah1, nCelCol, nCelRow)
 
-            Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+            Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
             Call aXss_RowEdt(.XssAah1, "ins", nCelRow, 1, Nothing)
 
             ' Keeps RowCount fixed, so the last row drops off when the sheet is full.
             .XssAah1.ActiveSheet.RowCount -= 1
 
-            Call aXss_FmtNum(.XssAah1, 8, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, z1ColAahSum, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
-            Call aXss_CelLok(.XssAah1, 8, nCelRow, Nothing)
+            Call aXss_CelLok(.XssAah1, z1ColAahSum, nCelRow, Nothing)
 
             Call aXss_CelMve(.XssAah1, nCelCol, nCelRow, True, False, False)
 
@@ -501,9 +497,9 @@ Partial Module ActionHelpers
 
             .XssAah1.SuspendLayout()
 
-            Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+            Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
-            qClp = qXss_GetClp(o1FrmAah1.XssAah1, 1, nCelRow, 7, nCelRow, False)
+            qClp = qXss_GetClp(o1FrmAah1.XssAah1, z1ColAahChk, nCelRow, z1ColAahNum, nCelRow, False)
 
             Call aXss_RowEdt(.XssAah1, "del", nCelRow, 1, Nothing)
 
@@ -513,11 +509,11 @@ Partial Module ActionHelpers
             ' row 4.
             Call aXss_RowEdt(.XssAah1, "ins", nCelRowNew, 1, Nothing)
 
-            Call aXss_SetClp(.XssAah1, 1, nCelRowNew, 7, nCelRowNew, qClp, False, True)
+            Call aXss_SetClp(.XssAah1, z1ColAahChk, nCelRowNew, z1ColAahNum, nCelRowNew, qClp, False, True)
 
-            Call aXss_FmtNum(.XssAah1, 8, nCelRowNew, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, z1ColAahSum, nCelRowNew, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
-            Call aXss_CelLok(.XssAah1, 8, nCelRowNew, Nothing)
+            Call aXss_CelLok(.XssAah1, z1ColAahSum, nCelRowNew, Nothing)
 
             Call aXss_CelMve(.XssAah1, nCelCol, nCelRowNew, True, False, False)
 
@@ -562,7 +558,7 @@ Partial Module ActionHelpers
 
             Call aXss_CelNow(.XssAah1, nCelCol, nCelRow)
 
-            Call aXss_CelMve(.XssAah1, 8, nCelRow, False, False, False)
+            Call aXss_CelMve(.XssAah1, z1ColAahSum, nCelRow, False, False, False)
 
             Call aXss_RowEdt(.XssAah1, "ins", nCelRow, 1, Nothing)
 
@@ -570,11 +566,11 @@ Partial Module ActionHelpers
             ' full, the last row is lost, as the prompt warns.
             .XssAah1.ActiveSheet.RowCount -= 1
 
-            Call aXss_SetClp(.XssAah1, 1, nCelRow, 8, nCelRow, o1Row.ClipText, False, True)
+            Call aXss_SetClp(.XssAah1, z1ColAahChk, nCelRow, z1ColAahSum, nCelRow, o1Row.ClipText, False, True)
 
-            Call aXss_FmtNum(.XssAah1, 8, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
+            Call aXss_FmtNum(.XssAah1, z1ColAahSum, nCelRow, Header.SummaryTotalComma, True, True, True, Header.SummaryTotalKind, False, 0, 0, True)
 
-            Call aXss_CelLok(.XssAah1, 8, nCelRow, Nothing)
+            Call aXss_CelLok(.XssAah1, z1ColAahSum, nCelRow, Nothing)
 
             Call aXss_CelMve(.XssAah1, nCelCol, nCelRow, True, False, False)
 

@@ -5,8 +5,6 @@ Imports C1.Win.C1Command
 Imports FarPoint.Win.Spread
 Partial Module ActionHelpers
 
-	Private CurrentTitle As String
-
 	''' <summary>
 	''' Fills the age and years-of-membership cells. A missing or unreadable date shows "－" instead
 	''' of a number.
@@ -29,10 +27,10 @@ Partial Module ActionHelpers
 			
 			'日付　取得
 			If AaxRecordLoader.Header.nHedAge > 0 Then
-				qDteBrt = SpreadReader.qXss_GetDte(.XssAab1, 10, AaxRecordLoader.Header.nHedAge)
+				qDteBrt = SpreadReader.qXss_GetDte(.XssAab1, AppConfig.z1ColAabDat2, AaxRecordLoader.Header.nHedAge)
 			End If
 			If AaxRecordLoader.Header.nHedYearS > 0 Then
-				qDteEnt = SpreadReader.qXss_GetDte(.XssAab1, 10, AaxRecordLoader.Header.nHedYearS)
+				qDteEnt = SpreadReader.qXss_GetDte(.XssAab1, AppConfig.z1ColAabDat2, AaxRecordLoader.Header.nHedYearS)
 			End If
 			
 		End With
@@ -106,12 +104,12 @@ Partial Module ActionHelpers
 		
 		qAge = "年齢： " & qAgeCut & "歳"
 		With AppForms.o1FrmAab1
-			SpreadReader.aXss_SetTxt(.XssAab2, 1, 5, qAge)
+			SpreadReader.aXss_SetTxt(.XssAab2, 1, AppConfig.z1RowAabAge, qAge)
 		End With
 		
 		qAge = "年数： " & qYearSCut & "年"
 		With AppForms.o1FrmAab1
-			SpreadReader.aXss_SetTxt(.XssAab2, 1, 6, qAge)
+			SpreadReader.aXss_SetTxt(.XssAab2, 1, AppConfig.z1RowAabYearS, qAge)
 		End With
 		
 	End Sub
@@ -123,8 +121,6 @@ Partial Module ActionHelpers
 	Sub FindBarcodeRow()
 		'バーコードから、該当者を探し、カーソル移動する
 		
-		Dim bEnt As Boolean = True	'処理実行
-
 		Dim bFnd As Boolean = False	'該当者あり
 		Dim nBcd As Integer = 0
 		Dim nBcdMax As Integer = 0
@@ -208,7 +204,7 @@ Partial Module ActionHelpers
 							
 							' This equals nBcdMax. It is a zero-based column for GetValue and,
 							' plus one, a one-based column for aXss_SelFoc.
-							nBcd = 1 + nBcdMax - 1
+							nBcd = SpreadReader.zz4_FpSpdTrn_CLM.qStr01 + nBcdMax - 1
 							
 							With .XssAas1.ActiveSheet
 								
@@ -249,8 +245,7 @@ Partial Module ActionHelpers
 							
 						End With
 						
-						' bEnt is never changed, so this tests bFnd alone.
-						If bFnd = bEnt Then
+						If bFnd Then
 							
 							'該当者あり
 							
@@ -302,7 +297,7 @@ Partial Module ActionHelpers
 		End If
 		
 		'URLの入力があるか
-		qUrl = SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, 2, AaxRecordLoader.Header.nHedUrl)
+		qUrl = SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, AppConfig.z1ColAabDat1, AaxRecordLoader.Header.nHedUrl)
 		Select Case qUrl
 				
 			Case = ""

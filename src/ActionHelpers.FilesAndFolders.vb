@@ -187,7 +187,7 @@ Bye:
 
         With AppForms.o1FrmAas1
 
-            SpreadReader.aXss_ColWidFil(.XssAas1, 2, 85, AaxRecordLoader.LocalData.ClipboardAasWidth)
+            SpreadReader.aXss_ColWidFil(.XssAas1, 2, z1ColAasIdz, AaxRecordLoader.LocalData.ClipboardAasWidth)
 
             ' An empty list first drops an active filter and reloads. Only an empty list with no
             ' filter makes a new customer file, and the load is then retried.
@@ -218,7 +218,7 @@ Bye:
                 End If
             Loop
 
-            SpreadReader.aXss_ColWidFil(.XssAas1, 1, 85, AaxRecordLoader.LocalData.ClipboardAasWidth)
+            SpreadReader.aXss_ColWidFil(.XssAas1, 1, z1ColAasIdz, AaxRecordLoader.LocalData.ClipboardAasWidth)
 
             ' nRowNow is 1-based. -1 selects the last row, -2 the row of the just-created ID, and
             ' 0 the row of the ID currently shown. Any other value is used as given.
@@ -274,7 +274,7 @@ Bye:
                 nRow = .ActiveRowIndex + 1
 
                 '対象行データ
-                qRow = qXss_GetClp(AppForms.o1FrmAas1.XssAas1, 2, nRow, 37, nRow, False)
+                qRow = qXss_GetClp(AppForms.o1FrmAas1.XssAas1, z1ColAasStr01, nRow, z1ColAasStr36, nRow, False)
 
                 'カラム幅・桁・指示
                 With AppForms.o1FrmAah1
@@ -284,8 +284,8 @@ Bye:
                 ' column 1 (the second column, where the copy starts) feeds top column 0, so
                 ' widths and visibility follow the copied cells.
                 For nCol = 1 To 36
-                    If (.Columns(1 + nCol - 1).Visible) Then
-                        nWid = .Columns(1 + nCol - 1).Width
+                    If (.Columns(zz4_FpSpdTrn_CLM.qStr01 + nCol - 1).Visible) Then
+                        nWid = .Columns(zz4_FpSpdTrn_CLM.qStr01 + nCol - 1).Width
                         With AppForms.o1FrmAah1.XssTop1.ActiveSheet.Columns(nCol - 1)
                             .Width = nWid
                             .Visible = True
@@ -328,7 +328,7 @@ Bye:
     Private Function ChangePrinter(ByVal nOdr As Integer) As Boolean
         ' Static keeps the printer name between calls. Case 1 must run before case 2, otherwise
         ' case 2 passes an empty name.
-        Static CurrentTitle As String = ""
+        Static qPrtOld As String = ""
         Dim bRet As Boolean = False
 
         Select Case nOdr
@@ -336,11 +336,11 @@ Bye:
                 ' A new PrintDocument starts with the system default printer, so this records the
                 ' printer that was active before the change.
                 With New System.Drawing.Printing.PrintDocument
-                    CurrentTitle = .PrinterSettings.PrinterName
+                    qPrtOld = .PrinterSettings.PrinterName
                 End With
                 If (bSrt_PrtChgWMI()) Then Else GoTo Bye
             Case 2  'Print Set WMI
-                b0Dmy = bSrt_PrtSetWMI(CurrentTitle)
+                b0Dmy = bSrt_PrtSetWMI(qPrtOld)
         End Select
 
         bRet = True
@@ -467,7 +467,7 @@ Bye:
             For n = 1 To r
                 ' Column 84 (0-based) holds the ID. Returns the 1-based row of the first match, or
                 ' 0 if none.
-                If (.GetValue(n - 1, 84) = qIdz) Then
+                If (.GetValue(n - 1, zz4_FpSpdTrn_CLM.qIdz) = qIdz) Then
                     nRet = n
                     Exit For
                 End If
@@ -518,7 +518,7 @@ Bye:
         Dim n As Integer = 0        '添字（無条件ループ用）
         Dim c As Integer = 0        'カラム
 
-        c = 84      'ＩＤ
+        c = zz4_FpSpdTrn_CLM.qIdz      'ＩＤ
         ' Only 16-character IDs are searched. Any other length returns 0, and the caller then
         ' falls back to the active row.
         If (qIdz.Length = "1000000000000000".Length) Then

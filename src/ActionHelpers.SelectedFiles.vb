@@ -350,7 +350,7 @@ ExitSub:
                             nR = 1
                         End If
                         '列項目はいつも同じ
-                        For nC = 2 To 37
+                        For nC = z1ColAasStr01 To z1ColAasStr36
                             ' GetValue takes zero-based indexes, so the one-based row and column
                             ' counters are reduced by 1 here. Only columns 2 to 37 are compared.
                             If n_Instr(CType(.GetValue(nR - 1, nC - 1), String), _
@@ -375,20 +375,20 @@ FoundedFndSlj:
                     ' A cursor left of the main part (columns 1 and 2) is treated as sitting on
                     ' column 6 of the row above. The first step then lands on column 3 of the
                     ' cursor's own row. From row 1 it wraps back to row nAahRowS.
-                    If nC < 3 Then
+                    If nC < z1ColAahStr1 Then
                         nR = nR - 1
                         If nR = 0 Then
                             nR = o1Max.nAahRowS
                         End If
-                        nC = 6
+                        nC = z1ColAahStr4
                     End If
                     nD = nC
                     nCS = nR
                     '順検索
                     Do
                         nC = nC + 1
-                        If nC > 6 Then
-                            nC = 3
+                        If nC > z1ColAahStr4 Then
+                            nC = z1ColAahStr1
                             nR = nR + 1
                         End If
                         If nR > o1Max.nAahRowS Then

@@ -86,7 +86,7 @@ Partial Friend Module ActionHelpers
                         .Cells(0, 81).Text = AaxRecordLoader.Header.Extra4 & " "
                         .Cells(0, 82).Text = AaxRecordLoader.Header.Extra5 & " "
                         .Cells(0, 83).Text = AaxRecordLoader.Header.Extra6 & " "
-                        .Cells(0, 84).Text = AaxRecordLoader.Header.Id & " "
+                        .Cells(0, zz4_FpSpdTrn_CLM.qIdz).Text = AaxRecordLoader.Header.Id & " "
                     End With
                     .ResumeLayout()
                 End With
@@ -106,15 +106,15 @@ Partial Friend Module ActionHelpers
             Case 0, 2													'aab
                 With AppForms.o1FrmAab1
                     .XssAab1.SuspendLayout()
-                    SpreadReader.aXss_SetClp(.XssAab1, 1, 1, 1, 36, AaxRecordLoader.Header.qClpStrNme, False, True)				  '列記憶
-                    SpreadReader.aXss_SetClp(.XssAab1, 9, 1, 9, 12, AaxRecordLoader.Header.ClipboardDateName, False, True)				  '列記憶
-                    SpreadReader.aXss_SetClp(.XssAab1, 9, 13, 9, 24, AaxRecordLoader.Header.ClipboardAmountName, False, True)				  '列記憶
-                    SpreadReader.aXss_SetClp(.XssAab1, 9, 25, 9, 36, AaxRecordLoader.Header.ClipboardFlagName, False, True)				  '列記憶
+                    SpreadReader.aXss_SetClp(.XssAab1, AppConfig.z1ColAabNme1, AppConfig.z1RowAabStr1, AppConfig.z1ColAabNme1, AppConfig.z1RowAabStr2, AaxRecordLoader.Header.qClpStrNme, False, True)				  '列記憶
+                    SpreadReader.aXss_SetClp(.XssAab1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabDte1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabDte2, AaxRecordLoader.Header.ClipboardDateName, False, True)				  '列記憶
+                    SpreadReader.aXss_SetClp(.XssAab1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabNum1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabNum2, AaxRecordLoader.Header.ClipboardAmountName, False, True)				  '列記憶
+                    SpreadReader.aXss_SetClp(.XssAab1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabChk1, AppConfig.z1ColAabNme2, AppConfig.z1RowAabChk2, AaxRecordLoader.Header.ClipboardFlagName, False, True)				  '列記憶
                     LoadHeaderArrays(1, 3, FormUtil.b0DmyA, FormUtil.q0DmyA, bJbn, FormUtil.n0DmyA, FormUtil.b0DmyA)
                     ' bJbn index and column are the same, 1 to 36.
                     i0Cll = 1
                     Do
-                        SpreadReader.aXss_FmtTxt(.XssAab1, 2, i0Cll, bJbn(i0Cll), 60, False, "", False)
+                        SpreadReader.aXss_FmtTxt(.XssAab1, AppConfig.z1ColAabDat1, i0Cll, bJbn(i0Cll), 60, False, "", False)
                         i0Cll = i0Cll + 1
                     Loop While i0Cll <= 36
                     LoadHeaderArrays(3, 45, FormUtil.b0DmyA, FormUtil.q0DmyA, FormUtil.b0DmyA, nWid, bDmy)
@@ -124,7 +124,7 @@ Partial Friend Module ActionHelpers
                     ' index and column differ by 12.
                     Do
                         i0Row = i0Row + 1
-                        SpreadReader.aXss_FmtNum(.XssAab1, 10, i0Cll, bDmy(i0Row), True, True, True, nWid(i0Row), False, 0.0, 0.0, True)
+                        SpreadReader.aXss_FmtNum(.XssAab1, AppConfig.z1ColAabDat2, i0Cll, bDmy(i0Row), True, True, True, nWid(i0Row), False, 0.0, 0.0, True)
                         i0Cll = i0Cll + 1
                     Loop While i0Cll <= 24
                     .XssAab1.ResumeLayout()
@@ -160,12 +160,12 @@ Partial Friend Module ActionHelpers
                 End With
                 With AppForms.o1FrmAah1
                     .XssAah1.SuspendLayout()
-                    SpreadReader.aXss_FmtTxt(.XssAah1, 3, -1, AaxRecordLoader.Header.bImeAahStr1, 0, False, "", False)
-                    SpreadReader.aXss_FmtTxt(.XssAah1, 4, -1, AaxRecordLoader.Header.bImeAahStr2, 0, False, "", False)
-                    SpreadReader.aXss_FmtTxt(.XssAah1, 5, -1, AaxRecordLoader.Header.bImeAahStr3, 0, False, "", False)
-                    SpreadReader.aXss_FmtTxt(.XssAah1, 6, -1, AaxRecordLoader.Header.bImeAahStr4, 0, False, "", False)
-                    SpreadReader.aXss_FmtNum(.XssAah1, 7, -1, AaxRecordLoader.Header.SummaryAmountComma, True, True, True, AaxRecordLoader.Header.SummaryAmountKind, False, 0.0, 0.0, True)
-                    SpreadReader.aXss_FmtNum(.XssAah1, 8, -1, AaxRecordLoader.Header.SummaryTotalComma, True, True, True, AaxRecordLoader.Header.SummaryTotalKind, False, 0.0, 0.0, True)
+                    SpreadReader.aXss_FmtTxt(.XssAah1, AppConfig.z1ColAahStr1, -1, AaxRecordLoader.Header.bImeAahStr1, 0, False, "", False)
+                    SpreadReader.aXss_FmtTxt(.XssAah1, AppConfig.z1ColAahStr2, -1, AaxRecordLoader.Header.bImeAahStr2, 0, False, "", False)
+                    SpreadReader.aXss_FmtTxt(.XssAah1, AppConfig.z1ColAahStr3, -1, AaxRecordLoader.Header.bImeAahStr3, 0, False, "", False)
+                    SpreadReader.aXss_FmtTxt(.XssAah1, AppConfig.z1ColAahStr4, -1, AaxRecordLoader.Header.bImeAahStr4, 0, False, "", False)
+                    SpreadReader.aXss_FmtNum(.XssAah1, AppConfig.z1ColAahNum, -1, AaxRecordLoader.Header.SummaryAmountComma, True, True, True, AaxRecordLoader.Header.SummaryAmountKind, False, 0.0, 0.0, True)
+                    SpreadReader.aXss_FmtNum(.XssAah1, AppConfig.z1ColAahSum, -1, AaxRecordLoader.Header.SummaryTotalComma, True, True, True, AaxRecordLoader.Header.SummaryTotalKind, False, 0.0, 0.0, True)
                     .XssAah1.ResumeLayout()
                 End With
             Case Else
@@ -187,9 +187,9 @@ Partial Friend Module ActionHelpers
                     .Cells(0, 7).Text = AaxRecordLoader.Header.ExpandFlag & " "
                 End With
                 With AaxRecordLoader.Header
-                    SpreadReader.aXss_SetClp(oXss, 1, 1, 1, oXss.ActiveSheet.RowCount(), .ClipboardExpand, False, True)				  '列記憶
-                    SpreadReader.aXss_FmtTxt(oXss, 2, -1, .bImeXpdStr, 60, False, "", False)
-                    SpreadReader.aXss_FmtNum(oXss, 7, -1, .bCmaXpdNum, True, True, True, .nKtaXpdNum, False, 0.0, 0.0, True)
+                    SpreadReader.aXss_SetClp(oXss, AppConfig.z1ColXpdHed, 1, AppConfig.z1ColXpdHed, oXss.ActiveSheet.RowCount(), .ClipboardExpand, False, True)				  '列記憶
+                    SpreadReader.aXss_FmtTxt(oXss, AppConfig.z1ColXpdStr, -1, .bImeXpdStr, 60, False, "", False)
+                    SpreadReader.aXss_FmtNum(oXss, AppConfig.z1ColXpdNum, -1, .bCmaXpdNum, True, True, True, .nKtaXpdNum, False, 0.0, 0.0, True)
                 End With
             Case Else
         End Select
@@ -254,7 +254,7 @@ PRC_ERR:
         ReDim qRetIdzA(nSelS + 1)
         With AppForms.o1FrmAas1
             For i0Nbr = 1 To nSelS
-                qRetIdzA(i0Nbr) = SpreadReader.qXss_Idz(.XssAas1, 85, nSelA(i0Nbr))
+                qRetIdzA(i0Nbr) = SpreadReader.qXss_Idz(.XssAas1, AppConfig.z1ColAasIdz, nSelA(i0Nbr))
             Next
         End With
     End Sub
@@ -441,7 +441,6 @@ PRC_ERR:
     ''' </summary>
     Public Sub QuickFind()
         '一発検索
-        Dim b0Rel As Boolean
         Dim b0Fnd As Boolean
         Dim i0Rel As Integer
         Dim i0Cnt As Integer
@@ -451,7 +450,6 @@ PRC_ERR:
         Dim i0Ipf As Integer
         Dim q0Ipf As String
 
-        b0Rel = True
         b0Fnd = False
         i0Rel = 0
         i0Cnt = 0
@@ -469,7 +467,7 @@ PRC_ERR:
         End If
         ' This equals i0Ipf. GetValue takes it as a zero-based column, while aXss_SelFoc below is
         ' given i0Rel + 1.
-        i0Rel = 1 + i0Ipf - 1
+        i0Rel = SpreadReader.zz4_FpSpdTrn_CLM.qStr01 + i0Ipf - 1
         With AppForms.o1FrmAas1.XssAas1.ActiveSheet
             i0NRow = .RowCount
             i0Row = .ActiveRowIndex + 1
@@ -489,9 +487,8 @@ PRC_ERR:
                 End If
             Loop Until i0Cnt = i0Row
         End With
-        ' b0Rel is never changed from True, so this branch runs only when a match was found.
-        If b0Fnd = b0Rel Then
-            ' After a match the aab screen opens only if bChkIpfAab is set.
+        If b0Fnd Then
+            ' After a match the aab screen opens only if CheckImportAab is set.
             If AaxRecordLoader.IniData.CheckImportAab = True Then
                 AppForms.o1FrmAaa1.aAaa_Aaa("aab")
             End If
@@ -512,7 +509,7 @@ PRC_ERR:
 
         qDsp = ""
         ' With bSel False no dialog opens; label and input mode are refreshed from the stored
-        ' nIpfHed.
+        ' ImportHeader.
         If bSel Then
             Call ResetSelectState()
             With CurrentSelection																			    '選択選択共通構造体
@@ -527,7 +524,7 @@ PRC_ERR:
                         AaxRecordLoader.Header.ClipboardAmountName
             End With
             AppForms.aZzb_Aaa("sel1")
-            ' A cancelled dialog leaves nIpfHed, the label and the fuzzy setting unchanged.
+            ' A cancelled dialog leaves ImportHeader, the label and the fuzzy setting unchanged.
             If CurrentSelection.IsEntered = False Then GoTo PROC_EXIT
             AaxRecordLoader.LocalData.ImportHeader = CurrentSelection.Selection
         End If

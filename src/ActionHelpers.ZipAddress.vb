@@ -358,20 +358,20 @@ abt:
     '----------------------------------------------------------------------------------------------------
     Sub aZzc_ZipAdr1(ByVal qPthFil As String, ByVal nHedZ As Integer, ByVal nHedA As Integer)
 
-        Dim nCnt As Integer = 0, nMax As Integer = 0, nRet As Integer = 0
+        Dim nErr As Integer = 0, nCnd As Integer = 0, nRet As Integer = 0
         Dim qMsg As String = "", qZip As String = ""
         Dim qCndA(0) As String
         
         With AppForms.o1FrmAab1
-            ' Reads row 2 of the record sheet, the row both conversions read and write.
-            qZip = SpreadReader.qXss_GetTxt(.XssAab1, 2, nHedZ) 'from 郵便番号列
+            ' Reads column 2 of the record sheet, the column both conversions read and write.
+            qZip = SpreadReader.qXss_GetTxt(.XssAab1, z1ColAabDat1, nHedZ) 'from 郵便番号列
         End With
         If qZip = "" Then
             q0Msg = "郵便番号データがありません。"
             q0Ttl = "■ 郵便番号住所変換機能 ■"
             n0Dmy = My.Forms.MessageForm.n_MsgBox(3, q0Msg, q0Ttl, 10, True)    '選択ﾓｰﾄﾞにする
             With AppForms.o1FrmAab1
-                SpreadReader.aXss_CelMve(.XssAab1, 2, nHedZ, True, False, False)   'nHedZ CELL を選択させる
+                SpreadReader.aXss_CelMve(.XssAab1, z1ColAabDat1, nHedZ, True, False, False)   'nHedZ CELL を選択させる
             End With
             Exit Sub
         End If
@@ -382,10 +382,10 @@ abt:
                     
 zip:
         If AccessDatabase.bMdb_ZipAdr(1, AaxRecordLoader.IniData.bChkZipPrf, AaxRecordLoader.IniData.bChkZipWid, _
-                            qPthFil, qZip, "：", nRet, qCndA, nCnt, qMsg) = False Then
-            ' Retries by jumping back while b_ErrRetry returns True. nCnt is passed in each time,
+                            qPthFil, qZip, "：", nRet, qCndA, nErr, qMsg) = False Then
+            ' Retries by jumping back while b_ErrRetry returns True. nErr is passed in each time,
             ' so that call decides when to stop.
-            If My.Forms.MessageForm.b_ErrRetry(nCnt, "ファイルエラー", qMsg) = True Then GoTo zip
+            If My.Forms.MessageForm.b_ErrRetry(nErr, "ファイルエラー", qMsg) = True Then GoTo zip
             Exit Sub
         End If
         
@@ -399,7 +399,7 @@ zip:
               
             Case 1
                 With AppForms.o1FrmAab1
-                    SpreadReader.aXss_SetTxt(.XssAab1, 2, nHedA, qCndA(1))    'to 住所列
+                    SpreadReader.aXss_SetTxt(.XssAab1, z1ColAabDat1, nHedA, qCndA(1))    'to 住所列
                 End With
                
             Case Else ' 1＜多
@@ -415,8 +415,8 @@ zip:
                     .Selection = 1
                     .SelectionCount = nRet
                   
-                    For nMax = 1 To nRet
-                        oClp.Append(qCndA(nMax) & vbCrLf)
+                    For nCnd = 1 To nRet
+                        oClp.Append(qCndA(nCnd) & vbCrLf)
                     Next
                     .ClipText = oClp.ToString
                 End With
@@ -425,7 +425,7 @@ zip:
                 With CurrentSelection
                     If .IsEntered = False Then Exit Sub
                     With AppForms.o1FrmAab1
-                        SpreadReader.aXss_SetTxt(.XssAab1, 2, nHedA, CurrentSelection.SelectionText)    'to 住所列
+                        SpreadReader.aXss_SetTxt(.XssAab1, z1ColAabDat1, nHedA, CurrentSelection.SelectionText)    'to 住所列
                     End With
                 End With
 
@@ -436,19 +436,19 @@ zip:
     '----------------------------------------------------------------------------------------------------
     Sub aZzc_ZipAdr2(ByVal qPthFil As String, ByVal nHedZ As Integer, ByVal nHedA As Integer)
 
-        Dim nCnt As Integer = 0, nMax As Integer = 0, nRet As Integer = 0
+        Dim nErr As Integer = 0, nCnd As Integer = 0, nRet As Integer = 0
         Dim qMsg As String = "", qAdr As String = ""
         Dim qCndA(0) As String
         
         With AppForms.o1FrmAab1
-            qAdr = SpreadReader.qXss_GetTxt(.XssAab1, 2, nHedA) 'from 住所列
+            qAdr = SpreadReader.qXss_GetTxt(.XssAab1, z1ColAabDat1, nHedA) 'from 住所列
         End With
         If qAdr = "" Then
             q0Msg = "住所データがありません。"
             q0Ttl = "■ 郵便番号住所変換機能 ■"
             n0Dmy = My.Forms.MessageForm.n_MsgBox(3, q0Msg, q0Ttl, 10, True)    '選択ﾓｰﾄﾞにする
             With AppForms.o1FrmAab1
-                SpreadReader.aXss_CelMve(.XssAab1, 2, nHedA, True, False, False)   'nHedA CELL を選択させる
+                SpreadReader.aXss_CelMve(.XssAab1, z1ColAabDat1, nHedA, True, False, False)   'nHedA CELL を選択させる
             End With
             Exit Sub
         End If
@@ -459,8 +459,8 @@ zip:
         
 adr:
         If AccessDatabase.bMdb_ZipAdr(2, AaxRecordLoader.IniData.bChkZipPrf, AaxRecordLoader.IniData.bChkZipWid, _
-                            qPthFil, qAdr, "：", nRet, qCndA, nCnt, qMsg) = False Then
-            If My.Forms.MessageForm.b_ErrRetry(nCnt, "ファイルエラー", qMsg) = True Then GoTo adr
+                            qPthFil, qAdr, "：", nRet, qCndA, nErr, qMsg) = False Then
+            If My.Forms.MessageForm.b_ErrRetry(nErr, "ファイルエラー", qMsg) = True Then GoTo adr
             Exit Sub
         End If
         
@@ -475,7 +475,7 @@ adr:
                 
             Case 1
                 With AppForms.o1FrmAab1
-                    SpreadReader.aXss_SetTxt(.XssAab1, 2, nHedZ, q_StrLft(qCndA(1), 8, 0))    'to 郵便番号列 8桁抽出
+                    SpreadReader.aXss_SetTxt(.XssAab1, z1ColAabDat1, nHedZ, q_StrLft(qCndA(1), 8, 0))    'to 郵便番号列 8桁抽出
                 End With
                 
             Case Else ' 1＜多
@@ -489,8 +489,8 @@ adr:
                     .Selection = 1
                     .SelectionCount = nRet
                     
-                    For nMax = 1 To nRet
-                        oClp.Append(qCndA(nMax) & vbCrLf)
+                    For nCnd = 1 To nRet
+                        oClp.Append(qCndA(nCnd) & vbCrLf)
                     Next
                     .ClipText = oClp.ToString()
                 End With
@@ -499,7 +499,7 @@ adr:
                 With CurrentSelection
                     If .IsEntered = False Then Exit Sub
                     With AppForms.o1FrmAab1
-                        SpreadReader.aXss_SetTxt(.XssAab1, 2, nHedZ, q_StrLft(CurrentSelection.SelectionText, 8, 0))   'to 郵便番号列 8桁抽出
+                        SpreadReader.aXss_SetTxt(.XssAab1, z1ColAabDat1, nHedZ, q_StrLft(CurrentSelection.SelectionText, 8, 0))   'to 郵便番号列 8桁抽出
                     End With
                 End With
         
