@@ -296,9 +296,9 @@ ExitFunction:
     '***************************************************************
     '　処理　：旧データのダウンロード（基本アカウントで）
     '***************************************************************
-    Public Function bSky_DwlFilBas(qReq As String, qFil As String, qGrp As String, ByRef nRetErr As Integer, ByRef qRetErr As String) As Boolean
-        'qReq：サーバーのフォルダー、qFil：ローカルのフォルダー、qGrp：ファイル名
-        bSky_DwlFilBas = bSky_Dwl(qReq & qGrp, qFil & qGrp, oBasT.qLogin, oBasT.qPwd, nRetErr, qRetErr)
+    Public Function bSky_DwlFilBas(qReq As String, qFol As String, qFil As String, ByRef nRetErr As Integer, ByRef qRetErr As String) As Boolean
+        'qReq：サーバーのフォルダー、qFol：ローカルのフォルダー、qFil：ファイル名
+        bSky_DwlFilBas = bSky_Dwl(qReq & qFil, qFol & qFil, oBasT.qLogin, oBasT.qPwd, nRetErr, qRetErr)
     End Function
 
     '***************************************************************
@@ -369,14 +369,14 @@ ExitFunction:
     '***************************************************************
     '　処理　：共有伝言の取得（お客様番号のフォルダーの伝言ファイル。なければ空）
     '***************************************************************
-    Public Function bSky_MesDtx(qUrl As String, qFil As String, ByRef qRetDtx As String, ByRef nRetErr As Integer, ByRef qRetErr As String) As Boolean
-        'qUrl：伝言ファイル名、qFil：お客様番号
+    Public Function bSky_MesDtx(qFil As String, qNbx As String, ByRef qRetDtx As String, ByRef nRetErr As Integer, ByRef qRetErr As String) As Boolean
+        'qFil：伝言ファイル名、qNbx：お客様番号
         Dim bRet As Boolean = False
         Dim bDat As Byte() = Nothing
 
         qRetDtx = ""
         With o0SksA(o0App.nSvrNbr)
-            If bSky_Ftp(WebRequestMethods.Ftp.DownloadFile, qSky_Dat(qFil) & qUrl, .qLogin, .qPwd, bDat, nRetErr, qRetErr) Then
+            If bSky_Ftp(WebRequestMethods.Ftp.DownloadFile, qSky_Dat(qNbx) & qFil, .qLogin, .qPwd, bDat, nRetErr, qRetErr) Then
                 qRetDtx = oSjis.GetString(bDat)
                 bRet = True
             ElseIf nRetErr = nFtpNon Then
