@@ -117,10 +117,10 @@ Public Class MainMenuForm
         Dim lTtlByt As Long = 0             'バイト総数
         Dim lBakByt As Long = 0             'バックアップ空き容量バイト
         Dim nZipCnt As Integer = 0          'サイズチェック用Zipパスの添字
-        Dim nPosWrk As Integer = 0          'エラーナンバー
+        Dim nErrNum As Integer = 0          'エラーナンバー
         Dim nEndLop As Integer              'End(ループ用)
         Dim nLopNow As Integer = 0          'ループカウンター
-        Dim qTmpFolNme As String = ""       'エラーメッセージ
+        Dim qErrMsg As String = ""          'エラーメッセージ
         Dim qFilNme As String = ""          'ファイル名（フォルダ名なし）
         Dim qToFolNme As String = ""        'コピー先フォルダーネーム
         Dim nFilMax As Integer              '最大ファイル数（ワーク）
@@ -173,7 +173,7 @@ Public Class MainMenuForm
             '---------------------------------------------
             a_FolDelMak(o0App.qFolTmp)          'テンポラリーフォルダーを空にする
 
-            If bZzc_FolTmp1(Me, nPosWrk, qTmpFolNme) = False Then GoTo ExitSub
+            If bZzc_FolTmp1(Me, nErrNum, qErrMsg) = False Then GoTo ExitSub
 
             nEndLop = o1Max.GroupLimit
             For nLopNow = -2 To nEndLop         '(今回ファイル数多いため、添字を使わない)
@@ -185,9 +185,9 @@ Public Class MainMenuForm
                 qChkZip(nZipCnt) = qZipPth(1) & ".zip"    'サイズチェック用　Zipパス
 
 RtyZip:
-                If bXc1_ZipFilPak(1, qZipPth, o0App.qFolTmp, "kob7pwd", qFilNme, "", nPosWrk, qTmpFolNme) = False Then   '圧縮
+                If bXc1_ZipFilPak(1, qZipPth, o0App.qFolTmp, "kob7pwd", qFilNme, "", nErrNum, qErrMsg) = False Then   '圧縮
 
-                    If MessageForm.b_ErrRetry(nPosWrk, "ファイルエラー", qTmpFolNme) Then
+                    If MessageForm.b_ErrRetry(nErrNum, "ファイルエラー", qErrMsg) Then
 
                         GoTo RtyZip
 
@@ -203,12 +203,12 @@ RtyZip:
             '---------------------------------------------
             'データ容量チェック
             '---------------------------------------------
-            lTtlByt = mZzc_DatCapacity(nFilMax, qChkZip, nPosWrk, qTmpFolNme)
+            lTtlByt = mZzc_DatCapacity(nFilMax, qChkZip, nErrNum, qErrMsg)
 
             If lTtlByt = -1 Then
 
                 q0Msg = "データ処理でエラーがありました。" & vbCrLf & vbCrLf &
-                        "エラー内容(" & nPosWrk.ToString & ")： " & qTmpFolNme & vbCrLf & vbCrLf &
+                        "エラー内容(" & nErrNum.ToString & ")： " & qErrMsg & vbCrLf & vbCrLf &
                         "エラーを確認し、ご対応の程お願い申しあげます。"
                 q0Ttl = "■ バックアップ ■"
                 n0Dmy = MessageForm.n_MsgBox(4, q0Msg, q0Ttl, 30, True)
@@ -252,10 +252,10 @@ RtyZip:
 
 RtyCpy:
                 'ファイルコピー
-                If b_FilCpyWil(True, o0App.qFolTmp, "kob7x*.*.zip", qToFolNme, nPosWrk, qTmpFolNme) = False Then
+                If b_FilCpyWil(True, o0App.qFolTmp, "kob7x*.*.zip", qToFolNme, nErrNum, qErrMsg) = False Then
 
                     q0Msg = "ファイル処理でエラーがありました。" & vbCrLf & vbCrLf &
-                            "エラー内容(" & nPosWrk.ToString & ")： " & qTmpFolNme & vbCrLf & vbCrLf &
+                            "エラー内容(" & nErrNum.ToString & ")： " & qErrMsg & vbCrLf & vbCrLf &
                             "再試行しますか？"
                     q0Ttl = "■ バックアップ ■"
                     If MessageForm.n_MsgBox(2, q0Msg, q0Ttl, 30, True) = 1 Then
@@ -505,11 +505,11 @@ ExitSub:
 
         Dim nErrNum As Integer = 0      'エラーナンバー
         Dim qMesDtx As String = ""      '共有伝言
-        Dim qAddDtx As String = ""      '追加パス名
+        Dim qErrMsg As String = ""      'エラーメッセージ
 
         aZzb_Aaa("mes1")
 
-        If bSky_MesDtx(GetFileName("etc", -21, 0), o0App.qNbx, qMesDtx, nErrNum, qAddDtx) Then
+        If bSky_MesDtx(GetFileName("etc", -21, 0), o0App.qNbx, qMesDtx, nErrNum, qErrMsg) Then
 
             o0App.qMesDtx = qMesDtx             'グローバルワークに共有伝言セット
 
@@ -794,24 +794,24 @@ ExitSub:
     '***************************************************************
     Private Function bFst_CnvEvr(ByVal nVer1 As Integer, ByVal nVer2 As Integer, ByVal qChkMdbA() As String, ByVal qChkZipA() As String, ByVal qPwdMdbA() As String) As Boolean
 
-        Dim bEndOk As Boolean       'ファイル存在フラグ
+        Dim bFilExi As Boolean      'ファイル存在フラグ
         Dim bZipMdb As Boolean      'Zipコンバージョン判別
         Dim nErrNum As Integer      'エラーナンバー
         Dim nVrs As Integer = 0     'ファイル番号ループカウンター
         Dim nVerSet As Integer      'コンバージョン対象バージョン
         Dim qRefPth As String       'フォルダー参照パス名
         Dim qErrMsg As String       'エラーメッセージ
-        Dim qToFolNme As String     'コンバージョン元ファイル名（バージョン番号なし）
+        Dim qOldFil As String       'コンバージョン元ファイル名（バージョン番号なし）
         Dim qStrVrs As String       'string型バージョン番号
         Dim qZipPth(2) As String    'Zip保存場所
 
-        bEndOk = False
+        bFilExi = False
         bZipMdb = False
         nErrNum = 0
         nVerSet = 0
         qRefPth = ""
         qErrMsg = ""
-        qToFolNme = ""
+        qOldFil = ""
         qStrVrs = ""
 
         '-----------------------------------------------------------------------
@@ -827,9 +827,9 @@ Rty:
 
         For nVerSet = nVer2 To nVer1 Step -1
 
-            If b_Dir1(q_AddYen(qRefPth) & qChkMdbA(nVerSet), bEndOk, 0, "") Then
+            If b_Dir1(q_AddYen(qRefPth) & qChkMdbA(nVerSet), bFilExi, 0, "") Then
 
-                If bEndOk = True Then
+                If bFilExi = True Then
 
                     Exit For
 
@@ -837,9 +837,9 @@ Rty:
 
             End If
 
-            If b_Dir1(q_AddYen(qRefPth) & qChkZipA(nVerSet), bEndOk, 0, "") Then
+            If b_Dir1(q_AddYen(qRefPth) & qChkZipA(nVerSet), bFilExi, 0, "") Then
 
-                If bEndOk = True Then
+                If bFilExi = True Then
 
                     bZipMdb = True
                     Exit For
@@ -850,7 +850,7 @@ Rty:
 
         Next
 
-        If bEndOk = False Then  'ディレクトリー等がない場合
+        If bFilExi = False Then  'ディレクトリー等がない場合
 
             q0Msg = "指定した「" & qRefPth & "」フォルダーには、旧『顧客番』のファイルが存在しません。" & vbCrLf & vbCrLf &
                     "もう一度、旧『顧客番』の存在するフォルダーを指定しますか？"
@@ -884,9 +884,9 @@ Rty:
                 a_FolDelMak("C:\ProgramWxTmp\")             'Tempフォルダー作成
 
                 If nVerSet = 5 Then           'コンバージョン元ファイル名
-                    qToFolNme = q_AddYen(qRefPth) & "kob5x"
+                    qOldFil = q_AddYen(qRefPth) & "kob5x"
                 Else
-                    qToFolNme = q_AddYen(qRefPth) & "kob6x"
+                    qOldFil = q_AddYen(qRefPth) & "kob6x"
                 End If
 
                 For nVrs = -2 To o1Max.GroupLimit
@@ -902,7 +902,7 @@ Rty:
                         qStrVrs = q_StrRit((nVrs + 1000).ToString, 3, 0) & ".zip"
                     End If
 
-                    qZipPth(1) = qToFolNme & qStrVrs
+                    qZipPth(1) = qOldFil & qStrVrs
 
 RtyZip:
                     If bXc1_ZipFilExp(1, qZipPth, "C:\ProgramWxTmp\", qPwdMdbA(nVerSet), nErrNum, qErrMsg) = False Then
