@@ -829,7 +829,6 @@ Exit_Jump:
 
             With o0App
                 '   Evr Dat
-                Dim qFolSvr As String = o0SksA(.nSvrNbr).qFtpEvrDat & .qNbx & "/"
 
                 ' Declining a retry sets FlowState to "end" and returns before the aSky_Skb step.
                 Do While (Not (bSky_UseSttEnd(2, .qNbx, 0, 0, .qClpSkv, nErr, qErr)))
@@ -871,7 +870,6 @@ Exit_Jump:
         If (Features.CalendarBackup) Then
 
             With o0App
-                Dim qFolSvr As String = o0SksA(.nSvrNbr).qFtpEvrDat & .qNbx & "/"
 
                 Do While (Not (bSky_UseSttEnd(1, .qNbx, o0App.nGrpNow, 0, .qClpSkv, nErr, qErr)))
                     If (MessageForm.b_ErrRetry(nErr, "クラウドエラー", qErr)) Then
