@@ -1773,12 +1773,12 @@ Exit_Jump:
 
         Dim qLclFil As String = ""
         Dim qMdbFil As String = ""
-        Dim qSvrFol As String = ""
+        Dim qMdxFil As String = ""
 
         ' The arrays hold indices 0 to GroupLimit + 1. The loops read 1 to the count
         ' GetMdbFileNames returns.
-        Dim qObjNmeGrp(o1Max.GroupLimit + 1) As String
-        Dim qPagNmeGrp(o1Max.GroupLimit + 1) As String
+        Dim qMdbA(o1Max.GroupLimit + 1) As String
+        Dim qMdxA(o1Max.GroupLimit + 1) As String
 
         '   Dat
         qLclFil = GetFileName("bas", o0App.nGrpNow, 0)
@@ -1818,15 +1818,15 @@ Exit_Jump:
         End With
 
         '   Fol
-        Dim nMdbS As Integer = GetMdbFileNames(qObjNmeGrp, qPagNmeGrp)
+        Dim nMdbS As Integer = GetMdbFileNames(qMdbA, qMdxA)
 
         ' Declining a retry on a move skips to the next file.
         For nRow = 1 To nMdbS
 
-            qMdbFil = GetDataFolder() & qObjNmeGrp(nRow)
-            qSvrFol = GetDataFolder() & qPagNmeGrp(nRow)
+            qMdbFil = GetDataFolder() & qMdbA(nRow)
+            qMdxFil = GetDataFolder() & qMdxA(nRow)
 
-            Do While (Not (b_FilMve(qMdbFil, qSvrFol, nErr, qErr)))
+            Do While (Not (b_FilMve(qMdbFil, qMdxFil, nErr, qErr)))
                 If (MessageForm.b_ErrRetry(nErr, "ファイルエラー", qErr)) Then
                     Continue Do
                 Else
@@ -1852,11 +1852,11 @@ Exit_Jump:
         Dim qErr As String = ""
         Dim qFil As String = ""
 
-        Dim qObjNmeGrp(o1Max.GroupLimit + 1) As String
-        Dim qPagNmeGrp(o1Max.GroupLimit + 1) As String
+        Dim qMdbA(o1Max.GroupLimit + 1) As String
+        Dim qMdxA(o1Max.GroupLimit + 1) As String
 
         '       DB Fol
-        nCnt = GetMdbFileNames(qObjNmeGrp, qPagNmeGrp)
+        nCnt = GetMdbFileNames(qMdbA, qMdxA)
 
         ' This runs before any download below. Only an answer of 1 uploads, and declining a retry
         ' moves on to the next file.
@@ -1872,7 +1872,7 @@ Exit_Jump:
 
             If (MessageForm.n_MsgBox(2, q0Msg, q0Ttl, 0, True) = 1) Then
                 For nRow = 1 To nCnt
-                    Do While (Not (bSky_UseUpl(qObjNmeGrp(nRow), nErr, qErr)))
+                    Do While (Not (bSky_UseUpl(qMdbA(nRow), nErr, qErr)))
                         If (MessageForm.b_ErrRetry(nErr, "ファイルエラー", qErr)) Then
                             Continue Do
                         Else
