@@ -46,7 +46,7 @@ Module DatabaseConverter
 
         Dim qStr As String = ""
 
-        ' Index 0 is not used; groups occupy indexes 1 through nGrpS.
+        ' Index 0 is not used; groups occupy indexes 1 through GroupLimit.
         Dim bGrpOld(ActionHelpers.o1Max.GroupLimit + 1) As Boolean
         Dim nGrpOld(ActionHelpers.o1Max.GroupLimit + 1) As Integer
         Dim qGrpOld(ActionHelpers.o1Max.GroupLimit + 1) As String
@@ -806,9 +806,9 @@ ErrorHandler:
         '   ローカル変数
         '   ***********
         Dim nCnt As Integer = 0
-        ' Fills qRetGrpA(1..nGrpS) with the current group names, then overlays them with the names
-        ' stored in the version 5 base file. The current names are filled even when the old file
-        ' cannot be read; the function then returns False.
+        ' Fills qRetGrpA(1..GroupLimit) with the current group names, then overlays them with the
+        ' names stored in the version 5 base file. The current names are filled even when the old
+        ' file cannot be read; the function then returns False.
         Dim nGrp As Integer = 0
 
         ' SQL文
@@ -903,7 +903,7 @@ ErrorHandler:
             ' A result of -1 from a_ClpAryRow leaves all current names in place.
             If nCnt <> -1 Then
                 For nGrp = 1 To nCnt
-                    ' Old names beyond nGrpS are dropped.
+                    ' Old names beyond GroupLimit are dropped.
                     If nGrp > ActionHelpers.o1Max.GroupLimit Then
                         Exit For
                     Else
