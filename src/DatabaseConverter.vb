@@ -1926,7 +1926,7 @@ ErrorHandler:
 
         ' SQL文
         Dim qSql As String = ""
-        Dim qTbh As String = "TblMas"
+        Dim qTbl As String = "TblMas"
 
         Dim oCon As System.Data.OleDb.OleDbConnection
         Dim oCmd As System.Data.OleDb.OleDbCommand
@@ -1971,7 +1971,7 @@ ErrorHandler:
 
                         ' SQL文の編集
                         qSql = _
-                            "SELECT * FROM " & qTbh & _
+                            "SELECT * FROM " & qTbl & _
                             " WHERE " & "[nKnd]=" & nKnd.ToString & " AND " & _
                                         "[nCla]=" & nCnt1.ToString & _
                             ";"
