@@ -279,8 +279,8 @@ Module AppConfig
     Public Const z1FilClpImg = "_i"
     Public Const z1FilClpPdf = "_p"
     ''' <summary>
-    ''' Folder constants end in a backslash. They are appended directly to q_AppPth(True) and to
-    ''' file names.
+    ''' Folder constants end in a path separator. They are appended directly to q_AppPth(True)
+    ''' and to file names.
     ''' </summary>
     Public Const DataFolderE = "date/"
     Public Const DataFolderF = "datf\"
