@@ -279,8 +279,8 @@ Module AppConfig
     Public Const z1FilClpImg = "_i"
     Public Const z1FilClpPdf = "_p"
     ''' <summary>
-    ''' Folder constants end in a backslash. They are appended directly to q_AppPth(True) and to
-    ''' file names.
+    ''' Folder constants end in a path separator. They are appended directly to q_AppPth(True)
+    ''' and to file names.
     ''' </summary>
     Public Const DataFolderE = "date/"
     Public Const DataFolderF = "datf\"
@@ -829,7 +829,6 @@ Exit_Jump:
 
             With o0App
                 '   Evr Dat
-                Dim qFolSvr As String = o0SksA(.nSvrNbr).qFtpEvrDat & .qNbx & "/"
 
                 ' Declining a retry sets FlowState to "end" and returns before the aSky_Skb step.
                 Do While (Not (bSky_UseSttEnd(2, .qNbx, 0, 0, .qClpSkv, nErr, qErr)))
@@ -871,7 +870,6 @@ Exit_Jump:
         If (Features.CalendarBackup) Then
 
             With o0App
-                Dim qFolSvr As String = o0SksA(.nSvrNbr).qFtpEvrDat & .qNbx & "/"
 
                 Do While (Not (bSky_UseSttEnd(1, .qNbx, o0App.nGrpNow, 0, .qClpSkv, nErr, qErr)))
                     If (MessageForm.b_ErrRetry(nErr, "クラウドエラー", qErr)) Then
@@ -1775,12 +1773,12 @@ Exit_Jump:
 
         Dim qLclFil As String = ""
         Dim qMdbFil As String = ""
-        Dim qSvrFol As String = ""
+        Dim qMdxFil As String = ""
 
         ' The arrays hold indices 0 to GroupLimit + 1. The loops read 1 to the count
         ' GetMdbFileNames returns.
-        Dim qObjNmeGrp(o1Max.GroupLimit + 1) As String
-        Dim qPagNmeGrp(o1Max.GroupLimit + 1) As String
+        Dim qMdbA(o1Max.GroupLimit + 1) As String
+        Dim qMdxA(o1Max.GroupLimit + 1) As String
 
         '   Dat
         qLclFil = GetFileName("bas", o0App.nGrpNow, 0)
@@ -1820,15 +1818,15 @@ Exit_Jump:
         End With
 
         '   Fol
-        Dim nMdbS As Integer = GetMdbFileNames(qObjNmeGrp, qPagNmeGrp)
+        Dim nMdbS As Integer = GetMdbFileNames(qMdbA, qMdxA)
 
         ' Declining a retry on a move skips to the next file.
         For nRow = 1 To nMdbS
 
-            qMdbFil = GetDataFolder() & qObjNmeGrp(nRow)
-            qSvrFol = GetDataFolder() & qPagNmeGrp(nRow)
+            qMdbFil = GetDataFolder() & qMdbA(nRow)
+            qMdxFil = GetDataFolder() & qMdxA(nRow)
 
-            Do While (Not (b_FilMve(qMdbFil, qSvrFol, nErr, qErr)))
+            Do While (Not (b_FilMve(qMdbFil, qMdxFil, nErr, qErr)))
                 If (MessageForm.b_ErrRetry(nErr, "ファイルエラー", qErr)) Then
                     Continue Do
                 Else
@@ -1854,11 +1852,11 @@ Exit_Jump:
         Dim qErr As String = ""
         Dim qFil As String = ""
 
-        Dim qObjNmeGrp(o1Max.GroupLimit + 1) As String
-        Dim qPagNmeGrp(o1Max.GroupLimit + 1) As String
+        Dim qMdbA(o1Max.GroupLimit + 1) As String
+        Dim qMdxA(o1Max.GroupLimit + 1) As String
 
         '       DB Fol
-        nCnt = GetMdbFileNames(qObjNmeGrp, qPagNmeGrp)
+        nCnt = GetMdbFileNames(qMdbA, qMdxA)
 
         ' This runs before any download below. Only an answer of 1 uploads, and declining a retry
         ' moves on to the next file.
@@ -1874,7 +1872,7 @@ Exit_Jump:
 
             If (MessageForm.n_MsgBox(2, q0Msg, q0Ttl, 0, True) = 1) Then
                 For nRow = 1 To nCnt
-                    Do While (Not (bSky_UseUpl(qObjNmeGrp(nRow), nErr, qErr)))
+                    Do While (Not (bSky_UseUpl(qMdbA(nRow), nErr, qErr)))
                         If (MessageForm.b_ErrRetry(nErr, "ファイルエラー", qErr)) Then
                             Continue Do
                         Else
