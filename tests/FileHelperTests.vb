@@ -1,6 +1,6 @@
 Imports System.Text
 
-' Files, group file and password zips (FormUtil.2.vb) through the code that uses them.
+' Files, group file and password zips (FormUtil.Files.vb) through the code that uses them.
 ' Folders are joined with "\" as the program joins them.
 <TestFixture>
 Public Class FileHelperTests
