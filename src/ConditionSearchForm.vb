@@ -354,7 +354,7 @@ Public Class ConditionSearchForm
             ' into 0-based indexes; making them unfocusable leaves the buttons as the only way to
             ' change them.
             For nCol = z2ColHedN To z2ColConD Step 2
-                With .ActiveSheet.Columns(CInt(nCol - 1))
+                With .ActiveSheet.Columns(nCol - 1)
                     .CellType = oCob
                     .CanFocus = False
                 End With
@@ -369,14 +369,14 @@ Public Class ConditionSearchForm
                 ' becomes 40); otherwise only the content column is widened.
                 If b_Dev() = aPrp_Ari Then
                     For nCol = z2ColHidHed To z2ColHidNbr
-                        With .Columns(CInt(nCol - 1))
+                        With .Columns(nCol - 1)
                             .Width *= 2
                             .Visible = True
                         End With
                     Next
                 Else
                     ' The content column is 180 wide in the designer, so it becomes 360.
-                    With .Columns(CInt(z2ColConD - 1))
+                    With .Columns(z2ColConD - 1)
                         .Width *= 2
                     End With
                 End If
