@@ -43,7 +43,7 @@ Public Class InspectionSheetForm
                           New Object() {z1RowAabMap, "地図"}, New Object() {z1RowAabBcd, "バーコード"}}
             SpreadReader.aXss_SetBtn(XssAab2, 1, oPar(0), oPar(1))
         Next
-        For nRow = 1 To 36
+        For nRow = z1RowAabStr1 To z1RowAabStr2
             SpreadReader.aXss_SetBtn(XssAab1, z1ColAabLnx1, nRow, "解除")
             SpreadReader.aXss_SetBtn(XssAab1, z1ColAabMasCll, nRow, "▼")
             SpreadReader.aXss_SetBtn(XssAab1, z1ColAabMasReg, nRow, "登録")

@@ -39,8 +39,8 @@ Public Class MailDialog
         Me.Text = z1AppNme & "－「独自メーラー」"
         Me.BackColor = BackgroundColor
         With AaxRecordLoader.Header
-            TxtTo1.Text = SpreadReader.qXss_GetTxt(o1FrmAab1.XssAab1, 2, .HeaderMail)
-            If .HeaderName1 > 0 Then qNme = SpreadReader.qXss_GetTxt(o1FrmAab1.XssAab1, 2, .HeaderName1)
+            TxtTo1.Text = SpreadReader.qXss_GetTxt(o1FrmAab1.XssAab1, z1ColAabDat1, .HeaderMail)
+            If .HeaderName1 > 0 Then qNme = SpreadReader.qXss_GetTxt(o1FrmAab1.XssAab1, z1ColAabDat1, .HeaderName1)
         End With
         With AaxRecordLoader.IniData
             TxtSub1.Text = .MailTitle

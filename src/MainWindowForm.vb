@@ -284,7 +284,7 @@ Public Class MainWindowForm
             Case "hmc", "hmr", "hme"
                 ' 履歴の文字列（3-6列）の選択候補：1 選ぶ 2 登録 3 編集
                 With AppForms.o1FrmAah1.XssAah1.ActiveSheet
-                    If .ActiveColumnIndex + 1 >= 3 AndAlso .ActiveColumnIndex + 1 <= 6 Then
+                    If .ActiveColumnIndex + 1 >= z1ColAahStr1 AndAlso .ActiveColumnIndex + 1 <= z1ColAahStr4 Then
                         ActionHelpers.HandleSpreadCell(AppForms.o1FrmAah1.XssAah1, "cre".IndexOf(qKey(2)) + 1,
                                                        .ActiveColumnIndex + 1, .ActiveRowIndex + 1)
                     End If
@@ -326,7 +326,7 @@ Public Class MainWindowForm
             Exit Sub
         End If
         oImg = ActionHelpers.oZzc_BcdImg(AaxRecordLoader.IniData.ComboBarcode,
-                    SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, 2, nRow), bOk)
+                    SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, z1ColAabDat1, nRow), bOk)
         If Not bOk Then
             FormUtil.q0Msg = "このデータはバーコードにできません。"
             FormUtil.q0Ttl = "■ バーコード ■"

@@ -89,8 +89,8 @@ Public Class PrintPreviewForm
                     If bUseA(nNbr) Then
                         nRow = If(nKnd = 1, nNbr, (nKnd - 2) * 12 + nNbr)
                         .Add(New C1.C1Preview.RenderText(
-                             SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, If(nKnd = 1, 1, 9), nRow) & "：" &
-                             SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, If(nKnd = 1, 2, 10), nRow)))
+                             SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, If(nKnd = 1, z1ColAabNme1, z1ColAabNme2), nRow) & "：" &
+                             SpreadReader.qXss_GetTxt(AppForms.o1FrmAab1.XssAab1, If(nKnd = 1, z1ColAabDat1, z1ColAabDat2), nRow)))
                     End If
                 Next
             Next

@@ -43,7 +43,7 @@ Public Class RowSelectDialog
         With o1FrmAas1.XssAas1.ActiveSheet
             For nRow = 1 To .RowCount
                 qRow = nRow.ToString("#,##0")
-                For nCol = 2 To 9
+                For nCol = z1ColAasStr01 To z1ColAasStr08
                     qRow &= "　" & CStr(If(.GetValue(nRow - 1, nCol - 1), ""))
                 Next
                 LstRow1.Items.Add(qRow.TrimEnd("　"c), nRow - 1 = .ActiveRowIndex)
