@@ -59,7 +59,7 @@ Module DatabaseConverter
         If bFolTmp = True Then
             ' When bFolTmp is True, a_FolDelMak is applied to the work folder before anything is
             ' written to it. This is the same call that follows a successful run.
-            AppState.a_FolDelMak(AppState.o0App.qFolTmp)
+            FormUtil.a_FolDelMak(FormUtil.o0App.qFolTmp)
         End If
 
         ' コンバージョン作業フォルダの作成
@@ -101,7 +101,7 @@ Module DatabaseConverter
             For nCnt1 = 1 To ActionHelpers.o1Max.GroupLimit
                 ' Group names from version 5 replace the current names. The number of records
                 ' copied for each group is added to the existing nFilS rather than replacing it.
-                With AppState.o0GrpA(nCnt1)
+                With FormUtil.o0GrpA(nCnt1)
                     .qGrp = qGrpOld(nCnt1)
                     .nFilS += nGrpOld(nCnt1)
                 End With
@@ -109,7 +109,7 @@ Module DatabaseConverter
 
             ' グループ情報の保存
             For nCnt1 = 1 To 999
-                With AppState.o0GrpA(nCnt1)
+                With FormUtil.o0GrpA(nCnt1)
                     qStr = qStr & _
                            .nCla.ToString & vbTab & _
                            .qCla & vbTab & _
@@ -122,7 +122,7 @@ Module DatabaseConverter
             ' sub before bZzc_FolTmp2 runs and before the completion message, so no result is
             ' shown.
             Do
-                If AppState.b_FilDioO(AppState.o0App.qFolTmp & ActionHelpers.GetFileName("bas", -2, 0), _
+                If FormUtil.b_FilDioO(FormUtil.o0App.qFolTmp & ActionHelpers.GetFileName("bas", -2, 0), _
                                       qStr, _
                                       nRet, _
                                       qRet) = False Then
@@ -142,10 +142,10 @@ Module DatabaseConverter
         If ActionHelpers.bZzc_FolTmp2(oFrm, nRet, qRet) = False Then Exit Sub
 
         ' a_FolDelMak runs on the work folder only after bZzc_FolTmp2 has succeeded.
-        AppState.a_FolDelMak(AppState.o0App.qFolTmp)
+        FormUtil.a_FolDelMak(FormUtil.o0App.qFolTmp)
 
         ' 完了メッセージ表示
-        AppState.q0Msg = "コンバージョンを完了しました。" & _
+        FormUtil.q0Msg = "コンバージョンを完了しました。" & _
                 vbCrLf & _
                 vbCrLf & "　○ コンバージョン成功数： " & nCntO.ToString & _
                 vbCrLf & "　× コンバージョン失敗数： " & nCntX.ToString & _
@@ -157,11 +157,11 @@ Module DatabaseConverter
                 vbCrLf & _
                 vbCrLf & _
                 "なお できる限りデータ有効化のため、強制変更部分もございますので、ご理解の程お願い申しあげます。"
-        AppState.q0Ttl = "■ コンバージョン ■"
+        FormUtil.q0Ttl = "■ コンバージョン ■"
         ' The message box result is not used.
-        AppState.n0Dmy = MessageForm.n_MsgBox(1, _
-                                              AppState.q0Msg, _
-                                              AppState.q0Ttl, _
+        FormUtil.n0Dmy = MessageForm.n_MsgBox(1, _
+                                              FormUtil.q0Msg, _
+                                              FormUtil.q0Ttl, _
                                               0, _
                                               True)
 
@@ -190,7 +190,7 @@ Module DatabaseConverter
         Dim qOldFil As String = "" ' コンバーション元ファイル
 
         ' メイン
-        qOldFil = AppState.q_AddYen(qFol) & _
+        qOldFil = FormUtil.q_AddYen(qFol) & _
                   "kob5x" & _
                   "000" & _
                   ".mdb"
@@ -208,15 +208,15 @@ Module DatabaseConverter
 
         ' データ
         For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
-            qGrp = AppState.q_StrRit("000" & nGrp.ToString, 3, 0)
-            qOldFil = AppState.q_AddYen(qFol) & _
+            qGrp = FormUtil.q_StrRit("000" & nGrp.ToString, 3, 0)
+            qOldFil = FormUtil.q_AddYen(qFol) & _
                       "kob5x" & _
                       qGrp & _
                       ".mdb"
             ' b_Dir1 reports in bResult whether the file exists. A group whose file is missing, or
             ' for which b_Dir1 returns False, is skipped and counted neither as success nor as
             ' failure.
-            If AppState.b_Dir1(qOldFil, bResult, 0, "") = True Then
+            If FormUtil.b_Dir1(qOldFil, bResult, 0, "") = True Then
                 If bResult = True Then
 
                     ' 支援メッセージ表示
@@ -256,11 +256,11 @@ Module DatabaseConverter
         Dim qOldGrp As String = "" ' コンバーション元グループファイル
 
         ' メイン
-        qOldFil = AppState.q_AddYen(qFol) & _
+        qOldFil = FormUtil.q_AddYen(qFol) & _
                   "kob6x" & _
                   "000" & _
                   ".mdb"
-        qOldGrp = AppState.q_AddYen(qFol) & _
+        qOldGrp = FormUtil.q_AddYen(qFol) & _
                   "kob6x" & _
                   ".grp"
         If ConvertVersion6Groups(oStaStr, _
@@ -275,12 +275,12 @@ Module DatabaseConverter
 
         ' データ
         For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
-            qGrp = AppState.q_StrRit("000" & nGrp.ToString, 3, 0)
-            qOldFil = AppState.q_AddYen(qFol) & _
+            qGrp = FormUtil.q_StrRit("000" & nGrp.ToString, 3, 0)
+            qOldFil = FormUtil.q_AddYen(qFol) & _
                       "kob6x" & _
                       qGrp & _
                       ".mdb"
-            If AppState.b_Dir1(qOldFil, bResult, 0, "") = True Then
+            If FormUtil.b_Dir1(qOldFil, bResult, 0, "") = True Then
                 If bResult = True Then
 
                     ' 支援メッセージ表示
@@ -337,7 +337,7 @@ Module DatabaseConverter
         '   処理開始
         '   *******
         qNewFil = _
-            AppState.o0App.qFolTmp & ActionHelpers.GetFileName("bas", nGrp, 0)
+            FormUtil.o0App.qFolTmp & ActionHelpers.GetFileName("bas", nGrp, 0)
 
         Dim oOldCon As New System.Data.OleDb.OleDbConnection
         Dim oNewCon As New System.Data.OleDb.OleDbConnection
@@ -368,7 +368,7 @@ Module DatabaseConverter
                                        0, "") = False Then GoTo ErrorHandler
             ' nNewAax starts at the last qIdz in the target file, so copied rows are appended
             ' after existing ones. With a last ID of 250, the copied rows get 251, 252 and so on.
-            nNewAax = AppState.j_Cchg(qOldAax)
+            nNewAax = FormUtil.j_Cchg(qOldAax)
 
             ' レコード数 取得
             With oNewCmd
@@ -380,7 +380,7 @@ Module DatabaseConverter
                 ' nAasRowS limit applies to the whole target file, not just to rows read here.
                 ' Example: with 900 existing rows and a limit of 1000, at most 100 rows are read
                 ' before the loop stops.
-                nCntRow = AppState.n_Cchg(.ExecuteScalar.ToString)
+                nCntRow = FormUtil.n_Cchg(.ExecuteScalar.ToString)
             End With
 
             ' レコードコピー
@@ -474,8 +474,8 @@ Module DatabaseConverter
             End With
 
             ' MDB切断
-            AppState.b0Dmy = AccessDatabase.bMdb_Close(oOldCon, 0, "")
-            AppState.b0Dmy = AccessDatabase.bMdb_Close(oNewCon, 0, "")
+            FormUtil.b0Dmy = AccessDatabase.bMdb_Close(oOldCon, 0, "")
+            FormUtil.b0Dmy = AccessDatabase.bMdb_Close(oNewCon, 0, "")
 
         Catch oExc As Exception
             ' Any exception here makes the whole group count as a failure. Rows already committed
@@ -695,8 +695,8 @@ ErrorHandler:
                 ' to entry 15. Entry 25 joins all twelve texts, each followed by CRLF, and is
                 ' written to qClpDte.
                 qRetDteA(12 + nCnt1) = _
-                    AppState.q_Dte( _
-                        AppState.n_Cchg(qRetDteA(nCnt1)), False, 11)
+                    FormUtil.q_Dte( _
+                        FormUtil.n_Cchg(qRetDteA(nCnt1)), False, 11)
                 qRetDteA(25) &= _
                     qRetDteA(12 + nCnt1) & vbCrLf
             Next nCnt1
@@ -770,7 +770,7 @@ ErrorHandler:
             qRetDtxA(2) = oRdr("nUpdTme")
             ' Only the date part of the update stamp gets a text form; the time number is copied
             ' as it is.
-            qRetDtxA(3) = AppState.q_Dte(AppState.n_Cchg(qRetDtxA(1)), False, 11)
+            qRetDtxA(3) = FormUtil.q_Dte(FormUtil.n_Cchg(qRetDtxA(1)), False, 11)
 
         Catch oExc As Exception
             ' 一部エラーカウンタインクリメント
@@ -890,7 +890,7 @@ ErrorHandler:
 
         ' 既存の台帳グループのリストアップ
         For nGrp = 1 To ActionHelpers.o1Max.GroupLimit
-            With AppState.o0GrpA(nGrp)
+            With FormUtil.o0GrpA(nGrp)
                 qRetGrpA(nGrp) = .qGrp
             End With
         Next nGrp
@@ -899,7 +899,7 @@ ErrorHandler:
         If qGrpNme <> "" Then
 
             ' 該当グループの項目編集
-            AppState.a_ClpAryRow(qGrpNme, nCnt, qClpA)
+            FormUtil.a_ClpAryRow(qGrpNme, nCnt, qClpA)
             ' A result of -1 from a_ClpAryRow leaves all current names in place.
             If nCnt <> -1 Then
                 For nGrp = 1 To nCnt
@@ -998,7 +998,7 @@ ErrorHandler:
                         oHed.qClpStrIme = .Item("qClpIme")
 
                         ' 日付・数値・チェック 利用項目
-                        AppState.a_ClpAryRow(.Item("qClpAas2"), nCnt, qClpA)
+                        FormUtil.a_ClpAryRow(.Item("qClpAas2"), nCnt, qClpA)
                         ' The three lists are cleared before being built with &=. Otherwise the
                         ' entries would be appended to those taken from the current header.
                         oHed.qClpDteUse = ""
@@ -1020,7 +1020,7 @@ ErrorHandler:
                         Next nCnt1
 
                         ' 日付・数値・チェック 項目名
-                        AppState.a_ClpAryRow(.Item("qClpHed2"), nCnt, qClpA)
+                        FormUtil.a_ClpAryRow(.Item("qClpHed2"), nCnt, qClpA)
                         ' The same clearing and the same 1–12, 13–24, 25–36 split apply to the
                         ' field names.
                         oHed.ClipboardDateName = ""
@@ -1039,46 +1039,46 @@ ErrorHandler:
                         Next nCnt1
 
                         ' 数値半角整数
-                        AppState.a_ClpAryRow(.Item("qClpNumKta"), nCnt, qClpA)
+                        FormUtil.a_ClpAryRow(.Item("qClpNumKta"), nCnt, qClpA)
                         oHed.ClipboardAmountKind = ""
                         For nCnt1 = 1 To nCnt
                             ' StrConv with vbNarrow turns full-width characters into half-width
                             ' ones, so "２" becomes "2". Each entry is followed by CRLF.
                             oHed.ClipboardAmountKind &= _
-                                StrConv(AppState.q_StrRit(qClpA(nCnt1), 1, 0), vbNarrow) & vbCrLf
+                                StrConv(FormUtil.q_StrRit(qClpA(nCnt1), 1, 0), vbNarrow) & vbCrLf
                         Next nCnt1
 
                         ' 数値カンマ
                         oHed.ClipboardAmountComma = .Item("qClpNumCma")
 
                         ' 補足 表示
-                        AppState.a_ClpAryRow(.Item("qClpAahDsp"), nCnt, qClpA)
+                        FormUtil.a_ClpAryRow(.Item("qClpAahDsp"), nCnt, qClpA)
                         ' Positions 1 to 8 of the stored list map, in order, to the eight bUseAah
                         ' switches. Positions past 8 are ignored.
                         For nCnt1 = 1 To nCnt
                             Select Case (nCnt1)
                                 Case 1
-                                    oHed.bUseAahChk = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bUseAahChk = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 2
-                                    oHed.bUseAahDte = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bUseAahDte = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 3
-                                    oHed.bUseAahStr1 = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bUseAahStr1 = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 4
-                                    oHed.bUseAahStr2 = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bUseAahStr2 = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 5
-                                    oHed.bUseAahStr3 = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bUseAahStr3 = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 6
-                                    oHed.bUseAahStr4 = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bUseAahStr4 = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 7
-                                    oHed.bUseAahNum = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bUseAahNum = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 8
-                                    oHed.bUseAahSum = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bUseAahSum = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case Else
                             End Select
                         Next nCnt1
 
                         ' 補足 項目名
-                        AppState.a_ClpAryRow(.Item("qClpAahHed"), nCnt, qClpA)
+                        FormUtil.a_ClpAryRow(.Item("qClpAahHed"), nCnt, qClpA)
                         For nCnt1 = 1 To nCnt
                             Select Case (nCnt1)
                                 Case 1
@@ -1102,46 +1102,46 @@ ErrorHandler:
                         Next nCnt1
 
                         ' 補足 IME
-                        AppState.a_ClpAryRow(.Item("qClpAahIme"), nCnt, qClpA)
+                        FormUtil.a_ClpAryRow(.Item("qClpAahIme"), nCnt, qClpA)
                         ' Only positions 3 to 6, the four text fields, carry an input-method
                         ' setting; all other positions are ignored.
                         For nCnt1 = 1 To nCnt
                             Select Case (nCnt1)
                                 Case 3
-                                    oHed.bImeAahStr1 = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bImeAahStr1 = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 4
-                                    oHed.bImeAahStr2 = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bImeAahStr2 = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 5
-                                    oHed.bImeAahStr3 = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bImeAahStr3 = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 6
-                                    oHed.bImeAahStr4 = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.bImeAahStr4 = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case Else
                             End Select
                         Next nCnt1
 
                         ' 補足 半角整数
-                        AppState.a_ClpAryRow(.Item("qClpAahKta"), nCnt, qClpA)
+                        FormUtil.a_ClpAryRow(.Item("qClpAahKta"), nCnt, qClpA)
                         ' Only positions 7 and 8, the amount and the total, have a number kind.
                         ' The same narrowing as for the amount kinds is applied before n_Cchg.
                         For nCnt1 = 1 To nCnt
                             Select Case (nCnt1)
                                 Case 7
-                                    oHed.SummaryAmountKind = AppState.n_Cchg(StrConv(AppState.q_StrRit(qClpA(nCnt1), 1, 0), vbNarrow))
+                                    oHed.SummaryAmountKind = FormUtil.n_Cchg(StrConv(FormUtil.q_StrRit(qClpA(nCnt1), 1, 0), vbNarrow))
                                 Case 8
-                                    oHed.SummaryTotalKind = AppState.n_Cchg(StrConv(AppState.q_StrRit(qClpA(nCnt1), 1, 0), vbNarrow))
+                                    oHed.SummaryTotalKind = FormUtil.n_Cchg(StrConv(FormUtil.q_StrRit(qClpA(nCnt1), 1, 0), vbNarrow))
                                 Case Else
                             End Select
                         Next nCnt1
 
                         ' 補足 カンマ
-                        AppState.a_ClpAryRow(.Item("qClpAahCma"), nCnt, qClpA)
+                        FormUtil.a_ClpAryRow(.Item("qClpAahCma"), nCnt, qClpA)
                         ' The comma switches also use only positions 7 and 8.
                         For nCnt1 = 1 To nCnt
                             Select Case (nCnt1)
                                 Case 7
-                                    oHed.SummaryAmountComma = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.SummaryAmountComma = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case 8
-                                    oHed.SummaryTotalComma = AppState.b_Cchg(qClpA(nCnt1))
+                                    oHed.SummaryTotalComma = FormUtil.b_Cchg(qClpA(nCnt1))
                                 Case Else
                             End Select
                         Next nCnt1
@@ -1223,41 +1223,41 @@ ErrorHandler:
         oStaStr.Refresh()
 
         ' 同一ディレクトリ内のマスターファイルを「*.msx」で検索
-        If AppState.b_Dir3(AppState.q_AddYen(qFol) & "*" & MasterFileExtension, _
+        If FormUtil.b_Dir3(FormUtil.q_AddYen(qFol) & "*" & MasterFileExtension, _
                            nFil, _
                            qClpA, _
                            0, "") = False Then GoTo ErrorHandler
 
         ' ファイルのソート
-        AppState.a_Srt(2, qClpA)
+        FormUtil.a_Srt(2, qClpA)
         Try
 
             ' 取得件数分ループ ※ソート順に内容が追加されていく
             For nCnt1 = 1 To nFil
 
                 ' マスターファイルのデータ編集
-                If AppState.b_FilDiv(qClpA(nCnt1), "", qExt, "", "", 0, "") = True Then
+                If FormUtil.b_FilDiv(qClpA(nCnt1), "", qExt, "", "", 0, "") = True Then
                     ' クリップボードデータ編集
                     qClp = ReadMasterFile(qClpA(nCnt1), 0, "")
                     ' The trailing line break is removed so that the row count does not include an
                     ' empty last row. It also lets the class marker added below start on its own
                     ' line.
-                    If AppState.q_StrRit(qClp, 2, 0) = vbCrLf Then
-                        qClp = AppState.q_StrLft(qClp, _
+                    If FormUtil.q_StrRit(qClp, 2, 0) = vbCrLf Then
+                        qClp = FormUtil.q_StrLft(qClp, _
                                                  qClp.Length - 2, 0)
                     End If
                     ' a_ClpAryRow is used here only to test the file's content. A result of -1
                     ' counts the file as a partial error and leaves it out of the lists.
-                    AppState.a_ClpAryRow(qClp, nRow, AppState.q0DmyA)
+                    FormUtil.a_ClpAryRow(qClp, nRow, FormUtil.q0DmyA)
                     If nRow = -1 Then
                         nRetCntV += 1
                     Else
                         ' 種類 ＆ クラス の取得
-                        nKnd = AppState.n_Cchg(AppState.q_StrMid(qExt, 7, 4, 0))
+                        nKnd = FormUtil.n_Cchg(FormUtil.q_StrMid(qExt, 7, 4, 0))
                         ' Characters 7–10 of the extension part from b_FilDiv give the kind, and
                         ' characters 11–12 give the old class. Example: kind 1005 adds to qMasT(5)
                         ' and kind 2003 to qMasK(3); any other kind is ignored.
-                        nCla = AppState.n_Cchg(AppState.q_StrMid(qExt, 11, 2, 0))
+                        nCla = FormUtil.n_Cchg(FormUtil.q_StrMid(qExt, 11, 2, 0))
 
                         ' 種類別マスターデータの編集
                         Select Case nKnd
@@ -1301,10 +1301,10 @@ ErrorHandler:
                         qClp = qMasK(nKnd - 2000)
                     Case Else
                 End Select
-                AppState.a_ClpAryRow(qClp, nRow, qColA)
+                FormUtil.a_ClpAryRow(qClp, nRow, qColA)
                 qClp = ""
                 For nCnt1 = 1 To nRow
-                    AppState.a_ClpAryCol(qColA(nCnt1), nCol, qClpA)
+                    FormUtil.a_ClpAryCol(qColA(nCnt1), nCol, qClpA)
                     ' Column 1 of every row is dropped. The remaining columns are rejoined, each
                     ' followed by a tab, and the row ends with CRLF.
                     For nCnt2 = 2 To nCol
@@ -1378,7 +1378,7 @@ ErrorHandler:
         '   処理開始
         '   *******
         qNewFil = _
-            AppState.o0App.qFolTmp & ActionHelpers.GetFileName("bas", nGrp, 0)
+            FormUtil.o0App.qFolTmp & ActionHelpers.GetFileName("bas", nGrp, 0)
 
         Dim oOldCon As New System.Data.OleDb.OleDbConnection
         Dim oNewCon As New System.Data.OleDb.OleDbConnection
@@ -1407,7 +1407,7 @@ ErrorHandler:
                                        "[qIdz]", _
                                        qOldAax, _
                                        0, "") = False Then GoTo ErrorHandler
-            nNewAax = AppState.j_Cchg(qOldAax)
+            nNewAax = FormUtil.j_Cchg(qOldAax)
 
             ' レコード数 取得
             With oNewCmd
@@ -1415,7 +1415,7 @@ ErrorHandler:
                 .CommandType = CommandType.Text
                 .CommandText = _
                     "SELECT COUNT([qIdz]) FROM " & "TblAax"
-                nCntRow = AppState.n_Cchg(.ExecuteScalar.ToString)
+                nCntRow = FormUtil.n_Cchg(.ExecuteScalar.ToString)
             End With
 
             ' レコードコピー
@@ -1464,7 +1464,7 @@ ErrorHandler:
                             Else
                                 nNewAax += 1
                                 ' データインサート
-                                AppState.b0Dmy = InsertRecord(oNewCon, _
+                                FormUtil.b0Dmy = InsertRecord(oNewCon, _
                                                               oNewCmd, _
                                                               nNewAax.ToString, _
                                                               qOldStrA, _
@@ -1492,8 +1492,8 @@ ErrorHandler:
             End With
 
             ' MDB切断
-            AppState.b0Dmy = AccessDatabase.bMdb_Close(oOldCon, 0, "")
-            AppState.b0Dmy = AccessDatabase.bMdb_Close(oNewCon, 0, "")
+            FormUtil.b0Dmy = AccessDatabase.bMdb_Close(oOldCon, 0, "")
+            FormUtil.b0Dmy = AccessDatabase.bMdb_Close(oNewCon, 0, "")
 
         Catch oExc As Exception
             GoTo ErrorHandler
@@ -1596,8 +1596,8 @@ ErrorHandler:
             ' 日付項目1ケース分の編集
             For nCnt1 = 1 To 12
                 qRetDteA(12 + nCnt1) = _
-                    AppState.q_Dte( _
-                        AppState.n_Cchg(qRetDteA(nCnt1)), False, 11)
+                    FormUtil.q_Dte( _
+                        FormUtil.n_Cchg(qRetDteA(nCnt1)), False, 11)
                 qRetDteA(25) &= _
                     qRetDteA(12 + nCnt1) & vbCrLf
             Next nCnt1
@@ -1664,7 +1664,7 @@ ErrorHandler:
             ' レコード最終更新日時
             qRetDtxA(1) = oRdr("nUpdDte")
             qRetDtxA(2) = oRdr("nUpdTme")
-            qRetDtxA(3) = AppState.q_Dte(AppState.n_Cchg(qRetDtxA(1)), False, 11)
+            qRetDtxA(3) = FormUtil.q_Dte(FormUtil.n_Cchg(qRetDtxA(1)), False, 11)
 
         Catch oExc As Exception
             ' 一部エラーカウンタインクリメント
@@ -1708,11 +1708,11 @@ ErrorHandler:
 
         ' The old group file is copied unchanged to the work folder's group file. This is the same
         ' name RunConversion writes for version 5.
-        qNewGrp = AppState.o0App.qFolTmp & _
+        qNewGrp = FormUtil.o0App.qFolTmp & _
                   ActionHelpers.GetFileName("bas", -2, 0)
 
         ' グループファイルのコピー
-        If AppState.b_FilCpy(True, _
+        If FormUtil.b_FilCpy(True, _
                              qOldFil, _
                              qNewGrp, _
                              0, "") = True Then
@@ -1997,9 +1997,9 @@ ErrorHandler:
                                 End With
                                 ' マスター情報の追加
                                 With AaxRecordLoader.MasterData
-                                    AppState.a_ClpAryRow(oRdr.Item("qClp"), nRow, qColA)
+                                    FormUtil.a_ClpAryRow(oRdr.Item("qClp"), nRow, qColA)
                                     For nCnt3 = 1 To nRow
-                                        AppState.a_ClpAryCol(qColA(nCnt3), nCol, qClpA)
+                                        FormUtil.a_ClpAryCol(qColA(nCnt3), nCol, qClpA)
                                         ' As in the version 5 masters, column 1 of each row is
                                         ' dropped and the other columns are rejoined, each
                                         ' followed by a tab.
@@ -2081,7 +2081,7 @@ ErrorHandler:
             ' file as UTF-8 unless a byte order mark names another encoding.
             oSteRea = New StreamReader(qFilMas)
             ' ファイル内容の取り出し
-            qResult = AppState.q_PwdDec(1, _
+            qResult = FormUtil.q_PwdDec(1, _
                                         oSteRea.ReadToEnd(), _
                                         bRetPwd)
             ' クローズ・オブジェクトの破棄
@@ -2491,7 +2491,7 @@ ErrorHandler:
             .AddWithValue("?", CDbl(qAahA(3)))
             ' qAahDteLast is derived from the same number as nAahDteLast, using the same q_Dte
             ' call as the other date texts.
-            .AddWithValue("?", AppState.q_Dte(AppState.n_Cchg(qAahA(3)), False, 11))
+            .AddWithValue("?", FormUtil.q_Dte(FormUtil.n_Cchg(qAahA(3)), False, 11))
             .AddWithValue("?", CDbl(qAahA(4)))
             For nCnt1 = 11 To 18
                 .AddWithValue("?", qAahA(nCnt1))
