@@ -3,7 +3,6 @@ Imports System.Data.OleDb
  
 Partial Module AaxRecordLoader
 
-    ' Function bZzf_NewTpl1(qIdz, ref oRetAax, optional ref nRetErr, optional ref qRetErr) AS boolean
     Private Function bZzf_NewTpl1(ByVal qIdz As String, ByRef oRetAax As AaxStr, Optional ByRef nRetErr As Integer = 0, Optional ByRef qRetErr As String = "") As Boolean
         ' The result stays False on every early exit. Only the last line of the function sets it
         ' to True.
