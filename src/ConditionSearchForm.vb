@@ -632,9 +632,9 @@ Public Class ConditionSearchForm
                                     '年度指定
                                 Case 211 To 222
                                     nYam = nCon - 210
-                                    ' Picks the two digits above the last two: a value of 123456
-                                    ' gives MOD 10000 = 3456, /100 = 34.56, which falls in 34 to
-                                    ' 34.99 for code 244.
+                                    ' Picks the two digits above the last two: a date 20240315
+                                    ' gives MOD 10000 = 315, /100 = 3.15, which falls in 3 to 3.99
+                                    ' for code 213 (March).
                                     qKen(nCnt) = "((" & qHed & " MOD 10000) / 100) BETWEEN " & nYam.ToString & " AND " & nYam.ToString & ".99"
                             End Select
 
